@@ -1,0 +1,347 @@
+// Stand-in for AutoCAD's dimensions, dimension styles, block references and tables
+// (Autodesk.AutoCAD.DatabaseServices): measurements and extents computed from their points.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using Autodesk.AutoCAD.Colors;
+using Autodesk.AutoCAD.Geometry;
+using Autodesk.AutoCAD.Runtime;
+
+namespace Autodesk.AutoCAD.DatabaseServices
+{
+    /// <summary>The dimension variables, kept alike on a style and on a dimension.</summary>
+    public class DimStyleTableRecord : SymbolTableRecord
+    {
+        public double Dimasz { get; set; } = 2.5;
+        public double Dimtxt { get; set; } = 2.5;
+        public double Dimexe { get; set; } = 1.25;
+        public double Dimexo { get; set; } = 0.625;
+        public double Dimscale { get; set; } = 1;
+        public double Dimgap { get; set; } = 0.625;
+        public double Dimlfac { get; set; } = 1;
+        public double Dimrnd { get; set; } = 0;
+        public double Dimcen { get; set; } = 2.5;
+        public double Dimdli { get; set; } = 3.75;
+        public double Dimtfac { get; set; } = 1;
+        public LineWeight Dimlwd { get; set; } = LineWeight.ByBlock;
+        public LineWeight Dimlwe { get; set; } = LineWeight.ByBlock;
+        public int Dimdec { get; set; } = 2;
+        public int Dimzin { get; set; } = 8;
+        public int Dimtad { get; set; } = 1;
+        public int Dimtmove { get; set; } = 0;
+        public int Dimjust { get; set; } = 0;
+        public int Dimlunit { get; set; } = 2;
+        public int Dimadec { get; set; } = 0;
+        public int Dimfit { get; set; } = 3;
+        public int Dimatfit { get; set; } = 3;
+        public bool Dimtih { get; set; } = false;
+        public bool Dimtoh { get; set; } = false;
+        public bool Dimtix { get; set; } = false;
+        public bool Dimse1 { get; set; } = false;
+        public bool Dimse2 { get; set; } = false;
+        public bool Dimsd1 { get; set; } = false;
+        public bool Dimsd2 { get; set; } = false;
+        public bool Dimtofl { get; set; } = true;
+        public bool Dimsoxd { get; set; } = false;
+        public bool Dimsah { get; set; } = false;
+        public string Dimpost { get; set; } = "";
+        public string Dimblk { get; set; } = "";
+        public char Dimdsep { get; set; } = '.';
+        public Color Dimclrd { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
+        public Color Dimclre { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
+        public Color Dimclrt { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
+        public ObjectId Dimtxsty { get; set; } = ObjectId.Null;
+        public ObjectId Dimblk1 { get; set; } = ObjectId.Null;
+        public ObjectId Dimblk2 { get; set; } = ObjectId.Null;
+        public ObjectId Dimldrblk { get; set; } = ObjectId.Null;
+    }
+
+    public abstract class Dimension : Entity
+    {
+        public double Dimasz { get; set; } = 2.5;
+        public double Dimtxt { get; set; } = 2.5;
+        public double Dimexe { get; set; } = 1.25;
+        public double Dimexo { get; set; } = 0.625;
+        public double Dimscale { get; set; } = 1;
+        public double Dimgap { get; set; } = 0.625;
+        public double Dimlfac { get; set; } = 1;
+        public double Dimrnd { get; set; } = 0;
+        public double Dimcen { get; set; } = 2.5;
+        public double Dimdli { get; set; } = 3.75;
+        public double Dimtfac { get; set; } = 1;
+        public LineWeight Dimlwd { get; set; } = LineWeight.ByBlock;
+        public LineWeight Dimlwe { get; set; } = LineWeight.ByBlock;
+        public int Dimdec { get; set; } = 2;
+        public int Dimzin { get; set; } = 8;
+        public int Dimtad { get; set; } = 1;
+        public int Dimtmove { get; set; } = 0;
+        public int Dimjust { get; set; } = 0;
+        public int Dimlunit { get; set; } = 2;
+        public int Dimadec { get; set; } = 0;
+        public int Dimfit { get; set; } = 3;
+        public int Dimatfit { get; set; } = 3;
+        public bool Dimtih { get; set; } = false;
+        public bool Dimtoh { get; set; } = false;
+        public bool Dimtix { get; set; } = false;
+        public bool Dimse1 { get; set; } = false;
+        public bool Dimse2 { get; set; } = false;
+        public bool Dimsd1 { get; set; } = false;
+        public bool Dimsd2 { get; set; } = false;
+        public bool Dimtofl { get; set; } = true;
+        public bool Dimsoxd { get; set; } = false;
+        public bool Dimsah { get; set; } = false;
+        public string Dimpost { get; set; } = "";
+        public string Dimblk { get; set; } = "";
+        public char Dimdsep { get; set; } = '.';
+        public Color Dimclrd { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
+        public Color Dimclre { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
+        public Color Dimclrt { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
+        public ObjectId Dimtxsty { get; set; } = ObjectId.Null;
+        public ObjectId Dimblk1 { get; set; } = ObjectId.Null;
+        public ObjectId Dimblk2 { get; set; } = ObjectId.Null;
+        public ObjectId Dimldrblk { get; set; } = ObjectId.Null;
+        public string DimensionText { get; set; } = "";
+        public Point3d TextPosition { get; set; }
+        public double TextRotation { get; set; }
+        public bool UsingDefaultTextPosition { get; set; } = true;
+        public AttachmentPoint TextAttachment { get; set; } = AttachmentPoint.MiddleCenter;
+        public double HorizontalRotation { get; set; }
+        public Vector3d Normal { get; set; } = Vector3d.ZAxis;
+        private ObjectId style;
+        public ObjectId DimensionStyle { get => style; set { style = value; if (value.Obj is DimStyleTableRecord s) CopyStyle(s); } }
+        public string DimensionStyleName { get => (style.Obj as DimStyleTableRecord)?.Name ?? "Standard"; set { } }
+        private void CopyStyle(DimStyleTableRecord s)
+        {
+            Dimasz = s.Dimasz;
+            Dimtxt = s.Dimtxt;
+            Dimexe = s.Dimexe;
+            Dimexo = s.Dimexo;
+            Dimscale = s.Dimscale;
+            Dimgap = s.Dimgap;
+            Dimlfac = s.Dimlfac;
+            Dimrnd = s.Dimrnd;
+            Dimcen = s.Dimcen;
+            Dimdli = s.Dimdli;
+            Dimtfac = s.Dimtfac;
+            Dimlwd = s.Dimlwd;
+            Dimlwe = s.Dimlwe;
+            Dimdec = s.Dimdec;
+            Dimzin = s.Dimzin;
+            Dimtad = s.Dimtad;
+            Dimtmove = s.Dimtmove;
+            Dimjust = s.Dimjust;
+            Dimlunit = s.Dimlunit;
+            Dimadec = s.Dimadec;
+            Dimfit = s.Dimfit;
+            Dimatfit = s.Dimatfit;
+            Dimtih = s.Dimtih;
+            Dimtoh = s.Dimtoh;
+            Dimtix = s.Dimtix;
+            Dimse1 = s.Dimse1;
+            Dimse2 = s.Dimse2;
+            Dimsd1 = s.Dimsd1;
+            Dimsd2 = s.Dimsd2;
+            Dimtofl = s.Dimtofl;
+            Dimsoxd = s.Dimsoxd;
+            Dimsah = s.Dimsah;
+            Dimpost = s.Dimpost;
+            Dimblk = s.Dimblk;
+            Dimdsep = s.Dimdsep;
+            Dimclrd = s.Dimclrd;
+            Dimclre = s.Dimclre;
+            Dimclrt = s.Dimclrt;
+            Dimtxsty = s.Dimtxsty;
+            Dimblk1 = s.Dimblk1;
+            Dimblk2 = s.Dimblk2;
+            Dimldrblk = s.Dimldrblk;
+        }
+        public abstract double Measurement { get; }
+        /// <summary>The measurement as AutoCAD writes it: scaled by Dimlfac, rounded to Dimdec places.</summary>
+        public string FormattedMeasurement
+        {
+            get
+            {
+                double m = Measurement * Dimlfac;
+                if (Dimrnd > 0) m = Math.Round(m / Dimrnd) * Dimrnd;
+                string s = m.ToString("F" + Dimdec, System.Globalization.CultureInfo.InvariantCulture);
+                if ((Dimzin & 8) != 0 && s.Contains(".")) s = s.TrimEnd('0').TrimEnd('.');
+                return s + Dimpost;
+            }
+        }
+        /// <summary>The text shown: the override with &lt;&gt; replaced by the measurement, or the measurement.</summary>
+        public string ShownText => string.IsNullOrEmpty(DimensionText) ? FormattedMeasurement : DimensionText.Replace("<>", FormattedMeasurement);
+        internal abstract IEnumerable<Point3d> DefiningPoints();
+        internal override IEnumerable<Point3d> ExtentPoints() => DefiningPoints().Concat(new[] { TextPosition });
+        public override void Explode(DBObjectCollection result)
+        {
+            var pts = DefiningPoints().ToList();
+            for (int i = 0; i + 1 < pts.Count; i += 2) result.Add(new Line(pts[i], pts[i + 1]) { Layer = Layer });
+            result.Add(new MText { Location = TextPosition, Contents = ShownText, TextHeight = Dimtxt * Dimscale, Attachment = AttachmentPoint.MiddleCenter, Layer = Layer });
+        }
+        public void RecomputeDimensionBlock(bool force) { }
+    }
+
+    public class RotatedDimension : Dimension
+    {
+        public Point3d XLine1Point { get; set; }
+        public Point3d XLine2Point { get; set; }
+        public Point3d DimLinePoint { get; set; }
+        public double Rotation { get; set; }
+        public double Oblique { get; set; }
+        public RotatedDimension() { }
+        public RotatedDimension(double rotation, Point3d line1, Point3d line2, Point3d dimLine, string text, ObjectId style)
+        { Rotation = rotation; XLine1Point = line1; XLine2Point = line2; DimLinePoint = dimLine; DimensionText = text; DimensionStyle = style; }
+        private Vector3d Dir => new Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0);
+        public override double Measurement => Math.Abs((XLine2Point - XLine1Point).DotProduct(Dir));
+        private Point3d Foot(Point3d p) => DimLinePoint + Dir * (p - DimLinePoint).DotProduct(Dir);
+        internal override IEnumerable<Point3d> DefiningPoints() => new[] { XLine1Point, Foot(XLine1Point), XLine2Point, Foot(XLine2Point), Foot(XLine1Point), Foot(XLine2Point) };
+        protected override void Transform(Matrix3d m)
+        {
+            var d = m.ApplyVector(Dir);
+            XLine1Point = m.Apply(XLine1Point); XLine2Point = m.Apply(XLine2Point); DimLinePoint = m.Apply(DimLinePoint); TextPosition = m.Apply(TextPosition);
+            Rotation = Math.Atan2(d.Y, d.X);
+        }
+    }
+
+    public class AlignedDimension : Dimension
+    {
+        public Point3d XLine1Point { get; set; }
+        public Point3d XLine2Point { get; set; }
+        public Point3d DimLinePoint { get; set; }
+        public double Oblique { get; set; }
+        public AlignedDimension() { }
+        public AlignedDimension(Point3d line1, Point3d line2, Point3d dimLine, string text, ObjectId style)
+        { XLine1Point = line1; XLine2Point = line2; DimLinePoint = dimLine; DimensionText = text; DimensionStyle = style; }
+        public override double Measurement => XLine1Point.DistanceTo(XLine2Point);
+        private Point3d Foot(Point3d p)
+        {
+            var dir = (XLine2Point - XLine1Point).GetNormal();
+            return DimLinePoint + dir * (p - DimLinePoint).DotProduct(dir);
+        }
+        internal override IEnumerable<Point3d> DefiningPoints() => new[] { XLine1Point, Foot(XLine1Point), XLine2Point, Foot(XLine2Point), Foot(XLine1Point), Foot(XLine2Point) };
+        protected override void Transform(Matrix3d m)
+        { XLine1Point = m.Apply(XLine1Point); XLine2Point = m.Apply(XLine2Point); DimLinePoint = m.Apply(DimLinePoint); TextPosition = m.Apply(TextPosition); }
+    }
+
+    public class BlockReference : Entity
+    {
+        public Point3d Position { get; set; }
+        public ObjectId BlockTableRecord { get; set; }
+        public double Rotation { get; set; }
+        public Scale3d ScaleFactors { get; set; } = new Scale3d(1);
+        public Vector3d Normal { get; set; } = Vector3d.ZAxis;
+        public BlockReference(Point3d position, ObjectId blockTableRecord) { Position = position; BlockTableRecord = blockTableRecord; }
+        public string Name => (BlockTableRecord.Obj as BlockTableRecord)?.Name ?? "";
+        public Matrix3d BlockTransform
+        {
+            get
+            {
+                var btr = BlockTableRecord.Obj as BlockTableRecord;
+                var origin = btr?.Origin ?? Point3d.Origin;
+                return Matrix3d.Displacement(Position - Point3d.Origin) * Matrix3d.Rotation(Rotation, Vector3d.ZAxis, Point3d.Origin)
+                     * Matrix3d.Scaling(ScaleFactors.X, Point3d.Origin) * Matrix3d.Displacement(Point3d.Origin - origin);
+            }
+        }
+        public override void Explode(DBObjectCollection result)
+        {
+            if (!(BlockTableRecord.Obj is BlockTableRecord btr)) return;
+            var m = BlockTransform;
+            foreach (var e in btr.Live)
+            {
+                var c = e.GetTransformedCopy(m);
+                if (c.Layer == "0") c.Layer = Layer;
+                result.Add(c);
+            }
+        }
+        internal override IEnumerable<Point3d> ExtentPoints()
+        {
+            var parts = new DBObjectCollection(); Explode(parts);
+            var pts = new List<Point3d>();
+            foreach (Entity e in parts) { try { var x = e.GeometricExtents; pts.Add(x.MinPoint); pts.Add(x.MaxPoint); } catch (Runtime.Exception) { } }
+            return pts.Count > 0 ? pts : new List<Point3d> { Position };
+        }
+        protected override void Transform(Matrix3d m)
+        {
+            var d = m.ApplyVector(new Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0));
+            Position = m.Apply(Position); Rotation = Math.Atan2(d.Y, d.X); ScaleFactors = new Scale3d(ScaleFactors.X * m.GetScale());
+        }
+    }
+
+    public struct Scale3d
+    {
+        public double X { get; }
+        public double Y { get; }
+        public double Z { get; }
+        public Scale3d(double s) { X = Y = Z = s; }
+        public Scale3d(double x, double y, double z) { X = x; Y = y; Z = z; }
+    }
+
+    public enum CellAlignment { TopLeft = 1, TopCenter = 2, TopRight = 3, MiddleLeft = 4, MiddleCenter = 5, MiddleRight = 6, BottomLeft = 7, BottomCenter = 8, BottomRight = 9 }
+
+    public class Cell
+    {
+        public string TextString { get; set; } = "";
+        public double TextHeight { get; set; } = 2.5;
+        public CellAlignment Alignment { get; set; } = CellAlignment.TopLeft;
+        public object Value { get => TextString; set => TextString = value?.ToString() ?? ""; }
+    }
+
+    public class RowsCollection { internal readonly Table t; internal RowsCollection(Table t) { this.t = t; } public int Count => t.rows; }
+    public class ColumnsCollection { internal readonly Table t; internal ColumnsCollection(Table t) { this.t = t; } public int Count => t.cols; }
+
+    public class CellRange
+    {
+        private readonly Table t;
+        internal CellRange(Table t) { this.t = t; }
+        public Cell this[int r, int c] => t.CellAt(r, c);
+    }
+
+    /// <summary>A table of text cells laid out from its top-left position.</summary>
+    public class Table : Entity
+    {
+        internal int rows, cols;
+        private List<List<Cell>> cells = new List<List<Cell>>();
+        private List<double> widths = new List<double>(), heights = new List<double>();
+        public Point3d Position { get; set; }
+        public ObjectId TableStyle { get; set; }
+        public Table() { }
+        protected override void CopyData()
+        {
+            cells = cells.Select(r => r.Select(c => new Cell { TextString = c.TextString, TextHeight = c.TextHeight, Alignment = c.Alignment }).ToList()).ToList();
+            widths = new List<double>(widths); heights = new List<double>(heights);
+        }
+        public RowsCollection Rows => new RowsCollection(this);
+        public ColumnsCollection Columns => new ColumnsCollection(this);
+        public CellRange Cells => new CellRange(this);
+        public int NumRows => rows;
+        public int NumColumns => cols;
+        public void SetSize(int r, int c)
+        {
+            rows = r; cols = c;
+            while (cells.Count < r) cells.Add(new List<Cell>());
+            cells = cells.Take(r).ToList();
+            foreach (var row in cells) { while (row.Count < c) row.Add(new Cell()); row.RemoveRange(c, row.Count - c); }
+            while (widths.Count < c) widths.Add(20); while (heights.Count < r) heights.Add(7);
+        }
+        internal Cell CellAt(int r, int c)
+        {
+            if (r < 0 || r >= rows || c < 0 || c >= cols) throw new Runtime.Exception(ErrorStatus.InvalidIndex, "eInvalidIndex");
+            return cells[r][c];
+        }
+        public void SetColumnWidth(double w) { for (int i = 0; i < cols; i++) widths[i] = w; }
+        public void SetColumnWidth(int c, double w) => widths[c] = w;
+        public void SetRowHeight(double h) { for (int i = 0; i < rows; i++) heights[i] = h; }
+        public void SetRowHeight(int r, double h) => heights[r] = h;
+        public void SetTextString(int r, int c, string s) => CellAt(r, c).TextString = s;
+        public string GetTextString(int r, int c, int content) => CellAt(r, c).TextString;
+        public void SetTextHeight(int r, int c, double h) => CellAt(r, c).TextHeight = h;
+        public void SetTextHeight(double h) { foreach (var row in cells) foreach (var c in row) c.TextHeight = h; }
+        public void SetAlignment(CellAlignment a) { foreach (var row in cells) foreach (var c in row) c.Alignment = a; }
+        public void SetAlignment(int r, int c, CellAlignment a) => CellAt(r, c).Alignment = a;
+        public void GenerateLayout() { }
+        public double Width => widths.Take(cols).Sum();
+        public double Height => heights.Take(rows).Sum();
+        internal override IEnumerable<Point3d> ExtentPoints() => new[] { Position, Position + new Vector3d(Width, -Height, 0) };
+        protected override void Transform(Matrix3d m) { Position = m.Apply(Position); }
+    }
+}

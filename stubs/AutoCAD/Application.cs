@@ -1,0 +1,170 @@
+// Stand-in for AutoCAD's application layer (Autodesk.AutoCAD.ApplicationServices.Core.Application, documents,
+// document windows), jigs and the world-draw interface; the drawing shown is the stand-in's database.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.EditorInput;
+using Autodesk.AutoCAD.Geometry;
+using Autodesk.AutoCAD.StandIn;
+
+namespace Autodesk.AutoCAD.ApplicationServices
+{
+    public class DocumentLock : IDisposable { public void Dispose() { } }
+
+    public class Document
+    {
+        public Database Database { get; private set; }
+        public Editor Editor { get; }
+        public string Name { get; internal set; } = "Drawing1.dwg";
+        public Windows.Window Window { get; } = new Windows.Window();
+        public Hashtable UserData { get; } = new Hashtable();
+        public bool IsActive => true;
+        internal Document(Database db) { Database = db; Editor = new Editor(this); }
+        public DatabaseServices.TransactionManager TransactionManager => Database.TransactionManager;
+        public DocumentLock LockDocument() => new DocumentLock();
+        public void SendStringToExecute(string command, bool activate, bool wrapUpInactiveDoc, bool echoCommand) => Host.Queue(command);
+        internal void Replace(Database db) { Database = db; }
+        public string CommandInProgress => Host.Current ?? "";
+    }
+
+    public class DocumentCollection : IEnumerable
+    {
+        internal readonly List<Document> docs = new List<Document>();
+        public Document MdiActiveDocument { get; set; }
+        public int Count => docs.Count;
+        public Document Open(string path) => Open(path, false);
+        public Document Open(string path, bool forReadOnly)
+        {
+            var db = new Database(false, true);
+            db.ReadDwgFile(path, System.IO.FileShare.Read, true, "");
+            var d = new Document(db) { Name = path };
+            docs.Add(d); MdiActiveDocument = d;
+            return d;
+        }
+        public Document Add(string template) { var d = new Document(new Database()); docs.Add(d); MdiActiveDocument = d; return d; }
+        public IEnumerator GetEnumerator() => docs.GetEnumerator();
+        public Document GetDocument(Database db) => docs.Find(d => d.Database == db);
+    }
+}
+
+namespace Autodesk.AutoCAD.ApplicationServices.Core
+{
+    public static class Application
+    {
+        private static readonly Dictionary<string, object> sysvars = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase)
+        { ["FILEDIA"] = (short)1, ["CMDECHO"] = (short)1, ["OSMODE"] = (short)0, ["LUNITS"] = (short)2, ["DIMSCALE"] = 1.0, ["ACADVER"] = "stand-in" };
+        public static DocumentCollection DocumentManager { get; } = NewManager();
+        private static DocumentCollection NewManager()
+        {
+            var m = new DocumentCollection();
+            var d = new Document(new Database()); m.docs.Add(d); m.MdiActiveDocument = d;
+            return m;
+        }
+        public static object GetSystemVariable(string name) => sysvars.TryGetValue(name, out var v) ? v : null;
+        public static void SetSystemVariable(string name, object value) => sysvars[name] = value;
+        public static void ShowAlertDialog(string message) => Host.Out(message);
+        public static System.Windows.Forms.DialogResult ShowModalDialog(System.Windows.Forms.Form f) => f.ShowDialog();
+        public static System.Windows.Forms.DialogResult ShowModalDialog(System.Windows.Forms.IWin32Window owner, System.Windows.Forms.Form f) => f.ShowDialog();
+        public static void ShowModelessDialog(System.Windows.Forms.Form f) => f.Show();
+        /// <summary>Quits the host program.</summary>
+        public static void Quit() => Host.Quit();
+        public static string Version => "stand-in";
+    }
+}
+
+namespace Autodesk.AutoCAD.Windows
+{
+    public class Window
+    {
+        public bool Focused { get; private set; }
+        public void Focus() { Focused = true; }
+        public string Text { get; set; } = "AutoCAD stand-in";
+    }
+}
+
+namespace Autodesk.AutoCAD.GraphicsInterface
+{
+    public abstract class Drawable : Runtime.RXObject { }
+    public class WorldGeometry
+    {
+        internal readonly List<Drawable> drawn = new List<Drawable>();
+        public bool Draw(Drawable d) { drawn.Add(d); return true; }
+    }
+    public class WorldDraw
+    {
+        public WorldGeometry Geometry { get; } = new WorldGeometry();
+        public bool RegenAbort => false;
+    }
+}
+
+namespace Autodesk.AutoCAD.EditorInput
+{
+    public enum SamplerStatus { OK = 0, NoChange = 1, Cancel = 2 }
+    public enum UserInputControls { Accept3dCoordinates = 0x80, NullResponseAccepted = 8, AcceptOtherInputString = 0x800, NoZeroResponseAccepted = 0x10, NoNegativeResponseAccepted = 0x20, GovernedByOrthoMode = 1 }
+    public class JigPromptOptions : PromptOptions
+    {
+        public JigPromptOptions(string message) : base(message) { }
+        public UserInputControls UserInputControls { get; set; }
+    }
+    public class JigPromptPointOptions : JigPromptOptions
+    {
+        public JigPromptPointOptions(string message) : base(message) { }
+        public JigPromptPointOptions() : base("") { }
+        public Point3d BasePoint { get; set; }
+        public bool UseBasePoint { get; set; }
+    }
+    public class JigPromptDistanceOptions : JigPromptOptions { public JigPromptDistanceOptions(string m) : base(m) { } public Point3d BasePoint { get; set; } public bool UseBasePoint { get; set; } }
+    /// <summary>The stand-in's jig takes the next point from the prompt, then samples once.</summary>
+    public class JigPrompts
+    {
+        private readonly Editor ed;
+        internal JigPrompts(Editor e) { ed = e; }
+        internal PromptResult Last;
+        public PromptPointResult AcquirePoint(string message) => AcquirePoint(new JigPromptPointOptions(message));
+        public PromptPointResult AcquirePoint(JigPromptPointOptions o)
+        {
+            var r = ed.GetPoint(new PromptPointOptions(o.Message) { AllowNone = (o.UserInputControls & UserInputControls.NullResponseAccepted) != 0 });
+            Last = r; return r;
+        }
+        public PromptDoubleResult AcquireDistance(JigPromptDistanceOptions o) { var r = ed.GetDouble(o.Message); Last = r; return r; }
+        public PromptDoubleResult AcquireDistance(string message) { var r = ed.GetDouble(message); Last = r; return r; }
+    }
+    public abstract class Jig
+    {
+        protected abstract SamplerStatus Sampler(JigPrompts prompts);
+        internal abstract bool DoUpdate();
+        internal PromptResult Run(Editor ed)
+        {
+            var p = new JigPrompts(ed);
+            var s = Sampler(p);
+            if (s == SamplerStatus.Cancel || p.Last == null || p.Last.Status != PromptStatus.OK) return new PromptResult(p.Last?.Status ?? PromptStatus.Cancel) { StringResult = p.Last?.StringResult ?? "" };
+            DoUpdate();
+            return new PromptResult(PromptStatus.OK);
+        }
+    }
+    public abstract class DrawJig : Jig
+    {
+        protected abstract bool WorldDraw(GraphicsInterface.WorldDraw draw);
+        internal override bool DoUpdate() => WorldDraw(new GraphicsInterface.WorldDraw());
+    }
+    public abstract class EntityJig : Jig
+    {
+        protected EntityJig(Entity e) { Entity = e; }
+        public Entity Entity { get; }
+        protected abstract bool Update();
+        internal override bool DoUpdate() => Update();
+    }
+}
+
+namespace Autodesk.AutoCAD.DatabaseServices
+{
+    public enum DxfCode { Start = 0, Text = 1, BlockName = 2, LayerName = 8, Color = 62, Operator = -4, ExtendedDataRegAppName = 1001 }
+    public struct TypedValue
+    {
+        public short TypeCode { get; }
+        public object Value { get; }
+        public TypedValue(int typeCode, object value) { TypeCode = (short)typeCode; Value = value; }
+        public TypedValue(int typeCode) : this(typeCode, null) { }
+    }
+}

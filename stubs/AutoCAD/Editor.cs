@@ -1,0 +1,416 @@
+// Stand-in for AutoCAD's Autodesk.AutoCAD.EditorInput: prompts are answered by the host's next input line
+// (a point x,y[,z]; a number; a string; a keyword; a selection ALL, W x,y x,y, C x,y x,y or handles; an empty line is Enter).
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.Linq;
+using Autodesk.AutoCAD.ApplicationServices;
+using Autodesk.AutoCAD.DatabaseServices;
+using Autodesk.AutoCAD.Geometry;
+using Autodesk.AutoCAD.StandIn;
+
+namespace Autodesk.AutoCAD.EditorInput
+{
+    public enum PromptStatus { None = 5000, Modeless = 5027, Other = 5028, OK = 5100, Keyword = -5005, Cancel = -5002, Error = -5001 }
+
+    public class Keyword { public string GlobalName { get; set; } public string LocalName { get; set; } public string DisplayName { get; set; } }
+    public class KeywordCollection : List<Keyword>
+    {
+        public void Add(string globalName) => Add(globalName, globalName, globalName);
+        public void Add(string globalName, string localName) => Add(globalName, localName, localName);
+        public void Add(string globalName, string localName, string displayName) => Add(new Keyword { GlobalName = globalName, LocalName = localName, DisplayName = displayName });
+        public string Default { get; set; }
+        internal string Match(string s) => this.FirstOrDefault(k => string.Equals(k.LocalName, s, StringComparison.OrdinalIgnoreCase) || string.Equals(k.GlobalName, s, StringComparison.OrdinalIgnoreCase))?.GlobalName
+            ?? this.FirstOrDefault(k => s.Length > 0 && k.LocalName.StartsWith(s, StringComparison.OrdinalIgnoreCase))?.GlobalName;
+    }
+
+    public abstract class PromptOptions
+    {
+        public string Message { get; set; }
+        public KeywordCollection Keywords { get; } = new KeywordCollection();
+        public bool AppendKeywordsToMessage { get; set; } = true;
+        protected PromptOptions(string message) { Message = message; }
+        public void SetMessageAndKeywords(string message, string keywords)
+        {
+            Message = message;
+            foreach (var k in keywords.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries)) Keywords.Add(k);
+        }
+    }
+
+    public class PromptPointOptions : PromptOptions
+    {
+        public PromptPointOptions(string message) : base(message) { }
+        public PromptPointOptions(string message, string keywords) : base(message) { SetMessageAndKeywords(message, keywords); }
+        public bool AllowNone { get; set; }
+        public bool UseBasePoint { get; set; }
+        public Point3d BasePoint { get; set; }
+        public bool UseDashedLine { get; set; }
+        public bool AllowArbitraryInput { get; set; }
+    }
+    public class PromptCornerOptions : PromptPointOptions
+    {
+        public PromptCornerOptions(string message, Point3d basePoint) : base(message) { BasePoint = basePoint; UseBasePoint = true; }
+    }
+    public class PromptDistanceOptions : PromptPointOptions
+    {
+        public PromptDistanceOptions(string message) : base(message) { }
+        public bool AllowNegative { get; set; }
+        public bool AllowZero { get; set; } = true;
+        public double DefaultValue { get; set; }
+        public bool UseDefaultValue { get; set; }
+        public bool Only2d { get; set; }
+    }
+    public class PromptDoubleOptions : PromptOptions
+    {
+        public PromptDoubleOptions(string message) : base(message) { }
+        public bool AllowNegative { get; set; } = true;
+        public bool AllowZero { get; set; } = true;
+        public bool AllowNone { get; set; }
+        public double DefaultValue { get; set; }
+        public bool UseDefaultValue { get; set; }
+    }
+    public class PromptIntegerOptions : PromptOptions
+    {
+        public PromptIntegerOptions(string message) : base(message) { }
+        public bool AllowNegative { get; set; } = true;
+        public bool AllowZero { get; set; } = true;
+        public bool AllowNone { get; set; }
+        public int DefaultValue { get; set; }
+        public bool UseDefaultValue { get; set; }
+        public int LowerLimit { get; set; } = int.MinValue;
+        public int UpperLimit { get; set; } = int.MaxValue;
+    }
+    public class PromptStringOptions : PromptOptions
+    {
+        public PromptStringOptions(string message) : base(message) { }
+        public bool AllowSpaces { get; set; } = true;
+        public string DefaultValue { get; set; } = "";
+        public bool UseDefaultValue { get; set; }
+    }
+    public class PromptKeywordOptions : PromptOptions
+    {
+        public PromptKeywordOptions(string message) : base(message) { }
+        public PromptKeywordOptions(string message, string keywords) : base(message) { SetMessageAndKeywords(message, keywords); }
+        public bool AllowNone { get; set; }
+    }
+    public class PromptEntityOptions : PromptOptions
+    {
+        internal readonly List<Type> allowed = new List<Type>();
+        public PromptEntityOptions(string message) : base(message) { }
+        public string RejectMessage { get; private set; }
+        public bool AllowNone { get; set; }
+        public void SetRejectMessage(string m) => RejectMessage = m;
+        public void AddAllowedClass(Type t, bool exactMatch) => allowed.Add(t);
+        public void RemoveAllowedClass(Type t) => allowed.Remove(t);
+    }
+    public class PromptSelectionOptions
+    {
+        public string MessageForAdding { get; set; } = "Select objects";
+        public string MessageForRemoval { get; set; }
+        public bool SingleOnly { get; set; }
+        public bool AllowDuplicates { get; set; }
+        public bool RejectObjectsOnLockedLayers { get; set; }
+        public KeywordCollection Keywords { get; } = new KeywordCollection();
+    }
+
+    public class PromptResult
+    {
+        public PromptStatus Status { get; internal set; }
+        public string StringResult { get; internal set; } = "";
+        internal PromptResult(PromptStatus s) { Status = s; }
+        public override string ToString() => $"({Status},{StringResult})";
+    }
+    public class PromptPointResult : PromptResult { internal PromptPointResult(PromptStatus s, Point3d v) : base(s) { Value = v; } public Point3d Value { get; } }
+    public class PromptDoubleResult : PromptResult { internal PromptDoubleResult(PromptStatus s, double v) : base(s) { Value = v; } public double Value { get; } }
+    public class PromptIntegerResult : PromptResult { internal PromptIntegerResult(PromptStatus s, int v) : base(s) { Value = v; } public int Value { get; } }
+    public class PromptEntityResult : PromptResult
+    {
+        internal PromptEntityResult(PromptStatus s, ObjectId id, Point3d p) : base(s) { ObjectId = id; PickedPoint = p; }
+        public ObjectId ObjectId { get; }
+        public Point3d PickedPoint { get; }
+    }
+    public class PromptSelectionResult
+    {
+        internal PromptSelectionResult(PromptStatus s, SelectionSet v) { Status = s; Value = v; }
+        public PromptStatus Status { get; }
+        public SelectionSet Value { get; }
+    }
+
+    public class SelectedObject
+    {
+        internal SelectedObject(ObjectId id) { ObjectId = id; }
+        public ObjectId ObjectId { get; }
+    }
+
+    public class SelectionSet : IEnumerable<SelectedObject>
+    {
+        private readonly List<ObjectId> ids;
+        internal SelectionSet(IEnumerable<ObjectId> ids) { this.ids = ids.ToList(); }
+        public int Count => ids.Count;
+        public ObjectId[] GetObjectIds() => ids.ToArray();
+        public SelectedObject this[int i] => new SelectedObject(ids[i]);
+        public IEnumerator<SelectedObject> GetEnumerator() => ids.Select(i => new SelectedObject(i)).GetEnumerator();
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() => GetEnumerator();
+        public static SelectionSet FromObjectIds(ObjectId[] ids) => new SelectionSet(ids);
+    }
+
+    /// <summary>Filters by entity type (DXF code 0, comma list, * wildcard), layer (8) and colour (62).</summary>
+    public class SelectionFilter
+    {
+        private readonly TypedValue[] values;
+        public SelectionFilter(TypedValue[] values) { this.values = values; }
+        public TypedValue[] GetFilter() => values;
+        internal bool Accepts(Entity e)
+        {
+            foreach (var v in values)
+            {
+                switch ((int)v.TypeCode)
+                {
+                    case 0: if (!Like(e.DxfName, v.Value?.ToString())) return false; break;
+                    case 8: if (!Like(e.Layer, v.Value?.ToString())) return false; break;
+                    case 62: if (e.ColorIndex != Convert.ToInt32(v.Value)) return false; break;
+                }
+            }
+            return true;
+        }
+        private static bool Like(string s, string pattern)
+        {
+            if (pattern == null) return true;
+            foreach (var p in pattern.Split(','))
+            {
+                var rx = "^" + System.Text.RegularExpressions.Regex.Escape(p.Trim()).Replace("\\*", ".*").Replace("\\?", ".") + "$";
+                if (System.Text.RegularExpressions.Regex.IsMatch(s ?? "", rx, System.Text.RegularExpressions.RegexOptions.IgnoreCase)) return true;
+            }
+            return false;
+        }
+    }
+
+    public class Editor
+    {
+        private readonly Document doc;
+        internal Editor(Document d) { doc = d; }
+        public Document Document => doc;
+        public bool IsQuiescent => true;
+        public Matrix3d CurrentUserCoordinateSystem { get; set; } = Matrix3d.Identity;
+
+        public void WriteMessage(string message) => Host.Out(message);
+        public void WriteMessage(string format, params object[] args) => Host.Out(args == null || args.Length == 0 ? format : string.Format(format, args));
+        public void Regen() { }
+        public void UpdateScreen() { }
+        public void UpdateTiledViewportsFromDatabase() { }
+        public ViewTableRecord GetCurrentView()
+        {
+            var v = new ViewTableRecord();
+            try
+            {
+                var ext = Extents3d.Of(doc.Database.ModelSpaceRecord.Live.SelectMany(e => { try { var x = e.GeometricExtents; return new[] { x.MinPoint, x.MaxPoint }; } catch (Runtime.Exception) { return new Point3d[0]; } }));
+                v.Width = Math.Max(1, ext.MaxPoint.X - ext.MinPoint.X); v.Height = Math.Max(1, ext.MaxPoint.Y - ext.MinPoint.Y);
+                v.CenterPoint = new Point2d((ext.MinPoint.X + ext.MaxPoint.X) / 2, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2);
+            }
+            catch (Runtime.Exception) { }
+            return v;
+        }
+        public void SetCurrentView(ViewTableRecord v) { }
+
+        private static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
+        internal static bool TryPoint(string s, out Point3d p)
+        {
+            p = Point3d.Origin;
+            var parts = s.Split(',');
+            if (parts.Length < 2 || parts.Length > 3) return false;
+            var v = new double[3];
+            for (int i = 0; i < parts.Length; i++) if (!double.TryParse(parts[i].Trim(), NumberStyles.Float, Inv, out v[i])) return false;
+            p = new Point3d(v[0], v[1], v[2]);
+            return true;
+        }
+
+        /// <summary>Asks until the answer is valid; null for Enter, "*cancel*" for end of input.</summary>
+        private string Ask(string message, PromptOptions o) => Host.Ask(message + (o != null && o.Keywords.Count > 0 && o.AppendKeywordsToMessage ? " [" + string.Join("/", o.Keywords.Select(k => k.DisplayName)) + "]" : ""));
+
+        public PromptPointResult GetPoint(string message) => GetPoint(new PromptPointOptions(message));
+        public PromptPointResult GetPoint(PromptPointOptions o)
+        {
+            while (true)
+            {
+                var s = Ask(o.Message, o);
+                if (s == null) return new PromptPointResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel, Point3d.Origin);
+                if (s == Host.CancelToken) return new PromptPointResult(PromptStatus.Cancel, Point3d.Origin);
+                if (TryPoint(s, out var p)) return new PromptPointResult(PromptStatus.OK, p);
+                var k = o.Keywords.Match(s);
+                if (k != null) return new PromptPointResult(PromptStatus.Keyword, Point3d.Origin) { StringResult = k };
+                if (o.AllowArbitraryInput) return new PromptPointResult(PromptStatus.Other, Point3d.Origin) { StringResult = s };
+                Host.Out("Invalid point.");
+            }
+        }
+        public PromptPointResult GetCorner(string message, Point3d basePoint) => GetPoint(new PromptCornerOptions(message, basePoint));
+        public PromptPointResult GetCorner(PromptCornerOptions o) => GetPoint(o);
+
+        public PromptDoubleResult GetDistance(string message) => GetDistance(new PromptDistanceOptions(message));
+        public PromptDoubleResult GetDistance(PromptDistanceOptions o)
+        {
+            var d = GetDouble(new PromptDoubleOptions(o.Message) { AllowNegative = o.AllowNegative, AllowZero = o.AllowZero, DefaultValue = o.DefaultValue, UseDefaultValue = o.UseDefaultValue, AllowNone = o.AllowNone });
+            return d;
+        }
+        public PromptDoubleResult GetDouble(string message) => GetDouble(new PromptDoubleOptions(message));
+        public PromptDoubleResult GetDouble(PromptDoubleOptions o)
+        {
+            while (true)
+            {
+                var s = Ask(o.Message, o);
+                if (s == null)
+                {
+                    if (o.UseDefaultValue) return new PromptDoubleResult(PromptStatus.OK, o.DefaultValue);
+                    return new PromptDoubleResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel, 0);
+                }
+                if (s == Host.CancelToken) return new PromptDoubleResult(PromptStatus.Cancel, 0);
+                if (double.TryParse(s, NumberStyles.Float, Inv, out var v))
+                {
+                    if (v < 0 && !o.AllowNegative) { Host.Out("Value must be positive."); continue; }
+                    if (v == 0 && !o.AllowZero) { Host.Out("Value must be nonzero."); continue; }
+                    return new PromptDoubleResult(PromptStatus.OK, v);
+                }
+                var k = o.Keywords.Match(s);
+                if (k != null) return new PromptDoubleResult(PromptStatus.Keyword, 0) { StringResult = k };
+                Host.Out("Requires numeric value.");
+            }
+        }
+        public PromptIntegerResult GetInteger(string message) => GetInteger(new PromptIntegerOptions(message));
+        public PromptIntegerResult GetInteger(PromptIntegerOptions o)
+        {
+            while (true)
+            {
+                var s = Ask(o.Message, o);
+                if (s == null)
+                {
+                    if (o.UseDefaultValue) return new PromptIntegerResult(PromptStatus.OK, o.DefaultValue);
+                    return new PromptIntegerResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel, 0);
+                }
+                if (s == Host.CancelToken) return new PromptIntegerResult(PromptStatus.Cancel, 0);
+                if (int.TryParse(s, NumberStyles.Integer, Inv, out var v))
+                {
+                    if ((v < 0 && !o.AllowNegative) || (v == 0 && !o.AllowZero) || v < o.LowerLimit || v > o.UpperLimit) { Host.Out("Value out of range."); continue; }
+                    return new PromptIntegerResult(PromptStatus.OK, v);
+                }
+                var k = o.Keywords.Match(s);
+                if (k != null) return new PromptIntegerResult(PromptStatus.Keyword, 0) { StringResult = k };
+                Host.Out("Requires an integer value.");
+            }
+        }
+        public PromptResult GetString(string message) => GetString(new PromptStringOptions(message));
+        public PromptResult GetString(PromptStringOptions o)
+        {
+            var s = Ask(o.Message, o);
+            if (s == Host.CancelToken) return new PromptResult(PromptStatus.Cancel);
+            if (s == null) return new PromptResult(PromptStatus.OK) { StringResult = o.UseDefaultValue ? o.DefaultValue : "" };
+            return new PromptResult(PromptStatus.OK) { StringResult = s };
+        }
+        public PromptResult GetKeywords(string message, params string[] keywords)
+        {
+            var o = new PromptKeywordOptions(message); foreach (var k in keywords) o.Keywords.Add(k);
+            return GetKeywords(o);
+        }
+        public PromptResult GetKeywords(PromptKeywordOptions o)
+        {
+            while (true)
+            {
+                var s = Ask(o.Message, o);
+                if (s == Host.CancelToken) return new PromptResult(PromptStatus.Cancel);
+                if (s == null)
+                {
+                    if (o.Keywords.Default != null) return new PromptResult(PromptStatus.OK) { StringResult = o.Keywords.Default };
+                    return new PromptResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel);
+                }
+                var k = o.Keywords.Match(s);
+                if (k != null) return new PromptResult(PromptStatus.OK) { StringResult = k };
+                Host.Out("Invalid option keyword.");
+            }
+        }
+
+        public PromptEntityResult GetEntity(string message) => GetEntity(new PromptEntityOptions(message));
+        public PromptEntityResult GetEntity(PromptEntityOptions o)
+        {
+            while (true)
+            {
+                var s = Ask(o.Message, o);
+                if (s == null) return new PromptEntityResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel, ObjectId.Null, Point3d.Origin);
+                if (s == Host.CancelToken) return new PromptEntityResult(PromptStatus.Cancel, ObjectId.Null, Point3d.Origin);
+                var k = o.Keywords.Match(s);
+                if (k != null) return new PromptEntityResult(PromptStatus.Keyword, ObjectId.Null, Point3d.Origin) { StringResult = k };
+                var ids = Pick(s, null);
+                if (ids == null || ids.Count == 0) { Host.Out("Nothing selected."); continue; }
+                var e = (Entity)ids[0].Obj;
+                if (o.allowed.Count > 0 && !o.allowed.Any(t => t.IsInstanceOfType(e))) { Host.Out(o.RejectMessage ?? "Object rejected."); continue; }
+                Point3d picked;
+                try { var x = e.GeometricExtents; picked = e is Curve c ? c.StartPoint : x.MinPoint; } catch (Runtime.Exception) { picked = Point3d.Origin; }
+                return new PromptEntityResult(PromptStatus.OK, ids[0], picked);
+            }
+        }
+
+        public PromptSelectionResult GetSelection() => GetSelection(new PromptSelectionOptions(), null);
+        public PromptSelectionResult GetSelection(SelectionFilter f) => GetSelection(new PromptSelectionOptions(), f);
+        public PromptSelectionResult GetSelection(PromptSelectionOptions o) => GetSelection(o, null);
+        public PromptSelectionResult GetSelection(PromptSelectionOptions o, SelectionFilter f)
+        {
+            while (true)
+            {
+                var s = Ask(o.MessageForAdding, null);
+                if (s == null || s == Host.CancelToken) return new PromptSelectionResult(s == null ? PromptStatus.Error : PromptStatus.Cancel, null);
+                var ids = Pick(s, f);
+                if (ids == null) { Host.Out("*Invalid selection*"); continue; }
+                if (ids.Count == 0) return new PromptSelectionResult(PromptStatus.Error, null);
+                Host.Out($"Found {ids.Count}");
+                return new PromptSelectionResult(PromptStatus.OK, new SelectionSet(o.SingleOnly ? ids.Take(1) : ids));
+            }
+        }
+        public PromptSelectionResult SelectAll() => SelectAll(null);
+        public PromptSelectionResult SelectAll(SelectionFilter f)
+        {
+            var ids = Pick("ALL", f);
+            return new PromptSelectionResult(ids.Count == 0 ? PromptStatus.Error : PromptStatus.OK, ids.Count == 0 ? null : new SelectionSet(ids));
+        }
+        public PromptSelectionResult SelectImplied() => new PromptSelectionResult(PromptStatus.Error, null);
+        public void SetImpliedSelection(ObjectId[] ids) { }
+        public PromptSelectionResult SelectWindow(Point3d a, Point3d b) => SelectWindow(a, b, null);
+        public PromptSelectionResult SelectWindow(Point3d a, Point3d b, SelectionFilter f) => Result(Window(a, b, f, false));
+        public PromptSelectionResult SelectCrossingWindow(Point3d a, Point3d b) => SelectCrossingWindow(a, b, null);
+        public PromptSelectionResult SelectCrossingWindow(Point3d a, Point3d b, SelectionFilter f) => Result(Window(a, b, f, true));
+        private static PromptSelectionResult Result(List<ObjectId> ids) => new PromptSelectionResult(ids.Count == 0 ? PromptStatus.Error : PromptStatus.OK, ids.Count == 0 ? null : new SelectionSet(ids));
+
+        private IEnumerable<Entity> Live(SelectionFilter f) => doc.Database.ModelSpaceRecord.Live.Where(e => f == null || f.Accepts(e)).ToList();
+        private List<ObjectId> Window(Point3d a, Point3d b, SelectionFilter f, bool crossing)
+        {
+            double x0 = Math.Min(a.X, b.X), x1 = Math.Max(a.X, b.X), y0 = Math.Min(a.Y, b.Y), y1 = Math.Max(a.Y, b.Y);
+            var res = new List<ObjectId>();
+            foreach (var e in Live(f))
+            {
+                Extents3d x; try { x = e.GeometricExtents; } catch (Runtime.Exception) { continue; }
+                bool inside = x.MinPoint.X >= x0 && x.MaxPoint.X <= x1 && x.MinPoint.Y >= y0 && x.MaxPoint.Y <= y1;
+                bool touches = x.MaxPoint.X >= x0 && x.MinPoint.X <= x1 && x.MaxPoint.Y >= y0 && x.MinPoint.Y <= y1;
+                if (crossing ? touches : inside) res.Add(e.ObjectId);
+            }
+            return res;
+        }
+        /// <summary>ALL, W x,y x,y (window), C x,y x,y (crossing) or handles; null when the answer is not a selection.</summary>
+        private List<ObjectId> Pick(string s, SelectionFilter f)
+        {
+            var words = s.Split(new[] { ' ', ';' }, StringSplitOptions.RemoveEmptyEntries);
+            if (words.Length == 0) return null;
+            if (words[0].Equals("ALL", StringComparison.OrdinalIgnoreCase)) return Live(f).Select(e => e.ObjectId).ToList();
+            if ((words[0].Equals("W", StringComparison.OrdinalIgnoreCase) || words[0].Equals("C", StringComparison.OrdinalIgnoreCase)) && words.Length == 3
+                && TryPoint(words[1], out var a) && TryPoint(words[2], out var b))
+                return Window(a, b, f, words[0].Equals("C", StringComparison.OrdinalIgnoreCase));
+            var res = new List<ObjectId>();
+            foreach (var w in words.SelectMany(x => x.Split(',')))
+            {
+                if (!long.TryParse(w, NumberStyles.HexNumber, Inv, out var h)) return null;
+                if (doc.Database.objects.TryGetValue(h, out var o) && o is Entity e && !e.IsErased && (f == null || f.Accepts(e))) res.Add(e.ObjectId);
+            }
+            return res;
+        }
+
+        public PromptResult Drag(Jig jig) => jig.Run(this);
+        public PromptResult Drag(SelectionSet ss, string message, DragCallback callback) => new PromptResult(PromptStatus.OK);
+    }
+
+    public delegate SamplerStatus DragCallback(Point3d pt, ref Matrix3d mat);
+}

@@ -1,0 +1,62 @@
+// Stand-in for AutoCAD's Autodesk.AutoCAD.Runtime: command registration attribute, the host's exception type,
+// and DisposableWrapper (the base of database objects, compared with Nothing through = and <>).
+using System;
+
+namespace Autodesk.AutoCAD.Runtime
+{
+    [Flags]
+    public enum CommandFlags { Modal = 0, Transparent = 1, UsePickSet = 2, Redraw = 4, NoHistory = 8, Session = 0x200000 }
+
+    [AttributeUsage(AttributeTargets.Method, AllowMultiple = true)]
+    public sealed class CommandMethodAttribute : Attribute
+    {
+        public string GlobalName { get; }
+        public string GroupName { get; }
+        public CommandFlags Flags { get; }
+        public CommandMethodAttribute(string globalName) { GlobalName = globalName; }
+        public CommandMethodAttribute(string globalName, CommandFlags flags) { GlobalName = globalName; Flags = flags; }
+        public CommandMethodAttribute(string groupName, string globalName, CommandFlags flags) { GroupName = groupName; GlobalName = globalName; Flags = flags; }
+    }
+
+    public interface IExtensionApplication { void Initialize(); void Terminate(); }
+
+    public enum ErrorStatus { OK = 0, InvalidInput = 5, NotApplicable = 3, InvalidExtents = 63, NotInDatabase = 30, WasErased = 34, KeyNotFound = 24, DuplicateKey = 64, FileNotFound = 87, InvalidIndex = 9, UserBreak = 2, NullObjectId = 36, NotOpenForWrite = 38 }
+
+    public class Exception : System.Exception
+    {
+        public ErrorStatus ErrorStatus { get; }
+        public Exception() : base("eInvalidInput") { ErrorStatus = ErrorStatus.InvalidInput; }
+        public Exception(ErrorStatus status) : base("e" + status) { ErrorStatus = status; }
+        public Exception(ErrorStatus status, string message) : base(message) { ErrorStatus = status; }
+        public Exception(string message) : base(message) { ErrorStatus = ErrorStatus.InvalidInput; }
+    }
+
+    public abstract class DisposableWrapper : IDisposable
+    {
+        public bool IsDisposed { get; private set; }
+        public virtual void Dispose() { IsDisposed = true; }
+        public static bool operator ==(DisposableWrapper a, DisposableWrapper b) => ReferenceEquals(a, b);
+        public static bool operator !=(DisposableWrapper a, DisposableWrapper b) => !ReferenceEquals(a, b);
+        public override bool Equals(object o) => ReferenceEquals(this, o);
+        public override int GetHashCode() => System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(this);
+    }
+
+    public class RXObject : DisposableWrapper
+    {
+        public static RXClass GetClass(Type t) => new RXClass(t);
+    }
+
+    public class RXClass : RXObject
+    {
+        public Type Type { get; }
+        public RXClass(Type t) { Type = t; }
+        public string Name => "AcDb" + Type.Name;
+        public string DxfName => DatabaseServices.Entity.DxfNameOf(Type);
+        public static RXClass GetClass(Type t) => new RXClass(t);
+        public bool IsDerivedFrom(RXClass other) => other.Type.IsAssignableFrom(Type);
+        public static bool operator ==(RXClass a, RXClass b) => a?.Type == b?.Type;
+        public static bool operator !=(RXClass a, RXClass b) => a?.Type != b?.Type;
+        public override bool Equals(object o) => o is RXClass c && c.Type == Type;
+        public override int GetHashCode() => Type.GetHashCode();
+    }
+}
