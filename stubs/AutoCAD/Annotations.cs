@@ -10,7 +10,7 @@ using Autodesk.AutoCAD.Runtime;
 namespace Autodesk.AutoCAD.DatabaseServices
 {
     /// <summary>The dimension variables, kept alike on a style and on a dimension.</summary>
-    public class DimStyleTableRecord : SymbolTableRecord
+    public partial class DimStyleTableRecord : SymbolTableRecord
     {
         public double Dimasz { get; set; } = 2.5;
         public double Dimtxt { get; set; } = 2.5;
@@ -56,7 +56,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public ObjectId Dimldrblk { get; set; } = ObjectId.Null;
     }
 
-    public abstract class Dimension : Entity
+    public abstract partial class Dimension : Entity
     {
         public double Dimasz { get; set; } = 2.5;
         public double Dimtxt { get; set; } = 2.5;
@@ -181,7 +181,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void RecomputeDimensionBlock(bool force) { }
     }
 
-    public class RotatedDimension : Dimension
+    public partial class RotatedDimension : Dimension
     {
         public Point3d XLine1Point { get; set; }
         public Point3d XLine2Point { get; set; }
@@ -203,7 +203,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public class AlignedDimension : Dimension
+    public partial class AlignedDimension : Dimension
     {
         public Point3d XLine1Point { get; set; }
         public Point3d XLine2Point { get; set; }
@@ -223,7 +223,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         { XLine1Point = m.Apply(XLine1Point); XLine2Point = m.Apply(XLine2Point); DimLinePoint = m.Apply(DimLinePoint); TextPosition = m.Apply(TextPosition); }
     }
 
-    public class BlockReference : Entity
+    public partial class BlockReference : Entity
     {
         public Point3d Position { get; set; }
         public ObjectId BlockTableRecord { get; set; }
@@ -267,7 +267,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public struct Scale3d
+    public partial struct Scale3d
     {
         public double X { get; }
         public double Y { get; }
@@ -278,7 +278,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
     public enum CellAlignment { TopLeft = 1, TopCenter = 2, TopRight = 3, MiddleLeft = 4, MiddleCenter = 5, MiddleRight = 6, BottomLeft = 7, BottomCenter = 8, BottomRight = 9 }
 
-    public class Cell
+    public partial class Cell
     {
         public string TextString { get; set; } = "";
         public double TextHeight { get; set; } = 2.5;
@@ -286,10 +286,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public object Value { get => TextString; set => TextString = value?.ToString() ?? ""; }
     }
 
-    public class RowsCollection { internal readonly Table t; internal RowsCollection(Table t) { this.t = t; } public int Count => t.rows; }
-    public class ColumnsCollection { internal readonly Table t; internal ColumnsCollection(Table t) { this.t = t; } public int Count => t.cols; }
+    public partial class RowsCollection { internal readonly Table t; internal RowsCollection(Table t) { this.t = t; } public int Count => t.rows; }
+    public partial class ColumnsCollection { internal readonly Table t; internal ColumnsCollection(Table t) { this.t = t; } public int Count => t.cols; }
 
-    public class CellRange
+    public partial class CellRange
     {
         private readonly Table t;
         internal CellRange(Table t) { this.t = t; }
@@ -297,7 +297,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     /// <summary>A table of text cells laid out from its top-left position.</summary>
-    public class Table : Entity
+    public partial class Table : Entity
     {
         internal int rows, cols;
         private List<List<Cell>> cells = new List<List<Cell>>();

@@ -10,9 +10,9 @@ using Autodesk.AutoCAD.StandIn;
 
 namespace Autodesk.AutoCAD.ApplicationServices
 {
-    public class DocumentLock : IDisposable { public void Dispose() { } }
+    public partial class DocumentLock : IDisposable { public void Dispose() { } }
 
-    public class Document
+    public partial class Document
     {
         public Database Database { get; private set; }
         public Editor Editor { get; }
@@ -28,7 +28,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public string CommandInProgress => Host.Current ?? "";
     }
 
-    public class DocumentCollection : IEnumerable
+    public partial class DocumentCollection : IEnumerable
     {
         internal readonly List<Document> docs = new List<Document>();
         public Document MdiActiveDocument { get; set; }
@@ -50,7 +50,7 @@ namespace Autodesk.AutoCAD.ApplicationServices
 
 namespace Autodesk.AutoCAD.ApplicationServices.Core
 {
-    public static class Application
+    public static partial class Application
     {
         private static readonly Dictionary<string, object> sysvars = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase)
         { ["FILEDIA"] = (short)1, ["CMDECHO"] = (short)1, ["OSMODE"] = (short)0, ["LUNITS"] = (short)2, ["DIMSCALE"] = 1.0, ["ACADVER"] = "stand-in" };
@@ -75,7 +75,7 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
 
 namespace Autodesk.AutoCAD.Windows
 {
-    public class Window
+    public partial class Window
     {
         public bool Focused { get; private set; }
         public void Focus() { Focused = true; }
@@ -85,13 +85,13 @@ namespace Autodesk.AutoCAD.Windows
 
 namespace Autodesk.AutoCAD.GraphicsInterface
 {
-    public abstract class Drawable : Runtime.RXObject { }
-    public class WorldGeometry
+    public abstract partial class Drawable : Runtime.RXObject { }
+    public partial class WorldGeometry
     {
         internal readonly List<Drawable> drawn = new List<Drawable>();
         public bool Draw(Drawable d) { drawn.Add(d); return true; }
     }
-    public class WorldDraw
+    public partial class WorldDraw
     {
         public WorldGeometry Geometry { get; } = new WorldGeometry();
         public bool RegenAbort => false;
@@ -102,21 +102,21 @@ namespace Autodesk.AutoCAD.EditorInput
 {
     public enum SamplerStatus { OK = 0, NoChange = 1, Cancel = 2 }
     public enum UserInputControls { Accept3dCoordinates = 0x80, NullResponseAccepted = 8, AcceptOtherInputString = 0x800, NoZeroResponseAccepted = 0x10, NoNegativeResponseAccepted = 0x20, GovernedByOrthoMode = 1 }
-    public class JigPromptOptions : PromptOptions
+    public partial class JigPromptOptions : PromptOptions
     {
         public JigPromptOptions(string message) : base(message) { }
         public UserInputControls UserInputControls { get; set; }
     }
-    public class JigPromptPointOptions : JigPromptOptions
+    public partial class JigPromptPointOptions : JigPromptOptions
     {
         public JigPromptPointOptions(string message) : base(message) { }
         public JigPromptPointOptions() : base("") { }
         public Point3d BasePoint { get; set; }
         public bool UseBasePoint { get; set; }
     }
-    public class JigPromptDistanceOptions : JigPromptOptions { public JigPromptDistanceOptions(string m) : base(m) { } public Point3d BasePoint { get; set; } public bool UseBasePoint { get; set; } }
+    public partial class JigPromptDistanceOptions : JigPromptOptions { public JigPromptDistanceOptions(string m) : base(m) { } public Point3d BasePoint { get; set; } public bool UseBasePoint { get; set; } }
     /// <summary>The stand-in's jig takes the next point from the prompt, then samples once.</summary>
-    public class JigPrompts
+    public partial class JigPrompts
     {
         private readonly Editor ed;
         internal JigPrompts(Editor e) { ed = e; }
@@ -130,7 +130,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptDoubleResult AcquireDistance(JigPromptDistanceOptions o) { var r = ed.GetDouble(o.Message); Last = r; return r; }
         public PromptDoubleResult AcquireDistance(string message) { var r = ed.GetDouble(message); Last = r; return r; }
     }
-    public abstract class Jig
+    public abstract partial class Jig
     {
         protected abstract SamplerStatus Sampler(JigPrompts prompts);
         internal abstract bool DoUpdate();
@@ -143,12 +143,12 @@ namespace Autodesk.AutoCAD.EditorInput
             return new PromptResult(PromptStatus.OK);
         }
     }
-    public abstract class DrawJig : Jig
+    public abstract partial class DrawJig : Jig
     {
         protected abstract bool WorldDraw(GraphicsInterface.WorldDraw draw);
         internal override bool DoUpdate() => WorldDraw(new GraphicsInterface.WorldDraw());
     }
-    public abstract class EntityJig : Jig
+    public abstract partial class EntityJig : Jig
     {
         protected EntityJig(Entity e) { Entity = e; }
         public Entity Entity { get; }
@@ -160,7 +160,7 @@ namespace Autodesk.AutoCAD.EditorInput
 namespace Autodesk.AutoCAD.DatabaseServices
 {
     public enum DxfCode { Start = 0, Text = 1, BlockName = 2, LayerName = 8, Color = 62, Operator = -4, ExtendedDataRegAppName = 1001 }
-    public struct TypedValue
+    public partial struct TypedValue
     {
         public short TypeCode { get; }
         public object Value { get; }

@@ -5,7 +5,7 @@ namespace Autodesk.AutoCAD.Colors
 {
     public enum ColorMethod { ByLayer = 192, ByBlock = 193, ByColor = 194, ByAci = 195, Foreground = 197, None = 200 }
 
-    public sealed class Color
+    public sealed partial class Color
     {
         public ColorMethod ColorMethod { get; }
         public short ColorIndex { get; }
@@ -42,7 +42,7 @@ namespace Autodesk.AutoCAD.Colors
     }
 
     /// <summary>The standard AutoCAD colour index palette, computed from its hue/value pattern.</summary>
-    internal static class Aci
+    internal static partial class Aci
     {
         public static System.Drawing.Color Rgb(int i)
         {

@@ -14,14 +14,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public enum DwgVersion { Current = 0, AC1015 = 23, AC1021 = 27, AC1024 = 29, AC1027 = 31, AC1032 = 33, Newest = 33 }
     public enum FileOpenMode { OpenForReadAndReadShare = 1, OpenForReadAndWriteNoShare = 2, OpenForReadAndAllShare = 3, OpenTryForReadShare = 4 }
 
-    public struct Handle
+    public partial struct Handle
     {
         public long Value { get; }
         public Handle(long v) { Value = v; }
         public override string ToString() => Value.ToString("X");
     }
 
-    public struct ObjectId
+    public partial struct ObjectId
     {
         internal DBObject Obj;
         internal ObjectId(DBObject o) { Obj = o; }
@@ -41,7 +41,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override string ToString() => "(" + Handle + ")";
     }
 
-    public class ObjectIdCollection : CollectionBase
+    public partial class ObjectIdCollection : CollectionBase
     {
         public ObjectIdCollection() { }
         public ObjectIdCollection(ObjectId[] ids) { foreach (var i in ids) Add(i); }
@@ -52,7 +52,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public int IndexOf(ObjectId id) => List.IndexOf(id);
     }
 
-    public class DBObjectCollection : CollectionBase, IDisposable
+    public partial class DBObjectCollection : CollectionBase, IDisposable
     {
         public int Add(DBObject o) => List.Add(o);
         public DBObject this[int i] { get => (DBObject)List[i]; set => List[i] = value; }
@@ -62,7 +62,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void Dispose() { }
     }
 
-    public abstract class DBObject : GraphicsInterface.Drawable
+    public abstract partial class DBObject : GraphicsInterface.Drawable
     {
         internal Database db;
         internal long handle;
@@ -107,13 +107,13 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public abstract class SymbolTableRecord : DBObject
+    public abstract partial class SymbolTableRecord : DBObject
     {
         private string name = "";
         public string Name { get => name; set { Touch(); name = value; } }
     }
 
-    public abstract class SymbolTable : DBObject, IEnumerable
+    public abstract partial class SymbolTable : DBObject, IEnumerable
     {
         internal readonly List<SymbolTableRecord> records = new List<SymbolTableRecord>();
         private SymbolTableRecord Find(string name) => records.FirstOrDefault(r => !r.IsErased && string.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase));
@@ -140,15 +140,15 @@ namespace Autodesk.AutoCAD.DatabaseServices
         protected override void CopyData() { }
     }
 
-    public class BlockTable : SymbolTable { }
-    public class LayerTable : SymbolTable { }
-    public class LinetypeTable : SymbolTable { }
-    public class TextStyleTable : SymbolTable { }
-    public class DimStyleTable : SymbolTable { }
-    public class RegAppTable : SymbolTable { }
-    public class ViewTable : SymbolTable { }
+    public partial class BlockTable : SymbolTable { }
+    public partial class LayerTable : SymbolTable { }
+    public partial class LinetypeTable : SymbolTable { }
+    public partial class TextStyleTable : SymbolTable { }
+    public partial class DimStyleTable : SymbolTable { }
+    public partial class RegAppTable : SymbolTable { }
+    public partial class ViewTable : SymbolTable { }
 
-    public class BlockTableRecord : SymbolTableRecord, IEnumerable
+    public partial class BlockTableRecord : SymbolTableRecord, IEnumerable
     {
         public const string ModelSpace = "*Model_Space";
         public const string PaperSpace = "*Paper_Space";
@@ -170,7 +170,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal IEnumerable<Entity> Live => entities.Where(e => !e.IsErased);
     }
 
-    public class LayerTableRecord : SymbolTableRecord
+    public partial class LayerTableRecord : SymbolTableRecord
     {
         public Colors.Color Color { get; set; } = Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, 7);
         public ObjectId LinetypeObjectId { get; set; }
@@ -182,7 +182,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public string Description { get; set; } = "";
     }
 
-    public class LinetypeTableRecord : SymbolTableRecord
+    public partial class LinetypeTableRecord : SymbolTableRecord
     {
         private double[] dashes = new double[0];
         public string AsciiDescription { get; set; } = "";
@@ -194,7 +194,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         protected override void CopyData() { dashes = (double[])dashes.Clone(); }
     }
 
-    public class TextStyleTableRecord : SymbolTableRecord
+    public partial class TextStyleTableRecord : SymbolTableRecord
     {
         public string FileName { get; set; } = "txt";
         public string BigFontFileName { get; set; } = "";
@@ -203,7 +203,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double ObliquingAngle { get; set; }
     }
 
-    public class ViewTableRecord : SymbolTableRecord
+    public partial class ViewTableRecord : SymbolTableRecord
     {
         public double Width { get; set; } = 1000;
         public double Height { get; set; } = 600;
@@ -212,9 +212,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Vector3d ViewDirection { get; set; } = Vector3d.ZAxis;
     }
 
-    public class RegAppTableRecord : SymbolTableRecord { }
+    public partial class RegAppTableRecord : SymbolTableRecord { }
 
-    public class TransactionManager
+    public partial class TransactionManager
     {
         private readonly Database db;
         internal readonly List<Transaction> stack = new List<Transaction>();
@@ -234,7 +234,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void AddNewlyCreatedDBObject(DBObject o, bool add) => TopTransaction?.AddNewlyCreatedDBObject(o, add);
     }
 
-    public class Transaction : DisposableWrapper
+    public partial class Transaction : DisposableWrapper
     {
         private readonly Database db;
         internal readonly TransactionManager mgr;

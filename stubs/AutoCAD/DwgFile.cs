@@ -59,7 +59,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    internal static class DwgFile
+    internal static partial class DwgFile
     {
         static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
         static string N(double d) => d.ToString("0.########", Inv);

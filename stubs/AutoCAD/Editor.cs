@@ -13,8 +13,8 @@ namespace Autodesk.AutoCAD.EditorInput
 {
     public enum PromptStatus { None = 5000, Modeless = 5027, Other = 5028, OK = 5100, Keyword = -5005, Cancel = -5002, Error = -5001 }
 
-    public class Keyword { public string GlobalName { get; set; } public string LocalName { get; set; } public string DisplayName { get; set; } }
-    public class KeywordCollection : List<Keyword>
+    public partial class Keyword { public string GlobalName { get; set; } public string LocalName { get; set; } public string DisplayName { get; set; } }
+    public partial class KeywordCollection : List<Keyword>
     {
         public void Add(string globalName) => Add(globalName, globalName, globalName);
         public void Add(string globalName, string localName) => Add(globalName, localName, localName);
@@ -24,7 +24,7 @@ namespace Autodesk.AutoCAD.EditorInput
             ?? this.FirstOrDefault(k => s.Length > 0 && k.LocalName.StartsWith(s, StringComparison.OrdinalIgnoreCase))?.GlobalName;
     }
 
-    public abstract class PromptOptions
+    public abstract partial class PromptOptions
     {
         public string Message { get; set; }
         public KeywordCollection Keywords { get; } = new KeywordCollection();
@@ -37,7 +37,7 @@ namespace Autodesk.AutoCAD.EditorInput
         }
     }
 
-    public class PromptPointOptions : PromptOptions
+    public partial class PromptPointOptions : PromptOptions
     {
         public PromptPointOptions(string message) : base(message) { }
         public PromptPointOptions(string message, string keywords) : base(message) { SetMessageAndKeywords(message, keywords); }
@@ -47,11 +47,11 @@ namespace Autodesk.AutoCAD.EditorInput
         public bool UseDashedLine { get; set; }
         public bool AllowArbitraryInput { get; set; }
     }
-    public class PromptCornerOptions : PromptPointOptions
+    public partial class PromptCornerOptions : PromptPointOptions
     {
         public PromptCornerOptions(string message, Point3d basePoint) : base(message) { BasePoint = basePoint; UseBasePoint = true; }
     }
-    public class PromptDistanceOptions : PromptPointOptions
+    public partial class PromptDistanceOptions : PromptPointOptions
     {
         public PromptDistanceOptions(string message) : base(message) { }
         public bool AllowNegative { get; set; }
@@ -60,7 +60,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public bool UseDefaultValue { get; set; }
         public bool Only2d { get; set; }
     }
-    public class PromptDoubleOptions : PromptOptions
+    public partial class PromptDoubleOptions : PromptOptions
     {
         public PromptDoubleOptions(string message) : base(message) { }
         public bool AllowNegative { get; set; } = true;
@@ -69,7 +69,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public double DefaultValue { get; set; }
         public bool UseDefaultValue { get; set; }
     }
-    public class PromptIntegerOptions : PromptOptions
+    public partial class PromptIntegerOptions : PromptOptions
     {
         public PromptIntegerOptions(string message) : base(message) { }
         public bool AllowNegative { get; set; } = true;
@@ -80,20 +80,20 @@ namespace Autodesk.AutoCAD.EditorInput
         public int LowerLimit { get; set; } = int.MinValue;
         public int UpperLimit { get; set; } = int.MaxValue;
     }
-    public class PromptStringOptions : PromptOptions
+    public partial class PromptStringOptions : PromptOptions
     {
         public PromptStringOptions(string message) : base(message) { }
         public bool AllowSpaces { get; set; } = true;
         public string DefaultValue { get; set; } = "";
         public bool UseDefaultValue { get; set; }
     }
-    public class PromptKeywordOptions : PromptOptions
+    public partial class PromptKeywordOptions : PromptOptions
     {
         public PromptKeywordOptions(string message) : base(message) { }
         public PromptKeywordOptions(string message, string keywords) : base(message) { SetMessageAndKeywords(message, keywords); }
         public bool AllowNone { get; set; }
     }
-    public class PromptEntityOptions : PromptOptions
+    public partial class PromptEntityOptions : PromptOptions
     {
         internal readonly List<Type> allowed = new List<Type>();
         public PromptEntityOptions(string message) : base(message) { }
@@ -103,7 +103,7 @@ namespace Autodesk.AutoCAD.EditorInput
         public void AddAllowedClass(Type t, bool exactMatch) => allowed.Add(t);
         public void RemoveAllowedClass(Type t) => allowed.Remove(t);
     }
-    public class PromptSelectionOptions
+    public partial class PromptSelectionOptions
     {
         public string MessageForAdding { get; set; } = "Select objects";
         public string MessageForRemoval { get; set; }
@@ -113,36 +113,36 @@ namespace Autodesk.AutoCAD.EditorInput
         public KeywordCollection Keywords { get; } = new KeywordCollection();
     }
 
-    public class PromptResult
+    public partial class PromptResult
     {
         public PromptStatus Status { get; internal set; }
         public string StringResult { get; internal set; } = "";
         internal PromptResult(PromptStatus s) { Status = s; }
         public override string ToString() => $"({Status},{StringResult})";
     }
-    public class PromptPointResult : PromptResult { internal PromptPointResult(PromptStatus s, Point3d v) : base(s) { Value = v; } public Point3d Value { get; } }
-    public class PromptDoubleResult : PromptResult { internal PromptDoubleResult(PromptStatus s, double v) : base(s) { Value = v; } public double Value { get; } }
-    public class PromptIntegerResult : PromptResult { internal PromptIntegerResult(PromptStatus s, int v) : base(s) { Value = v; } public int Value { get; } }
-    public class PromptEntityResult : PromptResult
+    public partial class PromptPointResult : PromptResult { internal PromptPointResult(PromptStatus s, Point3d v) : base(s) { Value = v; } public Point3d Value { get; } }
+    public partial class PromptDoubleResult : PromptResult { internal PromptDoubleResult(PromptStatus s, double v) : base(s) { Value = v; } public double Value { get; } }
+    public partial class PromptIntegerResult : PromptResult { internal PromptIntegerResult(PromptStatus s, int v) : base(s) { Value = v; } public int Value { get; } }
+    public partial class PromptEntityResult : PromptResult
     {
         internal PromptEntityResult(PromptStatus s, ObjectId id, Point3d p) : base(s) { ObjectId = id; PickedPoint = p; }
         public ObjectId ObjectId { get; }
         public Point3d PickedPoint { get; }
     }
-    public class PromptSelectionResult
+    public partial class PromptSelectionResult
     {
         internal PromptSelectionResult(PromptStatus s, SelectionSet v) { Status = s; Value = v; }
         public PromptStatus Status { get; }
         public SelectionSet Value { get; }
     }
 
-    public class SelectedObject
+    public partial class SelectedObject
     {
         internal SelectedObject(ObjectId id) { ObjectId = id; }
         public ObjectId ObjectId { get; }
     }
 
-    public class SelectionSet : IEnumerable<SelectedObject>
+    public partial class SelectionSet : IEnumerable<SelectedObject>
     {
         private readonly List<ObjectId> ids;
         internal SelectionSet(IEnumerable<ObjectId> ids) { this.ids = ids.ToList(); }
@@ -155,7 +155,7 @@ namespace Autodesk.AutoCAD.EditorInput
     }
 
     /// <summary>Filters by entity type (DXF code 0, comma list, * wildcard), layer (8) and colour (62).</summary>
-    public class SelectionFilter
+    public partial class SelectionFilter
     {
         private readonly TypedValue[] values;
         public SelectionFilter(TypedValue[] values) { this.values = values; }
@@ -185,7 +185,7 @@ namespace Autodesk.AutoCAD.EditorInput
         }
     }
 
-    public class Editor
+    public partial class Editor
     {
         private readonly Document doc;
         internal Editor(Document d) { doc = d; }

@@ -16,7 +16,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public enum TextVerticalMode { TextBase = 0, TextBottom = 1, TextVerticalMid = 2, TextTop = 3 }
     public enum SegmentType { Line = 0, Arc = 1, Coincident = 2, Point = 3, Empty = 4 }
 
-    public struct Extents3d
+    public partial struct Extents3d
     {
         public Point3d MinPoint { get; private set; }
         public Point3d MaxPoint { get; private set; }
@@ -38,7 +38,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     /// <summary>A straight or circular piece of a curve (in the XY plane for arcs).</summary>
-    internal sealed class Piece
+    internal sealed partial class Piece
     {
         public Point3d A, B;            // ends
         public bool IsArc;
@@ -93,7 +93,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public abstract class Entity : DBObject
+    public abstract partial class Entity : DBObject
     {
         private string layer = "0";
         private Color color = Color.FromColorIndex(ColorMethod.ByLayer, 256);
@@ -189,7 +189,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal virtual string Describe() { try { var x = GeometricExtents; return $"extents {x.MinPoint} {x.MaxPoint}"; } catch (Runtime.Exception) { return ""; } }
     }
 
-    public abstract class Curve : Entity
+    public abstract partial class Curve : Entity
     {
         internal abstract List<Piece> Path();
         internal override IEnumerable<Piece> Pieces() => Path();
@@ -262,7 +262,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public virtual double GetLength() => Path().Sum(p => p.Length);
     }
 
-    public class Line : Curve
+    public partial class Line : Curve
     {
         private Point3d a, b;
         public Line() { }
@@ -288,7 +288,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override void ReverseCurve() { Touch(); var t = a; a = b; b = t; }
     }
 
-    public class Circle : Curve
+    public partial class Circle : Curve
     {
         private Point3d c; private double r;
         public Circle() { }
@@ -312,7 +312,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public class Arc : Curve
+    public partial class Arc : Curve
     {
         private Point3d c; private double r, a0, a1;
         public Arc() { }
@@ -345,7 +345,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public class Polyline : Curve
+    public partial class Polyline : Curve
     {
         private struct Vertex { public Point2d P; public double Bulge, Sw, Ew; }
         private List<Vertex> v = new List<Vertex>();
@@ -480,7 +480,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public class Spline : Curve
+    public partial class Spline : Curve
     {
         private List<Point3d> fit = new List<Point3d>();
         public Spline() { }
@@ -512,7 +512,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         protected override void Transform(Matrix3d m) { for (int i = 0; i < fit.Count; i++) fit[i] = m.Apply(fit[i]); }
     }
 
-    public class DBPoint : Entity
+    public partial class DBPoint : Entity
     {
         public Point3d Position { get; set; }
         public DBPoint() { }
@@ -522,12 +522,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
     }
 
     /// <summary>Rough text box: CJK characters a square of the height, others 0.7 of it.</summary>
-    internal static class TextBox
+    internal static partial class TextBox
     {
         public static double Width(string s, double h) => string.IsNullOrEmpty(s) ? 0 : s.Sum(ch => ch > 0x2E80 ? h : 0.7 * h);
     }
 
-    public class DBText : Entity
+    public partial class DBText : Entity
     {
         public Point3d Position { get; set; }
         public Point3d AlignmentPoint { get; set; }
@@ -563,7 +563,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
     }
 
-    public class MText : Entity
+    public partial class MText : Entity
     {
         public Point3d Location { get; set; }
         public string Contents { get; set; } = "";

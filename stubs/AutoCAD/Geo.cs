@@ -6,7 +6,7 @@ using Autodesk.AutoCAD.Geometry;
 
 namespace Autodesk.AutoCAD.DatabaseServices
 {
-    internal static class Geo
+    internal static partial class Geo
     {
         const double Eps = 1e-9;
         /// <summary>The unit vector to the right of a direction in the XY plane.</summary>

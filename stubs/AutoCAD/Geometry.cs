@@ -5,7 +5,7 @@ using System.Collections.Generic;
 
 namespace Autodesk.AutoCAD.Geometry
 {
-    public class Tolerance
+    public partial class Tolerance
     {
         public double EqualPoint { get; }
         public double EqualVector { get; }
@@ -13,7 +13,7 @@ namespace Autodesk.AutoCAD.Geometry
         public static Tolerance Global { get; set; } = new Tolerance(1e-12, 1e-10);
     }
 
-    public struct Point2d
+    public partial struct Point2d
     {
         public double X { get; }
         public double Y { get; }
@@ -35,7 +35,7 @@ namespace Autodesk.AutoCAD.Geometry
         public override string ToString() => $"({Fmt.N(X)},{Fmt.N(Y)})";
     }
 
-    public struct Vector2d
+    public partial struct Vector2d
     {
         public double X { get; }
         public double Y { get; }
@@ -63,7 +63,7 @@ namespace Autodesk.AutoCAD.Geometry
         public override string ToString() => $"({Fmt.N(X)},{Fmt.N(Y)})";
     }
 
-    public struct Point3d
+    public partial struct Point3d
     {
         public double X { get; }
         public double Y { get; }
@@ -92,7 +92,7 @@ namespace Autodesk.AutoCAD.Geometry
         public override string ToString() => $"({Fmt.N(X)},{Fmt.N(Y)},{Fmt.N(Z)})";
     }
 
-    public struct Vector3d
+    public partial struct Vector3d
     {
         public double X { get; }
         public double Y { get; }
@@ -137,7 +137,7 @@ namespace Autodesk.AutoCAD.Geometry
         public override string ToString() => $"({Fmt.N(X)},{Fmt.N(Y)},{Fmt.N(Z)})";
     }
 
-    public class Plane
+    public partial class Plane
     {
         public Point3d PointOnPlane { get; }
         public Vector3d Normal { get; }
@@ -146,7 +146,7 @@ namespace Autodesk.AutoCAD.Geometry
     }
 
     /// <summary>A 4x4 affine transform, row-major, applied to column vectors.</summary>
-    public struct Matrix3d
+    public partial struct Matrix3d
     {
         private readonly double[] m;
         private Matrix3d(double[] v) { m = v; }
@@ -241,7 +241,7 @@ namespace Autodesk.AutoCAD.Geometry
     /// <summary>What Matrix3d.Mirroring(Line3d) needs of a line.</summary>
     public interface Line3dLike { Point3d Point { get; } Vector3d Direction { get; } }
 
-    public class LineSegment3d : Line3dLike
+    public partial class LineSegment3d : Line3dLike
     {
         public Point3d StartPoint { get; }
         public Point3d EndPoint { get; }
@@ -263,12 +263,12 @@ namespace Autodesk.AutoCAD.Geometry
         }
     }
 
-    public class Line3d : LineSegment3d
+    public partial class Line3d : LineSegment3d
     {
         public Line3d(Point3d a, Point3d b) : base(a, b) { }
     }
 
-    public class LineSegment2d
+    public partial class LineSegment2d
     {
         public Point2d StartPoint { get; }
         public Point2d EndPoint { get; }
@@ -279,7 +279,7 @@ namespace Autodesk.AutoCAD.Geometry
     }
 
     /// <summary>A circular arc in the plane; angles in radians measured counter-clockwise from +X.</summary>
-    public class CircularArc2d
+    public partial class CircularArc2d
     {
         public Point2d Center { get; }
         public double Radius { get; }
@@ -326,7 +326,7 @@ namespace Autodesk.AutoCAD.Geometry
         }
     }
 
-    public class Point3dCollection : CollectionBase
+    public partial class Point3dCollection : CollectionBase
     {
         public Point3dCollection() { }
         public Point3dCollection(Point3d[] pts) { foreach (var p in pts) Add(p); }
@@ -339,13 +339,13 @@ namespace Autodesk.AutoCAD.Geometry
         public void CopyTo(Point3d[] a, int i) => List.CopyTo(a, i);
     }
 
-    public class Point2dCollection : CollectionBase
+    public partial class Point2dCollection : CollectionBase
     {
         public int Add(Point2d p) => List.Add(p);
         public Point2d this[int i] { get => (Point2d)List[i]; set => List[i] = value; }
     }
 
-    internal static class Fmt
+    internal static partial class Fmt
     {
         public static string N(double d) => d.ToString("0.######", System.Globalization.CultureInfo.InvariantCulture);
     }

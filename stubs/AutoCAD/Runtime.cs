@@ -8,7 +8,7 @@ namespace Autodesk.AutoCAD.Runtime
     public enum CommandFlags { Modal = 0, Transparent = 1, UsePickSet = 2, Redraw = 4, NoHistory = 8, Session = 0x200000 }
 
     [AttributeUsage(AttributeTargets.Method, AllowMultiple = true)]
-    public sealed class CommandMethodAttribute : Attribute
+    public sealed partial class CommandMethodAttribute : Attribute
     {
         public string GlobalName { get; }
         public string GroupName { get; }
@@ -22,7 +22,7 @@ namespace Autodesk.AutoCAD.Runtime
 
     public enum ErrorStatus { OK = 0, InvalidInput = 5, NotApplicable = 3, InvalidExtents = 63, NotInDatabase = 30, WasErased = 34, KeyNotFound = 24, DuplicateKey = 64, FileNotFound = 87, InvalidIndex = 9, UserBreak = 2, NullObjectId = 36, NotOpenForWrite = 38 }
 
-    public class Exception : System.Exception
+    public partial class Exception : System.Exception
     {
         public ErrorStatus ErrorStatus { get; }
         public Exception() : base("eInvalidInput") { ErrorStatus = ErrorStatus.InvalidInput; }
@@ -31,7 +31,7 @@ namespace Autodesk.AutoCAD.Runtime
         public Exception(string message) : base(message) { ErrorStatus = ErrorStatus.InvalidInput; }
     }
 
-    public abstract class DisposableWrapper : IDisposable
+    public abstract partial class DisposableWrapper : IDisposable
     {
         public bool IsDisposed { get; private set; }
         public virtual void Dispose() { IsDisposed = true; }
@@ -41,12 +41,12 @@ namespace Autodesk.AutoCAD.Runtime
         public override int GetHashCode() => System.Runtime.CompilerServices.RuntimeHelpers.GetHashCode(this);
     }
 
-    public class RXObject : DisposableWrapper
+    public partial class RXObject : DisposableWrapper
     {
         public static RXClass GetClass(Type t) => new RXClass(t);
     }
 
-    public class RXClass : RXObject
+    public partial class RXClass : RXObject
     {
         public Type Type { get; }
         public RXClass(Type t) { Type = t; }
