@@ -1,4 +1,4 @@
-Imports bradebex.SoftKey
+Imports valrirel.SoftKey
 Imports System.Text
 Public Class one
 
