@@ -681,7 +681,7 @@ Public Class ROandSM
                     ' uplistorlow was set on the previous pass by the Join test. The reshaping
                     ' must wait one segment, because modify_UP needs the edge that follows the
                     ' flagged one.
-                    If uplistorlow = True And ListUP.Count > 0 Then
+                    If uplistorlow = True And ListUP.Count > 1 Then
 
                         modify_UP(ListUP, YON, False)
 
@@ -705,7 +705,7 @@ Public Class ROandSM
                         End If
                         uplistorlow = False
                     End If
-                    If uplistorlow1 = True And ListLow.Count > 0 Then
+                    If uplistorlow1 = True And ListLow.Count > 1 Then
                         modify_LOWER(ListLow, YON, False)
                         uplistorlow1 = False
                     End If
@@ -1012,7 +1012,7 @@ Public Class ROandSM
             Next
             ' The last upper edge flagged by Join is always restyled as a bend line here. Unlike
             ' the in-loop case, lastp is not checked.
-            If uplistorlow = True And ListUP.Count > 0 Then   '上
+            If uplistorlow = True And ListUP.Count > 1 Then   '上
 
                 modify_UP(ListUP, False, True)
                 ListUP(ListUP.Count - 1).Layer = SM.layerName2
@@ -1027,7 +1027,7 @@ Public Class ROandSM
                 uplistorlow = False
             End If
 
-            If uplistorlow1 = True And ListLow.Count > 0 Then
+            If uplistorlow1 = True And ListLow.Count > 1 Then
                 modify_LOWER(ListLow, False, True)
                 uplistorlow1 = False
             End If
@@ -1531,7 +1531,7 @@ Public Class ROandSM
             zstep = 1
         End If
         Dim ne As Point3d = New Point3d(linelist(linelist.Count - zstep).StartPoint.X, linelist(linelist.Count - zstep).StartPoint.Y - Me.Thinckness_CT_en, 0)
-        Dim ne1 As Point3d = New Point3d(linelist(linelist.Count - zstep).EndPoint.X, linelist(linelist.Count - zstep).EndPoint.Y - Me.Thinckness_CT_st, 0)
+        Dim ne1 As Point3d = New Point3d(linelist(linelist.Count - zstep).EndPoint.X, linelist(linelist.Count - zstep).EndPoint.Y - Me.Thinckness_CT_en, 0)
         Dim ne2 As Line = New Line(linelist(linelist.Count - zstep).StartPoint, ne)
         Dim ne3 As Line = New Line(linelist(linelist.Count - zstep).EndPoint, ne1)
         Bzline.Add(ne2)
@@ -1559,8 +1559,8 @@ Public Class ROandSM
             zstep = 1
         End If
 
-        Dim ne As Point3d = New Point3d(linelist(linelist.Count - zstep).StartPoint.X, linelist(linelist.Count - zstep).StartPoint.Y + Me.Thinckness_CT_st, 0)
-        Dim ne1 As Point3d = New Point3d(linelist(linelist.Count - zstep).EndPoint.X, linelist(linelist.Count - zstep).EndPoint.Y + Me.Thinckness_CT_st, 0)
+        Dim ne As Point3d = New Point3d(linelist(linelist.Count - zstep).StartPoint.X, linelist(linelist.Count - zstep).StartPoint.Y + Me.Thinckness_CT_en, 0)
+        Dim ne1 As Point3d = New Point3d(linelist(linelist.Count - zstep).EndPoint.X, linelist(linelist.Count - zstep).EndPoint.Y + Me.Thinckness_CT_en, 0)
         Dim ne2 As Line = New Line(linelist(linelist.Count - zstep).StartPoint, ne)
         Dim ne3 As Line = New Line(linelist(linelist.Count - zstep).EndPoint, ne1)
         Bzline.Add(ne3)
@@ -1572,14 +1572,14 @@ Public Class ROandSM
         If linelist.Count > 2 Then
             Bzline.Add(ne2)
             If linelist(linelist.Count - (zstep + 1)).StartPoint.Y > ne.Y And linelist(linelist.Count - (zstep + 1)).EndPoint.Y < ne.Y Then
-                linelist(linelist.Count - (zstep + 1)).EndPoint = GetNewL(linelist(linelist.Count - (zstep + 1)), Me.Thinckness_CT_st, 2)
+                linelist(linelist.Count - (zstep + 1)).EndPoint = GetNewL(linelist(linelist.Count - (zstep + 1)), Me.Thinckness_CT_en, 2)
                 linelist(linelist.Count - zstep).StartPoint = linelist(linelist.Count - (zstep + 1)).EndPoint
                 breaklineleft = True
             End If
         End If
         If endsi = False Then
             If linelist(linelist.Count - (zstep - 1)).StartPoint.Y < ne.Y And linelist(linelist.Count - (zstep - 1)).EndPoint.Y > ne.Y Then
-                linelist(linelist.Count - (zstep - 1)).StartPoint = GetNewL(linelist(linelist.Count - (zstep - 1)), Me.Thinckness_CT_st, 1)
+                linelist(linelist.Count - (zstep - 1)).StartPoint = GetNewL(linelist(linelist.Count - (zstep - 1)), Me.Thinckness_CT_en, 1)
                 linelist(linelist.Count - zstep).EndPoint = linelist(linelist.Count - (zstep - 1)).StartPoint
                 breaklineright = True
             End If

@@ -821,9 +821,9 @@ Partial Public Class Sheet_Metal
             ' If both DIMstyl flags are set, newindicate's result replaces indicate's.
             If DIMstyl1 = True And (shiyi = True Or Useframe = True) Then FameBJ = indicate(poly, BoxPoint, BoxLenght)
             If DIMstyl2 = True And (shiyi = True Or Useframe = True) Then FameBJ = newindicate(poly, BoxPoint, BoxLenght)
-            ' Frame entities are added to model space only when shiyi is set. With only Useframe
+            ' Frame entities are added to model space only when shiyi is set. With Useframe
             ' they are handed to frame().
-            If shiyi = True Then
+            If shiyi = True And Useframe = False Then
                 For Each ent As Entity In FameBJ
                     btr.AppendEntity(ent)
                     trans.AddNewlyCreatedDBObject(ent, True)

@@ -752,7 +752,7 @@ Partial Public Class Sheet_Metal
             If DIMstyl2 AndAlso (shiyi Or Useframe) Then
                 allEntity = newindicate(poly, textPOS, allDim)
             End If
-            If shiyi Then
+            If shiyi And Not Useframe Then
                 For Each xdim As Entity In allEntity
                     btr.AppendEntity(xdim)
                     ts.AddNewlyCreatedDBObject(xdim, True)

@@ -114,7 +114,7 @@ Partial Public Class Sheet_Metal
                         If Half And Not NOpc Then paoyuOK = lenght0 / 2
                         ' The ninth argument is value_K scaled by lenght0, for example 0.4 × 6 =
                         ' 2.4.
-                        Polylist.Add(New PolyPT(redpoly, whitepoly, lenght0, paoyuOK, lenght, angle1, angle2, GN, value_K * lenght0, CDbl(quan), "", Nothing))
+                        Polylist.Add(New PolyPT(redpoly, whitepoly, lenght0, paoyuOK, lenght, angle1, angle2, GN, value_K * lenght0, If(quan = "", 1, CDbl(quan)), "", Nothing))
                     End If
                 End If
 

@@ -580,7 +580,7 @@ Partial Public Class Sheet_Metal
                 End If
                 ' A nonzero bulge at index i of poly1 skips the test for that segment; only a
                 ' straight segment pointing the other way marks the order as reversed.
-                If poly1.GetBulgeAt(i) = 0 AndAlso Issamedirection = False Then
+                If RDVpolyline1.GetBulgeAt(i) = 0 AndAlso Issamedirection = False Then
                     isPoly1 = False
                     Exit For
                 End If
@@ -619,7 +619,7 @@ Partial Public Class Sheet_Metal
 
                 Else
                     poly = ReversePolyline(reversePolyline1)
-                    polyA = ReversePolyline(poly2)
+                    polyA = ReversePolyline(RDVpolyline2)
                 End If
             End If
             If RDVpolyline2.Color.ColorIndex = 1 Then

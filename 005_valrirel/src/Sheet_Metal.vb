@@ -148,6 +148,14 @@ Partial Public Class Sheet_Metal
             System.Windows.Forms.Application.Exit()
             Return '失败
         End If
+        runJM()
+    End Sub
+
+    ''' <summary>
+    ''' JM behind the key check: select the sections, pick the place, unfold every part, add the
+    ''' totals and lower the key's use counter.
+    ''' </summary>
+    Public Sub runJM()
 
 
 

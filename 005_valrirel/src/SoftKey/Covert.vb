@@ -3,7 +3,7 @@ Namespace SoftKey
 ''' Converts values to and from fixed positions in a byte buffer. Single-value calls report through
 ''' LastErr; array calls step by typeSize.
 ''' </summary>
-Friend Class Covert
+Public Class Covert
     ''' <summary>
     ''' Shared by every call and reset to 0 by each single-value conversion, so it reflects only the
     ''' latest call. Only the String var2Buf sets it nonzero.
