@@ -17,7 +17,9 @@ Imports Autodesk.AutoCAD.Runtime.Exception
 Public Class Frame
     Public dllDirectory As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
 
+#If False Then ' HDframe is registered once, by CalbeTor (012 frame.vb)
     <CommandMethod("HDframe")>
+#End If
     Public Sub fr(ByVal txt As String, ByVal Texthight As Double)
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
@@ -95,6 +97,7 @@ Public Class Frame
     End Sub
 
     ' 创建了模板块，前提是有视图窗口，如果没有请手动创建。
+    <CommandMethod("CreateBlockFromSelection")>
     Public Sub CreateBlockFromSelection()
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
@@ -539,6 +542,8 @@ Public Class Frame
                 Return "PCcount"
             Case "数量"
                 Return "count"
+            Case Else
+                Return "Other"
 
         End Select
 

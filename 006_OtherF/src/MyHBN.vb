@@ -37,7 +37,9 @@ Public Class MyHBN
         If selRes.Status = PromptStatus.OK Then
 
             ' 获取用户指定的放置位置
-            Dim placementPoint As Point3d = ed.GetPoint("放置").Value
+            Dim placeRes As PromptPointResult = ed.GetPoint("放置")
+            If placeRes.Status <> PromptStatus.OK Then Return
+            Dim placementPoint As Point3d = placeRes.Value
 
             Using trans As Transaction = db.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
@@ -95,11 +97,10 @@ Public Class MyHBN
                     Dim color1 As Color = verticalSegments(i).Color
                     Dim color2 As Color = verticalSegments(i + 1).Color
                     ' The colour checks run in order and a later match overwrites an earlier one,
-                    ' so white wins over every other rule. Being declared without an initializer
-                    ' inside the loop, this keeps the previous pair's value when no rule matches.
+                    ' so white wins over every other rule.
                     ' With allowance 3 and lines at X=100 and X=350, red-red gives 250+6=256,
                     ' red-white gives 253 and red-green gives 250.
-                    Dim 刨 As Double
+                    Dim 刨 As Double = 0
                     If color1.ColorNameForDisplay = "绿" Or color2.ColorNameForDisplay = "绿" Then
                         刨 = 0.0
                     End If
@@ -240,7 +241,9 @@ Public Class MyHBN
             Dim selRes As PromptSelectionResult = ed.GetSelection(selOpts)
         If selRes.Status = PromptStatus.OK Then
             ' 获取用户指定的放置位置
-            Dim placementPoint As Point3d = ed.GetPoint("放置").Value
+            Dim placeRes As PromptPointResult = ed.GetPoint("放置")
+            If placeRes.Status <> PromptStatus.OK Then Return
+            Dim placementPoint As Point3d = placeRes.Value
             Using trans As Transaction = db.TransactionManager.StartTransaction()
                 Dim acBlkTbl As BlockTable
                     acBlkTbl = trans.GetObject(db.BlockTableId, OpenMode.ForRead)
@@ -285,7 +288,7 @@ Public Class MyHBN
                 For i As Integer = 0 To verticalSegments.Count - 2
                     Dim color1 As Color = verticalSegments(i).Color
                     Dim color2 As Color = verticalSegments(i + 1).Color
-                    Dim 刨 As Double
+                    Dim 刨 As Double = 0
 
                     ' Unlike HAD201, a green line here gives the single allowance. With allowance
                     ' 3 and a gap of 250, green-red gives 253 and red-red gives 256.

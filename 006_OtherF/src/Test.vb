@@ -113,7 +113,9 @@ Public Class TTX
         pob.AllowZero = False
         ' The entered count becomes the number of numbered data rows, plus one header row at
         ' index 0. Entering 5 gives 6 rows, numbered 1 to 5.
-        Dim row As Integer = ed.GetDouble(pob).Value.ToString + 1 '多加一行没内容的顶部空白区域
+        Dim rowRes As PromptDoubleResult = ed.GetDouble(pob)
+        If rowRes.Status <> PromptStatus.OK Then Return
+        Dim row As Integer = rowRes.Value.ToString + 1 '多加一行没内容的顶部空白区域
         Dim ppo As New PromptPointOptions("请选择放置位置: ")
         Dim ppr As PromptPointResult = ed.GetPoint(ppo)
         If ppr.Status <> PromptStatus.OK Then Return
@@ -174,8 +176,8 @@ Public Class TTX
                 ' 遍历表格的行
                 For r As Integer = 0 To table.Rows.Count - 1
                     ' 获取W和H属性的值
-                    Dim W As String = CStr(table.Cells(r, 0).TextString)
-                    Dim H As String = CStr(table.Cells(r, 1).TextString)
+                    Dim W As String = CStr(table.Cells(r, 1).TextString)
+                    Dim H As String = CStr(table.Cells(r, 2).TextString)
 
                     ' 尝试将值转换为双精度浮点数
                     Dim wValue As Double, hValue As Double
@@ -218,8 +220,12 @@ Public Class TTX
                 JpRadius.AllowNegative = False
                 Dim JpStep As PromptDoubleOptions = New PromptDoubleOptions("请输入间距: ")
                 JpStep.AllowNegative = False
-                Dim Radius As Double = ed.GetDouble(JpRadius).Value.ToString '半径
-                Dim Step1 As Double = ed.GetDouble(JpStep).Value.ToString '间距
+                Dim radiusRes As PromptDoubleResult = ed.GetDouble(JpRadius)
+                If radiusRes.Status <> PromptStatus.OK Then Return
+                Dim stepRes As PromptDoubleResult = ed.GetDouble(JpStep)
+                If stepRes.Status <> PromptStatus.OK Then Return
+                Dim Radius As Double = radiusRes.Value.ToString '半径
+                Dim Step1 As Double = stepRes.Value.ToString '间距
                 Dim rightupy As Double = rightup.Y - leftbot.Y
                 Dim rightupx As Double = rightup.X - leftbot.X
                 ' Whole steps that fit across the box in each direction. Spare space is split

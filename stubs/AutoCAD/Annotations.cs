@@ -185,7 +185,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         public Point3d XLine1Point { get; set; }
         public Point3d XLine2Point { get; set; }
-        public Point3d DimLinePoint { get; set; }
+        private Point3d? dimLine;
+        /// <summary>Where the dimension line passes; never set, it follows the text (Dimtmove 0 moves the line with the text).</summary>
+        public Point3d DimLinePoint { get => dimLine ?? (Dimtmove == 0 ? TextPosition : Point3d.Origin); set => dimLine = value; }
         public double Rotation { get; set; }
         public double Oblique { get; set; }
         public RotatedDimension() { }

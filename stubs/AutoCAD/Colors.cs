@@ -35,7 +35,7 @@ namespace Autodesk.AutoCAD.Colors
             if (ColorMethod == ColorMethod.ByLayer) return "BYLAYER";
             if (ColorMethod == ColorMethod.ByBlock) return "BYBLOCK";
             if (ColorMethod == ColorMethod.ByColor) return $"{Red},{Green},{Blue}";
-            return ColorIndex.ToString();
+            return Aci.Name(ColorIndex) ?? ColorIndex.ToString();
         }
         public override bool Equals(object o) => o is Color c && c.ColorMethod == ColorMethod && c.ColorIndex == ColorIndex && c.Red == Red && c.Green == Green && c.Blue == Blue;
         public override int GetHashCode() => ColorIndex;
