@@ -183,7 +183,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
                     else e.ColorIndex = int.Parse(t[3], Inv);
                     db.HandleSeed = handle;
                     target.AppendEntity(e);
-                    db.objects.Remove(e.handle); e.handle = handle; db.objects[handle] = e;
+                    if (!db.objects.ContainsKey(handle)) { db.objects.Remove(e.handle); e.handle = handle; db.objects[handle] = e; }   // a handle the tables hold stays theirs
                     db.HandleSeed = handle + 1;
                 }
                 catch (System.Exception ex) when (!(ex is Runtime.Exception))
