@@ -800,6 +800,10 @@ Public Class CircleRouteBuilder
                 End If
                 bulgeLast = bulg1
             Next
+            For Each ssag In ssagcutList
+                btr.AppendEntity(ssag)
+                trans.AddNewlyCreatedDBObject(ssag, True)
+            Next
             ' Jalist must have at least one line here. Only its last entry is dropped before the
             ' welding sketch is drawn.
             Jalist.Remove(Jalist(Jalist.Count - 1))
@@ -1283,6 +1287,10 @@ Public Class CircleRouteBuilder
                     End If
                 End If
                 bulgeLast = bulg1
+            Next
+            For Each ssag In ssagcutList
+                btr.AppendEntity(ssag)
+                trans.AddNewlyCreatedDBObject(ssag, True)
             Next
             ' Jalist must have at least one line here, as in open.
             Jalist.Remove(Jalist(Jalist.Count - 1))

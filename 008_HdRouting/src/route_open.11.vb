@@ -12,7 +12,6 @@ Imports System
 ''' </summary>
 Public Class route_open
 
-    Public Sheet_Metal As valrirel.Sheet_Metal
     Public Link As Boolean
 
     ''' <summary>

@@ -29,7 +29,7 @@ Partial Public Class route_open
         Num = ValueReader.GETBoolean("Page18", "", "NUM")
         Numst = ValueReader.GETstring("Page18", "", "Prefix")
         CTcolor = ValueReader.GETdouble("Page18", "", "Alcor")
-        InHoleBend = ValueReader.GETBoolean("Page18", "", "Cnt")
+        InHoleBend = ValueReader.GETdouble("Page18", "", "Cnt") <> 0
 
         Link = ValueReader.GETBoolean("Page18", "", "Link")
         Rendering = ValueReader.GETBoolean("Page18", "", "Rendering")
@@ -50,7 +50,7 @@ Partial Public Class route_open
                 ed.WriteMessage("未选择截面与路径")
                 Exit Sub
             End If
-            CIRsegmentation = ValueReader.GETdouble("Page18", "", "CirSn")
+            CIRsegmentation = ValueReader.GETdouble("Page18", "", "CIRsegmentation")
             Join = ValueReader.GETBoolean("Page18", "", "ROJoin")
             JoinPC = ValueReader.GETBoolean("Page18", "", "ROJoinPC")
             CornerNeighbor = ValueReader.GETBoolean("Page18", "", "CNCN")
@@ -76,7 +76,7 @@ Partial Public Class route_open
                                 cirs.Add(DirectCast(ent, Circle))
                             End If
                         Else
-                            polys.Add(DirectCast(ent, Polyline))
+                            If TypeOf (ent) Is Polyline Then polys.Add(DirectCast(ent, Polyline))
                         End If
                     End If
                     '线作为过渡方向示意线
@@ -241,7 +241,7 @@ Partial Public Class route_open
                                 End If
                             End If
                         End If
-                        listaaa.Add(New PolyPT(OB.Poly_red, OB.Poly_white, OB.Thickness, OB.RMthickness, linelength, 180 - angstA, 180 - angend, ndt, OB.K, 1, LNnum))
+                        listaaa.Add(New PolyPT(OB.Poly_red, OB.Poly_white, OB.Thickness, OB.RMthickness, linelength, 180 - angstA, 180 - angend, ndt, OB.K, 1, LNnum, Nothing))
                     Else
 
 
@@ -288,7 +288,7 @@ Partial Public Class route_open
 
                         ' Arc parts take length and angles from the section outline, not from the
                         ' path segment.
-                        Dim LintPT = New PolyPT(OB.Poly_red, OB.Poly_white, OB.Thickness, OB.RMthickness, OB.Lenght, OB.Angle1, OB.Angle2, ndt, OB.K, 1, LNnum)
+                        Dim LintPT = New PolyPT(OB.Poly_red, OB.Poly_white, OB.Thickness, OB.RMthickness, OB.Lenght, OB.Angle1, OB.Angle2, ndt, OB.K, 1, LNnum, Nothing)
                         cl.Add(New routePT(P1, P2, LintPT, i, i + 1, CNC, EXstp, Exend, LNnum))
 
                         EXstp = False
@@ -328,7 +328,7 @@ Partial Public Class route_open
 
 
                         End If
-                        listaaa.Add(New PolyPT(OB.Poly_red, OB.Poly_white, OB.Thickness, OB.RMthickness, ld, 180 - angst, 180 - angend, ndt, OB.K, 1, LNnum))
+                        listaaa.Add(New PolyPT(OB.Poly_red, OB.Poly_white, OB.Thickness, OB.RMthickness, ld, 180 - angst, 180 - angend, ndt, OB.K, 1, LNnum, Nothing))
 
 
                     Else
@@ -337,7 +337,7 @@ Partial Public Class route_open
                         If Exap = True Then
                             Exend = True
                         End If
-                        Dim layt = (New PolyPT(OB.Poly_red, OB.Poly_white, OB.Thickness, OB.RMthickness, OB.Lenght, OB.Angle1, OB.Angle2, ndt, OB.K, 1, LNnum))
+                        Dim layt = (New PolyPT(OB.Poly_red, OB.Poly_white, OB.Thickness, OB.RMthickness, OB.Lenght, OB.Angle1, OB.Angle2, ndt, OB.K, 1, LNnum, Nothing))
 
                         cl.Add(New routePT(P1, P2, layt, P1.NumberOfVertices - 1, 0, CNC, EXstp, Exend, LNnum))
                     End If

@@ -3,7 +3,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.EditorInput
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
-Imports LengthHelpers
+Imports dalbeno.LengthHelpers
 
 Partial Public Class route_open
 

@@ -181,9 +181,9 @@ Partial Public Class route_open
                                 MINptX = New Point3d(cornerPt.X, MINptX.Y, 0)
                             End If
                             wt.Closed = True
-                            wt.Layer = layerName1
-                            If Bylayer1 = False Then
-                                wt.ColorIndex = acColor_JG
+                            wt.Layer = Sheet_Metal.layerName1
+                            If Sheet_Metal.Bylayer1 = False Then
+                                wt.ColorIndex = Sheet_Metal.acColor_JG
                                 wt.Linetype = "Continuous"
                             End If
                             If lastHBD = False Then
@@ -232,7 +232,7 @@ Partial Public Class route_open
                                 txt1.TextHeight = NumberHeight
                                 txt1.Contents = Numst & i
                                 txt1.Attachment = AttachmentPoint.MiddleCenter
-                                txt1.ColorIndex = SNcolor
+                                txt1.ColorIndex = Sheet_Metal.SNcolor
                                 If lastHBD = False Then
 
                                     acBlkTblRec.AppendEntity(txt1)
@@ -261,7 +261,7 @@ Partial Public Class route_open
                             acRotDim.Dimasz = acRotDim.Dimtxt / 2
                             acRotDim.Dimexe = acRotDim.Dimtxt
                             acRotDim.Dimexo = acRotDim.Dimtxt
-                            acRotDim.Layer = layerName3
+                            acRotDim.Layer = Sheet_Metal.layerName3
                             If lastHBD = False Then
 
                                 acBlkTblRec.AppendEntity(acRotDim)
@@ -284,7 +284,7 @@ Partial Public Class route_open
                             acRotDim2.Dimasz = acRotDim2.Dimtxt / 2
                             acRotDim2.Dimexe = acRotDim2.Dimtxt
                             acRotDim2.Dimexo = acRotDim2.Dimtxt
-                            acRotDim2.Layer = layerName3
+                            acRotDim2.Layer = Sheet_Metal.layerName3
                             acRotDim2.Rotation = PI / 2
                             If lastHBD = False Then
 
@@ -384,9 +384,9 @@ Partial Public Class route_open
                             PT1 = New Point3d(PT1.X, PT1.Y - h + biaoTouH * 5, 0)
 
                             Dim arc000 As New Arc(PT1, r1, en, st)
-                            arc000.Layer = layerName1
-                            If Bylayer1 = False Then
-                                arc000.ColorIndex = acColor_JG
+                            arc000.Layer = Sheet_Metal.layerName1
+                            If Sheet_Metal.Bylayer1 = False Then
+                                arc000.ColorIndex = Sheet_Metal.acColor_JG
                                 arc000.Linetype = "Continuous"
                             End If
 
@@ -395,9 +395,9 @@ Partial Public Class route_open
                             acTrans.AddNewlyCreatedDBObject(arc000, True)
 
                             Dim arc008 As New Arc(PT1, r2, en11, st11)
-                            arc008.Layer = layerName1
-                            If Bylayer1 = False Then
-                                arc008.ColorIndex = acColor_JG
+                            arc008.Layer = Sheet_Metal.layerName1
+                            If Sheet_Metal.Bylayer1 = False Then
+                                arc008.ColorIndex = Sheet_Metal.acColor_JG
                                 arc008.Linetype = "Continuous"
                             End If
 
@@ -416,12 +416,12 @@ Partial Public Class route_open
                             Dim L11, L12, L21, L22 As Line
                             GETline(arc000, arc008, L11, L12, L21, L22)
                             If routePT.EXen = True Then
-                                L11.Layer = layerName1
-                                L12.Layer = layerName1
-                                If Bylayer1 = False Then
-                                    L11.ColorIndex = acColor_JG
+                                L11.Layer = Sheet_Metal.layerName1
+                                L12.Layer = Sheet_Metal.layerName1
+                                If Sheet_Metal.Bylayer1 = False Then
+                                    L11.ColorIndex = Sheet_Metal.acColor_JG
                                     L11.Linetype = "Continuous"
-                                    L12.ColorIndex = acColor_JG
+                                    L12.ColorIndex = Sheet_Metal.acColor_JG
                                     L12.Linetype = "Continuous"
                                 End If
 
@@ -436,12 +436,12 @@ Partial Public Class route_open
                             End If
 
                             If routePT.EXst = True Then
-                                L21.Layer = layerName1
-                                L22.Layer = layerName1
-                                If Bylayer1 = False Then
-                                    L21.ColorIndex = acColor_JG
+                                L21.Layer = Sheet_Metal.layerName1
+                                L22.Layer = Sheet_Metal.layerName1
+                                If Sheet_Metal.Bylayer1 = False Then
+                                    L21.ColorIndex = Sheet_Metal.acColor_JG
                                     L21.Linetype = "Continuous"
-                                    L22.ColorIndex = acColor_JG
+                                    L22.ColorIndex = Sheet_Metal.acColor_JG
                                     L22.Linetype = "Continuous"
                                 End If
 
@@ -456,9 +456,9 @@ Partial Public Class route_open
                             End If
 
 
-                            line1.Layer = layerName1
-                            If Bylayer1 = False Then
-                                line1.ColorIndex = acColor_JG
+                            line1.Layer = Sheet_Metal.layerName1
+                            If Sheet_Metal.Bylayer1 = False Then
+                                line1.ColorIndex = Sheet_Metal.acColor_JG
                                 line1.Linetype = "Continuous"
                             End If
 
@@ -466,9 +466,9 @@ Partial Public Class route_open
 
                             acTrans.AddNewlyCreatedDBObject(line1, True)
 
-                            line2.Layer = layerName1
-                            If Bylayer1 = False Then
-                                line2.ColorIndex = acColor_JG
+                            line2.Layer = Sheet_Metal.layerName1
+                            If Sheet_Metal.Bylayer1 = False Then
+                                line2.ColorIndex = Sheet_Metal.acColor_JG
                                 line2.Linetype = "Continuous"
                             End If
 
@@ -502,7 +502,7 @@ Partial Public Class route_open
                             rotDim.Dimasz = rotDim.Dimtxt / 2
                             rotDim.Dimexe = rotDim.Dimtxt
                             rotDim.Dimexo = rotDim.Dimtxt
-                            rotDim.Layer = layerName3
+                            rotDim.Layer = Sheet_Metal.layerName3
                             rotDim.Rotation = PI / 2
 
                             acBlkTblRec.AppendEntity(rotDim)
@@ -559,7 +559,7 @@ Partial Public Class route_open
                                 txt1.TextHeight = NumberHeight
                                 txt1.Contents = Numst & i
                                 txt1.Attachment = AttachmentPoint.MiddleCenter
-                                txt1.ColorIndex = SNcolor
+                                txt1.ColorIndex = Sheet_Metal.SNcolor
 
                                 acBlkTblRec.AppendEntity(txt1)
 

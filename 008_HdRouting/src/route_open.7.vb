@@ -72,9 +72,9 @@ Partial Public Class route_open
                     ' The spline is appended and registered with the transaction before Using
                     ' disposes the wrapper, so it stays in model space.
                     Using acSpl As Spline = New Spline(LSTSydC, 0, 0)
-                        acSpl.Layer = layerName1
-                        If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                            acSpl.ColorIndex = acColor_JG
+                        acSpl.Layer = Sheet_Metal.layerName1
+                        If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                            acSpl.ColorIndex = Sheet_Metal.acColor_JG
                             acSpl.Linetype = "Continuous" '线型
                         End If
                         acBlkTblRec.AppendEntity(acSpl)
@@ -84,9 +84,9 @@ Partial Public Class route_open
                         LSTSydC2.Add(New Point3d(QDstartpt.X + LSTgc.X, QDstartpt.Y + LSTgc.Y, 0))
                     Next
                     Using acSpl As Spline = New Spline(LSTSydC2, 0, 0)
-                        acSpl.Layer = layerName1
-                        If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                            acSpl.ColorIndex = acColor_JG
+                        acSpl.Layer = Sheet_Metal.layerName1
+                        If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                            acSpl.ColorIndex = Sheet_Metal.acColor_JG
                             acSpl.Linetype = "Continuous" '线型
                         End If
                         acBlkTblRec.AppendEntity(acSpl)
@@ -101,9 +101,9 @@ Partial Public Class route_open
                         ' The Line is always built for its length, but it is added to the drawing
                         ' only when STradiu is 0.
                         If STradiu = 0 Then '判断REDV里线头是否大于0 
-                            ln.Layer = layerName1
-                            If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                                ln.ColorIndex = acColor_JG
+                            ln.Layer = Sheet_Metal.layerName1
+                            If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                                ln.ColorIndex = Sheet_Metal.acColor_JG
                                 ln.Linetype = "Continuous" '线型
                             End If
                             acBlkTblRec.AppendEntity(ln)
@@ -128,9 +128,9 @@ Partial Public Class route_open
                             Dim Starc1 As Arc = New Arc(New Point3d(L1.X + ln.Length / 2, L1.Y + StaHH, 0), STradiu, Stastart, StaEND)
                             Dim STSar1 As Double = Starc1.StartAngle
                             Dim STEar1 As Double = Starc1.EndAngle
-                            Starc1.Layer = layerName1
-                            If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                                Starc1.ColorIndex = acColor_JG
+                            Starc1.Layer = Sheet_Metal.layerName1
+                            If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                                Starc1.ColorIndex = Sheet_Metal.acColor_JG
                                 Starc1.Linetype = "Continuous" '线型
                             End If
                             acBlkTblRec.AppendEntity(Starc1)
@@ -151,9 +151,9 @@ Partial Public Class route_open
                             Dim Starc1 As Arc = New Arc(New Point3d(L1.X + ln.Length / 2, L1.Y - StaHH, 0), -STradiu, STstart, STend)
                             Dim STSar1 As Double = Starc1.StartAngle
                             Dim STEar1 As Double = Starc1.EndAngle
-                            Starc1.Layer = layerName1
-                            If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                                Starc1.ColorIndex = acColor_JG
+                            Starc1.Layer = Sheet_Metal.layerName1
+                            If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                                Starc1.ColorIndex = Sheet_Metal.acColor_JG
                                 Starc1.Linetype = "Continuous" '线型
                             End If
                             acBlkTblRec.AppendEntity(Starc1)
@@ -178,9 +178,9 @@ Partial Public Class route_open
                         ' As at the start, lnEn is added only for a zero radius and otherwise just
                         ' supplies the chord length.
                         If ENradiu = 0 Then '如果圆弧半径为0 则适合执行直折弯
-                            lnEn.Layer = layerName1
-                            If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                                lnEn.ColorIndex = acColor_JG
+                            lnEn.Layer = Sheet_Metal.layerName1
+                            If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                                lnEn.ColorIndex = Sheet_Metal.acColor_JG
                                 lnEn.Linetype = "Continuous" '线型
                             End If
                             acBlkTblRec.AppendEntity(lnEn)
@@ -199,9 +199,9 @@ Partial Public Class route_open
                             Dim Enarc1 As Arc = New Arc(New Point3d(L1.X + lnEn.Length / 2, L1.Y - EnHH, 0), ENradiu, Enstart, ENend)
                             Dim Ensar1 As Double = Enarc1.StartAngle
                             Dim ENear1 As Double = Enarc1.EndAngle
-                            Enarc1.Layer = layerName1
-                            If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                                Enarc1.ColorIndex = acColor_JG
+                            Enarc1.Layer = Sheet_Metal.layerName1
+                            If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                                Enarc1.ColorIndex = Sheet_Metal.acColor_JG
                                 Enarc1.Linetype = "Continuous" '线型
                             End If
                             acBlkTblRec.AppendEntity(Enarc1)
@@ -217,9 +217,9 @@ Partial Public Class route_open
                             Dim Enarc1 As Arc = New Arc(New Point3d(L1.X + lnEn.Length / 2, L1.Y + EnHH, 0), -ENradiu, Enstart, ENend)
                             Dim Ensar1 As Double = Enarc1.StartAngle
                             Dim ENear1 As Double = Enarc1.EndAngle
-                            Enarc1.Layer = layerName1
-                            If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                                Enarc1.ColorIndex = acColor_JG
+                            Enarc1.Layer = Sheet_Metal.layerName1
+                            If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                                Enarc1.ColorIndex = Sheet_Metal.acColor_JG
                                 Enarc1.Linetype = "Continuous" '线型
                             End If
                             acBlkTblRec.AppendEntity(Enarc1)
@@ -302,9 +302,9 @@ Partial Public Class route_open
                     End If
                 End If
 
-                HBDpt.Layer = layerName1
-                If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                    HBDpt.ColorIndex = acColor_JG
+                HBDpt.Layer = Sheet_Metal.layerName1
+                If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                    HBDpt.ColorIndex = Sheet_Metal.acColor_JG
                     HBDpt.Linetype = "Continuous" '线型
                 End If
                 acBlkTblRec.AppendEntity(HBDpt)
@@ -361,9 +361,9 @@ Partial Public Class route_open
                         JXSydC.Add(JXgc)
                     Next
                     Using acSpl As Spline = New Spline(JXSydC, 0, 0)
-                        acSpl.Layer = layerName1
-                        If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                            acSpl.ColorIndex = acColor_JG
+                        acSpl.Layer = Sheet_Metal.layerName1
+                        If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                            acSpl.ColorIndex = Sheet_Metal.acColor_JG
                             acSpl.Linetype = "Continuous" '线型
                         End If
                         acBlkTblRec.AppendEntity(acSpl)
@@ -375,9 +375,9 @@ Partial Public Class route_open
                         SydC.Add(gc)
                     Next
                     Using acSpl As Spline = New Spline(SydC, 0, 0)
-                        acSpl.Layer = layerName1
-                        If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                            acSpl.ColorIndex = acColor_JG
+                        acSpl.Layer = Sheet_Metal.layerName1
+                        If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                            acSpl.ColorIndex = Sheet_Metal.acColor_JG
                             acSpl.Linetype = "Continuous" '线型
                         End If
                         acBlkTblRec.AppendEntity(acSpl)
@@ -386,9 +386,9 @@ Partial Public Class route_open
                     Dim gc1 As Point3d = LSTden(0)
                     Dim ABSgc1 As Point3d = stcutDIRarc(0)
                     Dim LN As Line = New Line(gc1, ABSgc1)
-                    LN.Layer = layerName1
-                    If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                        LN.ColorIndex = acColor_JG
+                    LN.Layer = Sheet_Metal.layerName1
+                    If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                        LN.ColorIndex = Sheet_Metal.acColor_JG
                         LN.Linetype = "Continuous" '线型
                     End If
                     acBlkTblRec.AppendEntity(LN)
@@ -397,9 +397,9 @@ Partial Public Class route_open
                     Dim Agc1 As Point3d = LSTden(LSTden.Count - 1)
                     Dim ABSgc2 As Point3d = stcutDIRarc(stcutDIRarc.Count - 1)
                     Dim LN2 As Line = New Line(Agc1, ABSgc2)
-                    LN2.Layer = layerName1
-                    If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                        LN2.ColorIndex = acColor_JG
+                    LN2.Layer = Sheet_Metal.layerName1
+                    If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                        LN2.ColorIndex = Sheet_Metal.acColor_JG
                         LN2.Linetype = "Continuous" '线型
                     End If
                     acBlkTblRec.AppendEntity(LN2)
@@ -414,9 +414,9 @@ Partial Public Class route_open
                         JXSydC.Add(New Point3d(QDstartpt.X + JXgc.X, QDstartpt.Y + JXgc.Y, 0))
                     Next
                     Using acSpl As Spline = New Spline(JXSydC, 0, 0)
-                        acSpl.Layer = layerName1
-                        If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                            acSpl.ColorIndex = acColor_JG
+                        acSpl.Layer = Sheet_Metal.layerName1
+                        If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                            acSpl.ColorIndex = Sheet_Metal.acColor_JG
                             acSpl.Linetype = "Continuous" '线型
                         End If
                         acBlkTblRec.AppendEntity(acSpl)
@@ -428,9 +428,9 @@ Partial Public Class route_open
                         SydC.Add(New Point3d(QDstartpt.X + gc.X, QDstartpt.Y + gc.Y, 0))
                     Next
                     Using acSpl As Spline = New Spline(SydC, 0, 0)
-                        acSpl.Layer = layerName1
-                        If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                            acSpl.ColorIndex = acColor_JG
+                        acSpl.Layer = Sheet_Metal.layerName1
+                        If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                            acSpl.ColorIndex = Sheet_Metal.acColor_JG
                             acSpl.Linetype = "Continuous" '线型
                         End If
                         acBlkTblRec.AppendEntity(acSpl)
@@ -439,9 +439,9 @@ Partial Public Class route_open
                     Dim gc1 As Point3d = New Point3d(QDstartpt.X + LSTdenC(0).X, QDstartpt.Y + LSTdenC(0).Y, 0)
                     Dim ABSgc1 As Point3d = New Point3d(QDstartpt.X + encutDIRarc(0).X, QDstartpt.Y + encutDIRarc(0).Y, 0)
                     Dim LN As Line = New Line(gc1, ABSgc1)
-                    LN.Layer = layerName1
-                    If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                        LN.ColorIndex = acColor_JG
+                    LN.Layer = Sheet_Metal.layerName1
+                    If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                        LN.ColorIndex = Sheet_Metal.acColor_JG
                         LN.Linetype = "Continuous" '线型
                     End If
                     acBlkTblRec.AppendEntity(LN)
@@ -450,9 +450,9 @@ Partial Public Class route_open
                     Dim Agc1 As Point3d = New Point3d(QDstartpt.X + LSTdenC(LSTdenC.Count - 1).X, QDstartpt.Y + LSTdenC(LSTdenC.Count - 1).Y, 0)
                     Dim ABSgc2 As Point3d = New Point3d(QDstartpt.X + encutDIRarc(encutDIRarc.Count - 1).X, QDstartpt.Y + encutDIRarc(encutDIRarc.Count - 1).Y, 0)
                     Dim LN2 As Line = New Line(Agc1, ABSgc2)
-                    LN2.Layer = layerName1
-                    If Not Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
-                        LN2.ColorIndex = acColor_JG
+                    LN2.Layer = Sheet_Metal.layerName1
+                    If Not Sheet_Metal.Bylayer1 Then '颜色不读取层设置的话 就设置为期望的指定颜色
+                        LN2.ColorIndex = Sheet_Metal.acColor_JG
                         LN2.Linetype = "Continuous" '线型
                     End If
                     acBlkTblRec.AppendEntity(LN2)
@@ -476,7 +476,7 @@ Partial Public Class route_open
                 Dim Ddis1 As RotatedDimension = New RotatedDimension  '竖标注  建议加到后面 防止遮挡标注
                 ' Text size, arrow and extension values are set after GETdimStyle_Layer, so they
                 ' take effect over whatever that call applies.
-                GETdimStyle_Layer(Ddis1, trans, db, 1)
+                Sheet_Metal.GETdimStyle_Layer(Ddis1, trans, db, 1)
                 Ddis1.Dimtxt = BIAO
                 Ddis1.XLine1Point = HBDpt.GetPoint3dAt(0)
                 Ddis1.XLine2Point = HBDpt.GetPoint3dAt(HBDpt.NumberOfVertices - 1)
@@ -487,12 +487,12 @@ Partial Public Class route_open
                 Ddis1.Dimasz = Ddis1.Dimtxt / 2
                 Ddis1.Dimexe = Ddis1.Dimtxt
                 Ddis1.Dimexo = Ddis1.Dimtxt
-                Ddis1.Layer = layerName3
+                Ddis1.Layer = Sheet_Metal.layerName3
                 acBlkTblRec.AppendEntity(Ddis1)
                 trans.AddNewlyCreatedDBObject(Ddis1, True)
 
                 Dim Ddis As RotatedDimension = New RotatedDimension  '竖标注  建议加到后面 防止遮挡标注
-                GETdimStyle_Layer(Ddis, trans, db, 1)
+                Sheet_Metal.GETdimStyle_Layer(Ddis, trans, db, 1)
                 ' This Dimtxt also sets the gap to the next group: 10 + 4·BIAO/1.5. BIAO 3 gives
                 ' text 2 and a gap of 18.
                 Ddis.Dimtxt = BIAO / 1.5
@@ -503,7 +503,7 @@ Partial Public Class route_open
                 Ddis.Dimasz = Ddis.Dimtxt / 2
                 Ddis.Dimexe = Ddis.Dimtxt
                 Ddis.Dimexo = Ddis.Dimtxt
-                Ddis.Layer = layerName3
+                Ddis.Layer = Sheet_Metal.layerName3
                 ' Rotated 90°, this measures the Y distance between the two recorded heights at
                 ' the X of vertex 1.
                 Ddis.Rotation = Math.PI / 2

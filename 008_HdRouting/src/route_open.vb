@@ -51,7 +51,11 @@ Partial Public Class route_open
             ' Returning here keeps getpolyortext from running when no key is present.
             Exit Sub
         End If
+        AlongFromSettings()
+    End Sub
 
+    ''' <summary>What jmk does behind the key check: the edge mode from the settings, then the route.</summary>
+    Public Sub AlongFromSettings()
         ' If the saved Along value is not "1", "2" or "3" (including empty), none of the branches
         ' runs and along keeps whatever it held from the previous command.
         Dim string18 As String = ValueReader.GETstring("Page18", "", "Along")

@@ -1,0 +1,89 @@
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.StandIn
+Imports HdRouting
+
+''' <summary>jmk's route unfolding, run behind the key check from getpolyortext.</summary>
+Public Class RouteTests
+    Private ReadOnly said As New IO.StringWriter
+
+    Public Sub New()
+        Host.Output = said
+    End Sub
+
+    ''' <summary>An L section (red face, white partner 2 inside) with its corner on the path start, the path given.</summary>
+    Private Shared Function Drawing(path As Entity, ParamArray section As Double()) As Database
+        Dim db = NewDrawing()
+        Dim red = Poly(False, section(0), section(1), section(2), section(3), section(4), section(5))
+        Dim white = Poly(False, section(6), section(7), section(8), section(9), section(10), section(11))
+        red.ColorIndex = 1 : white.ColorIndex = 7 : path.ColorIndex = 3
+        Host.Feed(Add(db, red, white, path), "0,-2000")
+        Return db
+    End Function
+
+    ''' <summary>A path along +X for 800, a quarter bend of radius 200, then up for 600.</summary>
+    Private Shared Function BentRoute() As Database
+        Dim path = Poly(False, 0, 60, 800, 60, 1000, 260, 1000, 860)
+        path.SetBulgeAt(1, Math.Tan(Math.PI / 8))
+        Return Drawing(path, 40, 60, 0, 60, 0, 0, 40, 58, 2, 58, 2, 0)
+    End Function
+
+    Private Shared Function Run(along As Integer) As route_open
+        Dim ro As New route_open With {.along = along}
+        ro.getpolyortext()
+        Return ro
+    End Function
+
+    Private Shared Function Measured(db As Database) As List(Of Double)
+        Return All(Of Dimension)(db).Select(Function(d) Math.Round(d.Measurement, 2)).ToList()
+    End Function
+
+    <Fact>
+    Public Sub Jmk_unfolds_each_path_segment_into_strips_with_dimensions()
+        Dim db = BentRoute()
+        Run(1)
+        Dim texts = All(Of MText)(db).Select(Function(t) t.Contents).ToList()
+        Assert.Equal(2, texts.Where(Function(t) t = "A").Count())         ' on the path and on its strip
+        Assert.Equal(2, texts.Where(Function(t) t = "B").Count())         ' on the path and as the bend's sheet title
+        Assert.Contains("C", texts)
+        Dim dims = Measured(db)
+        Assert.Contains(800.0, dims)                              ' the straights keep the path's lengths
+        Assert.Contains(600.0, dims)
+        Assert.Contains(Math.Round(Math.PI / 2 * 201, 2), dims)  ' the bend's strip: the quarter bend at the sheet's middle
+        Assert.Single(All(Of Entity)(db).OfType(Of SweptSurface)())
+    End Sub
+
+    <Fact>
+    Public Sub Jmk1_and_jmk2_give_the_bend_joint_to_opposite_pieces()
+        Dim db1 = BentRoute()
+        Run(1)
+        Dim one = Measured(db1)
+        Dim db2 = BentRoute()
+        Run(2)
+        Dim two = Measured(db2)
+        ' The bend's strip and fan: jmk1 gives the strip the 2 of the joint, jmk2 the fan.
+        Assert.Contains(40.0, one) : Assert.Contains(58.0, one)
+        Assert.Contains(38.0, two) : Assert.Contains(60.0, two)
+        Assert.DoesNotContain(38.0, one)
+        Assert.DoesNotContain(58.0, two)
+    End Sub
+
+    <Fact>
+    Public Sub A_circle_path_is_cut_into_the_set_number_of_pieces()
+        Dim file = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(route_open).Assembly.Location), "setting.xml")
+        Dim n = CInt(Xml.Linq.XDocument.Load(file).Root.Element("Page18").Attribute("CIRsegmentation").Value)
+        Dim db = Drawing(New Circle(Point3d.Origin, Vector3d.ZAxis, 500), 460, 60, 500, 60, 500, 0, 460, 58, 498, 58, 498, 0)
+        Run(1)
+        Assert.Contains("当前材料下料" & n & "份", All(Of MText)(db).Select(Function(t) t.Contents))
+        Assert.Contains(Measured(db), Function(m) Math.Abs(m - 2 * Math.PI * 500 / n) < 0.01)
+    End Sub
+
+    <Fact>
+    Public Sub A_selection_without_a_path_draws_nothing()
+        ' A green line is no path (only a polyline or a circle is).
+        Dim db = Drawing(New Line(New Point3d(0, 60, 0), New Point3d(1000, 60, 0)), 40, 60, 0, 60, 0, 0, 40, 58, 2, 58, 2, 0)
+        Run(1)
+        Assert.Contains("未识别到路径", said.ToString())
+        Assert.Equal(3, All(Of Entity)(db).Count)
+    End Sub
+End Class
