@@ -4,7 +4,7 @@
 //   1A LINE 0 7 x,y,z x,y,z      1B LWPOLYLINE 0 1 closed elevation x,y[,bulge[,sw,ew]];...
 //   CIRCLE c r | ARC c r startDeg endDeg | MTEXT p height attachment rotationDeg "text" | TEXT p height rotationDeg "text"
 //   DIMROT x1 x2 dimline rotationDeg textpos "text" | DIMALI x1 x2 dimline textpos "text" | INSERT "block" p scale rotationDeg
-//   SPLINE p;p;... | POINT p | TABLE p rows cols "cell" ...   (colour: ACI number, 256 = BYLAYER)
+//   SPLINE p;p;... | POINT p | LEADER p;p;... | TABLE p rows cols "cell" ...   (colour: ACI number, 256 = BYLAYER)
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -228,6 +228,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
                         return new Spline(pc, 4, 0);
                     }
                 case "POINT": return new DBPoint(Pt(a[0]));
+                case "LEADER": { var l = new Leader(); foreach (var p in a[0].Split(';')) l.AppendVertex(Pt(p)); return l; }
                 case "ACAD_TABLE":
                     {
                         var tb = new Table { Position = Pt(a[0]) };
