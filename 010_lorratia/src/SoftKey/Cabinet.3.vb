@@ -271,16 +271,16 @@ Partial Public Class Cabinet
                             Dim point2 As Point2d = dataList(1).Item1
                             Dim point_End As Point2d = dataList(dataList.Count - 1).Item1
                             Dim point_End_pre As Point2d = dataList(dataList.Count - 2).Item1
-                            If F4checkbox1 = True And point_End.X > point1.X Then
+                            If F4checkbox2 = True And point_End.X > point1.X Then
                                 KaWei2 = Thickness - Abs(point_End.Y - point_End_pre.Y) + Buckle2_H
                             End If
-                            If F4checkbox1 = False And point_End.X > point1.X Then
+                            If F4checkbox2 = False And point_End.X > point1.X Then
                                 KaWei2 = Buckle2_H - Abs(point_End.Y - point_End_pre.Y)
                             End If
-                            If F4checkbox1 = True And point_End.X < point1.X Then
+                            If F4checkbox2 = True And point_End.X < point1.X Then
                                 KaWei2 = Thickness - Abs(point2.Y - point1.Y) + Buckle2_H
                             End If
-                            If F4checkbox1 = False And point_End.X < point1.X Then
+                            If F4checkbox2 = False And point_End.X < point1.X Then
                                 KaWei2 = Buckle2_H - Abs(point2.Y - point1.Y)
                             End If
                         End If
@@ -342,16 +342,16 @@ Partial Public Class Cabinet
                             Dim point2 As Point2d = dataList(1).Item1
                             Dim point_End As Point2d = dataList(dataList.Count - 1).Item1
                             Dim point_End_pre As Point2d = dataList(dataList.Count - 2).Item1
-                            If F4checkbox1 = True And point_End.X > point1.X Then
+                            If F4checkbox2 = True And point_End.X > point1.X Then
                                 KaWei2 = Thickness - Abs(point_End.Y - point_End_pre.Y) + Buckle2_H
                             End If
-                            If F4checkbox1 = False And point_End.X > point1.X Then
+                            If F4checkbox2 = False And point_End.X > point1.X Then
                                 KaWei2 = Buckle2_H - Abs(point_End.Y - point_End_pre.Y)
                             End If
-                            If F4checkbox1 = True And point_End.X < point1.X Then
+                            If F4checkbox2 = True And point_End.X < point1.X Then
                                 KaWei2 = Thickness - Abs(point2.Y - point1.Y) + Buckle2_H
                             End If
-                            If F4checkbox1 = False And point_End.X < point1.X Then
+                            If F4checkbox2 = False And point_End.X < point1.X Then
                                 KaWei2 = Buckle2_H - Abs(point2.Y - point1.Y)
                             End If
                         End If

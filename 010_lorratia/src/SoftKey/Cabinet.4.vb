@@ -199,11 +199,11 @@ Partial Public Class Cabinet
                 result = rightDEED
                 Exit For
             End If
-            If (right_points(i - 1).X - right_points(i).X > 0) Then
+            If (left_points(i - 1).X - left_points(i).X > 0) Then
                 rightDEED = rightDEED - (Pcvalue + PCcha)
             End If
 
-            If (right_points(i - 1).X - right_points(i).X < 0) Then
+            If (left_points(i - 1).X - left_points(i).X < 0) Then
                 rightDEED = rightDEED + (Pcvalue + PCcha)
             End If
 
@@ -351,7 +351,7 @@ Partial Public Class Cabinet
         Dim angleDegrees As Double
         For i As Integer = 1 To lower_points.Count - 1
             Dim SpecialValueH As Double = BaseOffset
-            For Each doubleValue As DEEP In right_DEEP
+            For Each doubleValue As DEEP In lower_DEEP
                 If i = doubleValue.position Then
                     SpecialValueH = BaseOffset + doubleValue.value
                 End If

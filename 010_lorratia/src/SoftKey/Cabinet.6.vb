@@ -1057,7 +1057,7 @@ Partial Public Class Cabinet
                         T_minY_1_right = T_H + TBuckle2INList(T_number_index) - BaseOffset
                     End If
                     If Buckle2J_direction = True Then
-                        T_minY_1_left = T_H + TBuckle2INList(T_number_index) + BaseOffset
+                        T_minY_1_left = T_H + TBuckle2INList(T_number_index) + Buckle2WH
                         T_minY_1_right = T_H + TBuckle2INList(T_number_index) + Buckle2WH - (Buckle2_Width - Buckle2_Width_reserve)
                     End If
                     If T_minY_1_left < T_prev_X And T_minY_1_right > T_points(Ts_T).X Then

@@ -1,0 +1,429 @@
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+
+Namespace SoftKey
+Partial Public Class Cabinet
+    ' The flat panels bk draws. Every panel lies with its length running down from its start point (the
+    ' top-left corner) and its section unfolded to the right: the outline on the laser layer (Layer1,
+    ' Color1), bend grooves across it (forward bends Layer2/Color4, reverse bends Layer3/Color5), buckle
+    ' slots, pin and wire holes in the hole colour (Color2), dimensions on Layer4. Each panel adds its
+    ' area to Area, its grooves to ALLPClength, and widens the span GetText centres its note in.
+
+    Private Const PanelGap As Double = 1000
+
+    '左外框
+    Public Sub leftWaiKuang()
+        LeftPanel(False)
+    End Sub
+    Public Sub leftWaiKuang_A()
+        LeftPanel(True)
+    End Sub
+    Public Sub rightWaiKuang()
+        RightPanel(False)
+    End Sub
+    Public Sub rightWaiKuang_A()
+        RightPanel(True)
+    End Sub
+    Public Sub lowerWaiKuang()
+        LowerPanel(False)
+    End Sub
+    Public Sub lowerWaiKuang_A()
+        LowerPanel(True)
+    End Sub
+    Public Sub upperWaiKuang()
+        UpperPanel(False)
+    End Sub
+    Public Sub upperWaiKuang_A()
+        UpperPanel(True)
+    End Sub
+
+    ''' <summary>
+    ''' The left wall: left_points unfolded, as long as the outer height. Where a board meets the inner
+    ''' outline's left side (left_kakoukong_*) it gets the buckle slots that line up with the transverse
+    ''' board (T_and1_left, T_and2_left); the _A variant (Page5/@RM) sets pin holes (T_Hole) there
+    ''' instead. Being the first panel, it also starts the span GetText reads and the slot counts.
+    ''' </summary>
+    Private Sub LeftPanel(withPins As Boolean)
+        textstart_X = leftstartPoint.X
+        textstart_Y = leftstartPoint.Y
+        DvalueY = leftstartPoint.Y - height1
+        maxBOX1 = leftstartPoint.X
+        CACO_L = 0 : CACO_R = 0 : CACO_U = 0 : CACO_D = 0 : TCACO = 0 : VCACO = 0
+        Dim edge As Double = ComputeLeftEdgeOffset()
+        Dim w As Double = WallPanel(leftstartPoint, left_points, left_DEEP, False, True, left_minY.Y, edge, height1, valueD, left_kakoukong_up, left_kakoukong_lower, T_and1_left, T_and2_left, T_Hole, left_WireHole, withPins, CACO_L)
+        rightstartPoint = New Point3d(leftstartPoint.X + w + PanelGap, leftstartPoint.Y, 0)
+    End Sub
+
+    Private Sub RightPanel(withPins As Boolean)
+        Dim edge As Double = right()
+        Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, True, right_minY.Y, edge, height1, valueD, right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, CACO_R)
+        lowerstartPoint = New Point3d(rightstartPoint.X + w + PanelGap, rightstartPoint.Y, 0)
+    End Sub
+
+    ''' <summary>The bottom wall: lower_points unfolded, as long as the outer width, with the vertical boards standing on it.</summary>
+    Private Sub LowerPanel(withPins As Boolean)
+        Dim edge As Double = lower()
+        Dim w As Double = WallPanel(lowerstartPoint, lower_points, lower_DEEP, True, False, lower_minX.X, edge, width1, valueL, lower_kakoukong_right, lower_kakoukong_left, V_and1_LOWER, V_and2_LOWER, V_Hole, lower_WireHole, withPins, CACO_D)
+        upperstartPoint = New Point3d(lowerstartPoint.X + w + PanelGap, lowerstartPoint.Y, 0)
+    End Sub
+
+    Private Sub UpperPanel(withPins As Boolean)
+        Dim edge As Double = ComputeUpperEdgeOffset()
+        Dim w As Double = WallPanel(upperstartPoint, up_points, up_DEEP, True, False, up_minX.X, edge, width1, valueL, up_kakoukong_right, up_kakoukong_left, V_and1_UP, V_and2_UP, V_Hole, up_WireHole, withPins, CACO_U)
+        BackboardPoint = New Point3d(upperstartPoint.X + w + PanelGap, upperstartPoint.Y, 0)
+    End Sub
+
+    ''' <summary>
+    ''' The back panel (背板): the outer size with Page2/@Backsize 1, else the inner outline's size; with
+    ''' Backsize 3 it is Back3size smaller on every side.
+    ''' </summary>
+    Public Sub Backboard()
+        Dim w As Double = width1
+        Dim h As Double = height1
+        If F2checkbox4 = False Then
+            w = width1 - valueL - valueR
+            h = height1 - valueU - valueD
+        End If
+        If F2checkbox8 = True Then
+            w -= 2 * F2textbox3
+            h -= 2 * F2textbox3
+        End If
+        Using tr As Transaction = StartDrawing()
+            Dim btr As BlockTableRecord = ModelSpace(tr)
+            AddRect(tr, btr, BackboardPoint.X, BackboardPoint.Y - h, w, h, acColor_JG, layerName1)
+            PanelDims(tr, btr, BackboardPoint, w, h)
+            Area += w * h
+            Widen(BackboardPoint, w, h)
+            tr.Commit()
+        End Using
+        If BackboardPoint.X + w > maxBOX1 Then maxBOX1 = BackboardPoint.X + w
+    End Sub
+
+    ''' <summary>
+    ''' One horizontal board (横板): T_points unfolded, as long as the board (its top end is the board's
+    ''' left end). Vertical boards crossing it (T_kakoukong_*) get the slots that line up between the two
+    ''' (V_and1_T, V_and2_T); an end against a side wall (Lsaid/Rsaid) gets that wall's slots, or pin
+    ''' holes with Page5/@RM. The next board goes to its right.
+    ''' </summary>
+    Public Sub transverse()
+        Dim o As Point3d = transversestartPoint
+        Dim shift As Double = -FrameShift(True)
+        Using tr As Transaction = StartDrawing()
+            Dim btr As BlockTableRecord = ModelSpace(tr)
+            Dim w As Double = DrawPanel(tr, btr, o, T_points, T_DEEP, True, width)
+            For Each top As Boolean In {True, False}
+                If (top AndAlso Lsaid <> 1) OrElse (Not top AndAlso Rsaid <> 1) Then Continue For
+                If F5Checkbox3 = True Then
+                    TCACO += Pins(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_Hole, shift, 0, EndY(o, width, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                Else
+                    TCACO += BoardSlots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, If(top, T_and1_left, T_and1_right), TBuckle1ONList, shift, 0, Buckle1_Width, Buckle1J_direction, EndY(o, width, top, KaWei1, Buckle1_kong), Buckle1_kong)
+                    TCACO += BoardSlots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, If(top, T_and2_left, T_and2_right), TBuckle2ONList, shift, 0, Buckle2_Width, Buckle2J_direction, EndY(o, width, top, KaWei2, Buckle2_kong), Buckle2_kong)
+                End If
+            Next
+            For Each yEnd As Double In T_kakoukong_UP_LOWER.Concat(T_kakoukong_LOWER_LOWER)
+                TCACO += CrossSlots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_and1_V, VBuckle1ONList_T, T_and2_V, VBuckle2ONList_T, o.Y - yEnd)
+            Next
+            tr.Commit()
+            transversestartPoint = New Point3d(o.X + w + PanelGap, o.Y, 0)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' One vertical board (纵板): V_points unfolded, as long as the board (its top end is the board's top).
+    ''' Horizontal boards meeting it from either side (V_kakoukong_*) get the slots that line up between the
+    ''' two (T_and1_V, T_and2_V); an end against the top or bottom wall (Usaid/Dsaid) gets that wall's
+    ''' slots, or pin holes with Page5/@RM.
+    ''' </summary>
+    Public Sub Vertical()
+        Dim o As Point3d = VerticalstartPoint
+        Dim shift As Double = -FrameShift(False)
+        Using tr As Transaction = StartDrawing()
+            Dim btr As BlockTableRecord = ModelSpace(tr)
+            Dim w As Double = DrawPanel(tr, btr, o, V_points, V_DEEP, False, height)
+            For Each top As Boolean In {True, False}
+                If (top AndAlso Usaid <> 1) OrElse (Not top AndAlso Dsaid <> 1) Then Continue For
+                If F5Checkbox3 = True Then
+                    VCACO += Pins(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, V_Hole, shift, 0, EndY(o, height, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                Else
+                    VCACO += BoardSlots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, If(top, V_and1_UP, V_and1_LOWER), VBuckle1ONList, shift, 0, Buckle1_Width, Buckle1J_direction, EndY(o, height, top, KaWei1, Buckle1_kong), Buckle1_kong)
+                    VCACO += BoardSlots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, If(top, V_and2_UP, V_and2_LOWER), VBuckle2ONList, shift, 0, Buckle2_Width, Buckle2J_direction, EndY(o, height, top, KaWei2, Buckle2_kong), Buckle2_kong)
+                End If
+            Next
+            For Each yEnd As Double In V_kakoukong_left_LOWER.Concat(V_kakoukong_right_LOWER)
+                VCACO += CrossSlots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, T_and1_V, TBuckle1ONList_V, T_and2_V, TBuckle2ONList_V, o.Y - yEnd)
+            Next
+            tr.Commit()
+            VerticalstartPoint = New Point3d(o.X + w + PanelGap, o.Y, 0)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The buckles themselves (卡扣): each buckle profile in use, drawn once below the panels on the laser
+    ''' layer, with the number of slots cut for them.
+    ''' </summary>
+    Public Sub box()
+        Dim x As Double = leftstartPoint.X
+        Dim y As Double = DvalueY - PanelGap
+        Dim count As Double = CACO_L + CACO_R + CACO_U + CACO_D + TCACO + VCACO
+        Using tr As Transaction = StartDrawing()
+            Dim btr As BlockTableRecord = ModelSpace(tr)
+            For Each outlines In {Buckle1Data, Buckle2Data}
+                If outlines Is Nothing OrElse outlines.Count = 0 Then Continue For
+                Dim all = outlines.SelectMany(Function(l) l).Select(Function(v) v.Item1).ToList()
+                Dim minX As Double = all.Min(Function(p) p.X)
+                Dim maxX As Double = all.Max(Function(p) p.X)
+                Dim maxY As Double = all.Max(Function(p) p.Y)
+                For Each outline In outlines
+                    Dim pl As New Polyline()
+                    For i As Integer = 0 To outline.Count - 1
+                        pl.AddVertexAt(i, New Point2d(x + outline(i).Item1.X - minX, y + outline(i).Item1.Y - maxY), outline(i).Item2, 0, 0)
+                    Next
+                    Append(tr, btr, pl, acColor_JG, layerName1)
+                Next
+                Dim note As New MText()
+                note.SetDatabaseDefaults()
+                note.TextHeight = If(Label_TextH1 > 0, Label_TextH1, 2.5)
+                note.Location = New Point3d(x, y + note.TextHeight * 3, 0)
+                note.Contents = "数量: " & count
+                Append(tr, btr, note, acColor_BQ, layerName4)
+                x += maxX - minX + PanelGap
+                Tbox2end = x
+            Next
+            tr.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Draws one outer wall and returns its unfolded width. The slots and holes sit on the faces the
+    ''' section runs along the depth on (Y for the side walls, X for top and bottom), at their plain
+    ''' distance along the section less the edge offset its helper sums over the bends before that face
+    ''' (signed along the section's X or Y, so a flange walked towards the face gives its bends negated).
+    ''' </summary>
+    Private Function WallPanel(o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, edge As Double, length As Double, inner As Double, hi As List(Of Double), lo As List(Of Double), and1 As List(Of Double), and2 As List(Of Double), holes As List(Of Double), wires As List(Of obmelia.PrileNor.WireHole), withPins As Boolean, ByRef count As Double) As Double
+        Using tr As Transaction = StartDrawing()
+            Dim btr As BlockTableRecord = ModelSpace(tr)
+            Dim w As Double = DrawPanel(tr, btr, o, pts, deep, swap, length)
+            Dim bottom As Double = o.Y - length
+            For j As Integer = 0 To Math.Min(hi.Count, lo.Count) - 1
+                Dim y0 As Double = bottom + inner + Math.Min(hi(j), lo(j))
+                If withPins Then
+                    count += Pins(tr, btr, o, pts, Nothing, swap, alongY, depthMin, holes, 0, -edge, y0 + Math.Abs(hi(j) - lo(j)) / 2)
+                Else
+                    count += BoardSlots(tr, btr, o, pts, Nothing, swap, alongY, depthMin, and1, If(alongY, TBuckle1ONList, VBuckle1ONList), 0, -edge, Buckle1_Width, Buckle1J_direction, y0 + KaWei1, Buckle1_kong)
+                    count += BoardSlots(tr, btr, o, pts, Nothing, swap, alongY, depthMin, and2, If(alongY, TBuckle2ONList, VBuckle2ONList), 0, -edge, Buckle2_Width, Buckle2J_direction, y0 + KaWei2, Buckle2_kong)
+                End If
+                For Each wh In wires
+                    Dim x0 As Double = UAt(pts, Nothing, swap, alongY, depthMin + wh.X)
+                    If Double.IsNaN(x0) Then Continue For
+                    If wh.shape = 0 Then
+                        Append(tr, btr, New Circle(New Point3d(o.X + x0 - edge + wh.W / 2, y0 + wh.Y + wh.H / 2, 0), Vector3d.ZAxis, wh.W / 2), acColor_KKK, layerName1)
+                    Else
+                        AddRect(tr, btr, o.X + x0 - edge, y0 + wh.Y, wh.W, wh.H, acColor_KKK, layerName1)
+                    End If
+                Next
+            Next
+            tr.Commit()
+            Return w
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Where the boards sit inside the wall sections (AA1 of Share_Buckle1 for the side walls, AA2 for
+    ''' top and bottom): a slot position in a wall's frame less this is the same place on the board.
+    ''' </summary>
+    Private Function FrameShift(sideWall As Boolean) As Double
+        Dim a As Double = 0
+        If sideWall Then
+            If F3checkbox1 = True Then a = left_maxY.Y - left_minY.Y - (T_maxX.X - T_minX.X) - Tbias
+            If F3checkbox2 = True Then a = Tbias
+            If F3checkbox7 = True Then a = (left_maxY.Y - left_minY.Y - (T_maxX.X - T_minX.X)) / 2
+        Else
+            If F3checkbox3 = True Then a = up_maxX.X - up_minX.X - (V_maxY.Y - V_minY.Y) - Vbias
+            If F3checkbox4 = True Then a = Vbias
+            If F3checkbox8 = True Then a = (up_maxX.X - up_minX.X - (V_maxY.Y - V_minY.Y)) / 2
+        End If
+        Return a
+    End Function
+
+    ''' <summary>The lower edge of a slot KaWei in from the top or the bottom end of a panel.</summary>
+    Private Function EndY(o As Point3d, length As Double, top As Boolean, kaWei As Double, high As Double) As Double
+        Return If(top, o.Y - kaWei - high, o.Y - length + kaWei)
+    End Function
+
+    ''' <summary>
+    ''' Slots for the indices that line up (idx) at positions pos (from depthMin, moved by posShift into
+    ''' this panel's frame), each Width long along the depth (ending at the position, or starting there
+    ''' when the buckle is turned) and high across the panel from y0. Returns how many were cut.
+    ''' </summary>
+    Private Function BoardSlots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, idx As List(Of Double), pos As List(Of Double), posShift As Double, xShift As Double, slotW As Double, turned As String, y0 As Double, high As Double) As Double
+        Dim n As Double = 0
+        If idx Is Nothing Then Return 0
+        For Each k As Double In idx
+            If k < 0 OrElse k >= pos.Count Then Continue For
+            Dim p As Double = depthMin + pos(CInt(k)) + posShift
+            Dim a As Double = If(CBool(turned), p, p - slotW)
+            Dim u0 As Double = UAt(pts, deep, swap, alongY, a)
+            Dim u1 As Double = UAt(pts, deep, swap, alongY, a + slotW)
+            If Double.IsNaN(u0) OrElse Double.IsNaN(u1) Then Continue For
+            AddRect(tr, btr, o.X + Math.Min(u0, u1) + xShift, y0, Math.Abs(u1 - u0), high, acColor_KKK, layerName1)
+            n += 1
+        Next
+        Return n
+    End Function
+
+    ''' <summary>The slots where another board crosses this one (its lower edge at yEnd), for both buckles.</summary>
+    Private Function CrossSlots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), yEnd As Double) As Double
+        Return BoardSlots(tr, btr, o, pts, deep, swap, alongY, depthMin, idx1, pos1, 0, 0, Buckle1_Width, Buckle1J_direction, yEnd + KaWei1, Buckle1_kong) +
+               BoardSlots(tr, btr, o, pts, deep, swap, alongY, depthMin, idx2, pos2, 0, 0, Buckle2_Width, Buckle2J_direction, yEnd + KaWei2, Buckle2_kong)
+    End Function
+
+    ''' <summary>Pin holes (销孔, diameter Page5/Hole/@D) at the hole positions, on the line y.</summary>
+    Private Function Pins(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, holes As List(Of Double), posShift As Double, xShift As Double, y As Double) As Double
+        Dim n As Double = 0
+        For Each h As Double In holes
+            Dim x As Double = UAt(pts, deep, swap, alongY, depthMin + h + posShift)
+            If Double.IsNaN(x) Then Continue For
+            Append(tr, btr, New Circle(New Point3d(o.X + x + xShift, y, 0), Vector3d.ZAxis, hole_D / 2), acColor_KKK, layerName1)
+            n += 1
+        Next
+        Return n
+    End Function
+
+    ''' <summary>
+    ''' Outline, bend grooves and dimensions of a panel whose section is pts; returns the unfolded width. A
+    ''' groove runs across the whole length at every square bend: forward on Layer2 for a convex bend,
+    ''' reverse on Layer3 for a concave one.
+    ''' </summary>
+    Private Function DrawPanel(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, length As Double) As Double
+        Dim u As List(Of Double) = Unfold(pts, deep, swap)
+        Dim w As Double = If(u.Count > 0, u(u.Count - 1), 0)
+        AddRect(tr, btr, o.X, o.Y - length, w, length, acColor_JG, layerName1)
+        For i As Integer = 1 To pts.Count - 2
+            Dim turn As Integer = Bend(pts, i)
+            If turn = 0 Then Continue For
+            Dim groove As New Line(New Point3d(o.X + u(i), o.Y, 0), New Point3d(o.X + u(i), o.Y - length, 0))
+            If turn > 0 Xor swap Then
+                Append(tr, btr, groove, acColor_PC, layerName2)
+            Else
+                Append(tr, btr, groove, acColor_PC_fan, layerName3)
+            End If
+            ALLPClength += length
+        Next
+        PanelDims(tr, btr, o, w, length)
+        Area += w * length
+        Widen(o, w, length)
+        If o.X + w > maxBOX1 Then maxBOX1 = o.X + w
+        Return w
+    End Function
+
+    ''' <summary>The width along the top and the length down the left side, in the current (CalbeTor) style.</summary>
+    Private Sub PanelDims(tr As Transaction, btr As BlockTableRecord, o As Point3d, w As Double, length As Double)
+        Dim style As ObjectId = btr.Database.Dimstyle
+        Dim across As New RotatedDimension()
+        across.XLine1Point = o
+        across.XLine2Point = New Point3d(o.X + w, o.Y, 0)
+        across.DimLinePoint = New Point3d(o.X + w / 2, o.Y + 100, 0)
+        across.DimensionStyle = style
+        Append(tr, btr, across, acColor_BZX, layerName4)
+        Dim down As New RotatedDimension()
+        down.XLine1Point = o
+        down.XLine2Point = New Point3d(o.X, o.Y - length, 0)
+        down.DimLinePoint = New Point3d(o.X - 100, o.Y - length / 2, 0)
+        down.Rotation = Math.PI / 2
+        down.DimensionStyle = style
+        Append(tr, btr, down, acColor_BZX, layerName4)
+    End Sub
+
+    ''' <summary>Widens the span of the drawing GetText places its note beside.</summary>
+    Private Sub Widen(o As Point3d, w As Double, length As Double)
+        If o.X + w > textstart_X Then textstart_X = o.X + w
+        If o.Y > textstart_Y Then textstart_Y = o.Y
+        If o.Y - length < DvalueY Then DvalueY = o.Y - length
+    End Sub
+
+    ''' <summary>
+    ''' The unfolded position of every section point: each segment's length plus the groove offsets of the
+    ''' square bends at its two ends, by the rules of the edge-offset helpers (side walls and vertical
+    ''' boards as left/right; top, bottom and horizontal boards swapped, as lower/upper).
+    ''' </summary>
+    Private Function Unfold(pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean) As List(Of Double)
+        Dim u As New List(Of Double)
+        If pts.Count = 0 Then Return u
+        u.Add(0)
+        For i As Integer = 1 To pts.Count - 1
+            u.Add(u(i - 1) + pts(i - 1).DistanceTo(pts(i)) + BendOffset(pts, deep, swap, i - 1) + BendOffset(pts, deep, swap, i))
+        Next
+        Return u
+    End Function
+
+    Private Function BendOffset(pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, i As Integer) As Double
+        Dim turn As Integer = Bend(pts, i)
+        If turn = 0 Then Return 0
+        Dim h As Double = BaseOffset
+        For Each d As DEEP In deep
+            If i = d.position Then h = BaseOffset + d.value
+        Next
+        If turn > 0 Xor swap Then Return -h
+        If Material304 = True Then Return F6TextBox27
+        Return Thickness - h
+    End Function
+
+    ''' <summary>+1 for a square counter-clockwise bend at point i, -1 for a clockwise one, 0 otherwise.</summary>
+    Private Function Bend(pts As List(Of Point3d), i As Integer) As Integer
+        If i < 1 OrElse i > pts.Count - 2 Then Return 0
+        Dim v1 As Vector3d = pts(i) - pts(i - 1)
+        Dim v2 As Vector3d = pts(i + 1) - pts(i)
+        If v1.Length = 0 OrElse v2.Length = 0 Then Return 0
+        Dim angle As Double = Math.Round(Math.Acos(Math.Max(-1, Math.Min(1, v1.DotProduct(v2) / (v1.Length * v2.Length)))) * 180 / Math.PI, 2)
+        If angle <> 90 Then Return 0
+        Return If(v1.X * v2.Y - v1.Y * v2.X > 0, 1, -1)
+    End Function
+
+    ''' <summary>
+    ''' The unfolded position of the depth coordinate p on the first section segment running along the depth
+    ''' (Y or X) that holds it, or NaN. With deep it counts the bend offsets as Unfold does; without, the
+    ''' plain length along the section.
+    ''' </summary>
+    Private Function UAt(pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, p As Double) As Double
+        Dim run As Double = 0
+        For i As Integer = 1 To pts.Count - 1
+            Dim a As Double = If(alongY, pts(i - 1).Y, pts(i - 1).X)
+            Dim b As Double = If(alongY, pts(i).Y, pts(i).X)
+            Dim across As Double = If(alongY, pts(i).X - pts(i - 1).X, pts(i).Y - pts(i - 1).Y)
+            Dim start As Double = run
+            If deep IsNot Nothing Then start += BendOffset(pts, deep, swap, i - 1)
+            If Math.Abs(across) < valueRCha AndAlso p >= Math.Min(a, b) AndAlso p <= Math.Max(a, b) Then Return start + Math.Abs(p - a)
+            run += pts(i - 1).DistanceTo(pts(i))
+            If deep IsNot Nothing Then run += BendOffset(pts, deep, swap, i - 1) + BendOffset(pts, deep, swap, i)
+        Next
+        Return Double.NaN
+    End Function
+
+    Private Function StartDrawing() As Transaction
+        Return Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database.TransactionManager.StartTransaction()
+    End Function
+
+    Private Function ModelSpace(tr As Transaction) As BlockTableRecord
+        Dim db As Database = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument.Database
+        Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
+        Return tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
+    End Function
+
+    Private Sub Append(tr As Transaction, btr As BlockTableRecord, e As Entity, color As Integer, layer As String)
+        e.ColorIndex = color
+        If Not String.IsNullOrEmpty(layer) Then e.Layer = layer
+        btr.AppendEntity(e)
+        tr.AddNewlyCreatedDBObject(e, True)
+    End Sub
+
+    Private Sub AddRect(tr As Transaction, btr As BlockTableRecord, x As Double, y As Double, w As Double, h As Double, color As Integer, layer As String)
+        Dim p As New Polyline()
+        p.AddVertexAt(0, New Point2d(x, y), 0, 0, 0)
+        p.AddVertexAt(1, New Point2d(x + w, y), 0, 0, 0)
+        p.AddVertexAt(2, New Point2d(x + w, y + h), 0, 0, 0)
+        p.AddVertexAt(3, New Point2d(x, y + h), 0, 0, 0)
+        p.Closed = True
+        Append(tr, btr, p, color, layer)
+    End Sub
+End Class
+End Namespace

@@ -1,0 +1,150 @@
+Imports System.IO
+Imports System.Text
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.StandIn
+Imports lorratia
+Imports lorratia.SoftKey
+
+''' <summary>
+''' bk behind its two key checks: the methods it calls after them, with the values it hands them for a
+''' 600 x 800 cabinet (walls 20 thick) holding one horizontal board from x 20 to 580 at y 400 to 418.
+''' </summary>
+Public Class CabinetTests
+    Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(Cabinet).Assembly.Location)
+
+    ''' <summary>Stores text as SQ* and Buckle1 do: encrypted by HDkey, written as hex of its UTF-8 bytes.</summary>
+    Private Shared Sub Save(rel As String, text As String)
+        Dim f = Path.Combine(Dir, rel)
+        Directory.CreateDirectory(Path.GetDirectoryName(f))
+        File.WriteAllText(f, String.Concat(Encoding.UTF8.GetBytes(HDkey.EncryptString(text)).Select(Function(b) b.ToString("X2"))))
+    End Sub
+
+    Private Shared Sub Section(rel As String, ParamArray xy As Double())
+        Dim sb As New StringBuilder()
+        For i = 0 To xy.Length - 1 Step 2
+            sb.AppendLine($"X: {xy(i)}, Y: {xy(i + 1)}, Z: 0")
+        Next
+        Save(rel, sb.ToString())
+    End Sub
+
+    ''' <summary>The profiles and buckle written, and the cabinet as callacColor and bk leave it before the walls.</summary>
+    Private Shared Function Prepared(db As Database) As Cabinet
+        Section("left/Public/left.HDs", 20, 0, 0, 0, 0, 300, 20, 300)
+        Section("right/Public/right.HDs", 0, 300, 20, 300, 20, 0, 0, 0)
+        Section("upper/Public/upper.HDs", 300, 0, 300, 20, 0, 20, 0, 0)
+        Section("lower/Public/lower.HDs", 0, 20, 0, 0, 300, 0, 300, 20)
+        Section("transverse/Public/transverse.HDs", 0, 18, 300, 18, 300, 0, 0, 0)
+        Section("Vertical/Public/Vertical.HDs", 18, 0, 18, 300, 0, 300, 0, 0)
+        Save("Buckle/Buckle1/Buckle1.HDs", String.Join(Environment.NewLine, "Polyline Start", "0,0,0", "10,0,0", "10,3,0", "0,3,0", "Polyline End"))
+        Dim c As New Cabinet With {
+            .acColor_JG = 7, .acColor_KKK = 1, .acColor_PC = 3, .acColor_PC_fan = 4, .acColor_BZX = 2, .acColor_BQ = 6,
+            .layerName1 = "图层1", .layerName2 = "图层2", .layerName3 = "图层3", .layerName4 = "图层4",
+            .Material201 = True, .Thickness = 1, .BaseOffset = 0.3, .valueRCha = 0.1, .HDPClENGTH = 1,
+            .F3checkbox7 = True, .F3checkbox8 = True, .F3checkbox9 = True, .F3checkbox11 = True,
+            .Buckle1B = 14, .Buckle1J = 50, .Buckle1_Width_reserve = 2, .Buckle1_kle_reserve = 0.5, .Buckle1_kong = 2,
+            .Buckle1J_direction = "False", .Buckle2J_direction = "False", .KaWei1 = 2, .Buckle1WH = 10,
+            .hole_D = 3, .hole_spacing = 80, .hole_spacing_B = 8,
+            .valueL = 20, .valueR = 20, .valueU = 20, .valueD = 20, .width1 = 600, .height1 = 800,
+            .sideL = 20, .sideR = 580, .sideU = 780, .sideD = 20, .leftstartPoint = New Point3d(0, 400, 0),
+            .GetArea = True, .ShowMaterial = True, .TextH = "20"}
+        c.Buckle1_Width = New GetBK().GETBuckle(Path.Combine(Dir, "Buckle\Buckle1\Buckle1.HDs")) + c.Buckle1_Width_reserve
+        c.FilePath = Path.Combine(Dir, "Buckle\Buckle1\Buckle1.HDs")
+        c.Buckle1Data = c.GETBuckle()
+        Using tr = db.TransactionManager.StartTransaction()
+            c.CallBZ(tr)
+            tr.Commit()
+        End Using
+        c.Share_Buckle1()
+        c.left_kakoukong_up.Add(398) : c.left_kakoukong_lower.Add(380)
+        c.right_kakoukong_up.Add(398) : c.right_kakoukong_lower.Add(380)
+        Return c
+    End Function
+
+    ''' <summary>The board as bk hands it to transverse(): 560 long, touching both side walls.</summary>
+    Private Shared Sub Board(c As Cabinet)
+        c.transversestartPoint = New Point3d(c.maxBOX1 + 1000, c.leftstartPoint.Y - c.height1 + 560, 0)
+        c.width = 560 : c.height = 18 : c.Lsaid = 1 : c.Rsaid = 1
+        c.transverse()
+    End Sub
+
+    Private Shared Function Inside(e As Entity, x0 As Double, x1 As Double) As Boolean
+        Return e.GeometricExtents.MinPoint.X >= x0 - 0.001 AndAlso e.GeometricExtents.MaxPoint.X <= x1 + 0.001
+    End Function
+
+    <Fact>
+    Public Sub Bk_draws_the_walls_the_back_and_a_board_as_flat_panels_with_the_summary_note()
+        Dim db = NewDrawing()
+        Dim c = Prepared(db)
+        c.leftWaiKuang()
+        c.rightWaiKuang()
+        c.lowerWaiKuang()
+        c.upperWaiKuang()
+        c.Backboard()
+        Board(c)
+        c.box()
+        c.GetText()
+
+        Dim polys = All(Of Polyline)(db)
+        Dim outlines = polys.Where(Function(p) p.Layer = "图层1" AndAlso p.ColorIndex = 7 AndAlso p.Closed).ToList()
+        ' Two side walls as high as the cabinet, top and bottom as wide, the back inside the walls, the board.
+        Assert.Equal(2, outlines.Where(Function(p) Math.Abs(p.GeometricExtents.MaxPoint.Y - p.GeometricExtents.MinPoint.Y - 800) < 0.001).Count)
+        Assert.Equal(2, outlines.Where(Function(p) Math.Abs(p.GeometricExtents.MaxPoint.Y - p.GeometricExtents.MinPoint.Y - 600) < 0.001).Count)
+        Assert.Single(outlines.Where(Function(p) Math.Abs(p.Area - 560 * 760) < 0.001))
+        Assert.Single(outlines.Where(Function(p) Math.Abs(p.GeometricExtents.MaxPoint.Y - p.GeometricExtents.MinPoint.Y - 560) < 0.001))
+        ' Left section 20 + 300 + 20 with two inside bends, each lengthening both sides by 1 - 0.3.
+        Dim left = outlines.First(Function(p) p.GeometricExtents.MinPoint.X = 0)
+        Assert.Equal(342.8, left.GeometricExtents.MaxPoint.X, 6)
+        Dim grooves = All(Of Line)(db).Where(Function(l) Inside(l, 0, 342.8)).ToList()
+        Assert.Equal({20.7, 322.1}, grooves.Select(Function(l) Math.Round(l.StartPoint.X, 6)).OrderBy(Function(x) x))
+        Assert.All(grooves, Sub(l) Assert.Equal("图层3", l.Layer))
+        ' Five buckle slots where the board meets the left wall, at its height.
+        Dim slots = polys.Where(Function(p) p.ColorIndex = 1 AndAlso Inside(p, 0, 342.8)).ToList()
+        Assert.Equal(5, slots.Count)
+        Assert.All(slots, Sub(s) Assert.Equal(400 - 800 + 20 + 380 + 2, s.GeometricExtents.MinPoint.Y, 6))
+        Dim note = All(Of MText)(db).Single(Function(t) t.Text.Contains("展开面积"))
+        Assert.Contains("材质: 201#", note.Text)
+        Assert.Contains("总刨槽长度: ", note.Text)
+        Assert.True(note.Location.X > c.textstart_X)
+    End Sub
+
+    <Fact>
+    Public Sub Slots_of_the_left_wall_and_of_the_board_end_sit_at_the_same_depth()
+        Dim db = NewDrawing()
+        Dim c = Prepared(db)
+        c.leftWaiKuang()
+        Dim boardX = c.maxBOX1 + 1000
+        Board(c)
+        Dim wall = All(Of Polyline)(db).Where(Function(p) p.ColorIndex = 1 AndAlso p.GeometricExtents.MaxPoint.X < 400).Select(Function(p) Math.Round(p.GeometricExtents.MinPoint.X - 20.7, 6)).OrderBy(Function(x) x).ToList()
+        Dim top = All(Of Polyline)(db).Where(Function(p) p.ColorIndex = 1 AndAlso p.GeometricExtents.MinPoint.X >= boardX AndAlso p.GeometricExtents.MaxPoint.Y > c.leftstartPoint.Y - 800 + 560 - 10).Select(Function(p) Math.Round(p.GeometricExtents.MinPoint.X - boardX, 6)).OrderBy(Function(x) x).ToList()
+        Assert.Equal(5, wall.Count)
+        Assert.Equal(wall, top)
+    End Sub
+
+    <Fact>
+    Public Sub The_A_walls_set_pin_holes_where_the_board_meets_them_instead_of_slots()
+        Dim db = NewDrawing()
+        Dim c = Prepared(db)
+        c.leftWaiKuang_A()
+        Assert.Empty(All(Of Polyline)(db).Where(Function(p) p.ColorIndex = 1))
+        Dim pins = All(Of Circle)(db)
+        Assert.Equal(c.T_Hole.Count, pins.Count)
+        Assert.All(pins, Sub(p) Assert.Equal(1.5, p.Radius, 6))
+        Assert.All(pins, Sub(p) Assert.Equal(400 - 800 + 20 + 389, p.Center.Y, 6))
+    End Sub
+
+    <Fact>
+    Public Sub A_missing_buckle_file_is_reported_and_gives_no_profile()
+        NewDrawing()
+        Dim said As New StringWriter()
+        Dim before = Host.Output
+        Host.Output = said
+        Try
+            Dim c As New Cabinet With {.FilePath = Path.Combine(Dir, "Buckle\Buckle9\Buckle9.HDs")}
+            Assert.Empty(c.GETBuckle())
+        Finally
+            Host.Output = before
+        End Try
+        Assert.Contains("没有储存的卡扣数据.", said.ToString())
+    End Sub
+End Class
