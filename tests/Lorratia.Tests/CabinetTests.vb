@@ -76,6 +76,9 @@ Public Class CabinetTests
     Public Sub Bk_draws_the_walls_the_back_and_a_board_as_flat_panels_with_the_summary_note()
         Dim db = NewDrawing()
         Dim c = Prepared(db)
+        c.Buckle2B = 30 : c.Buckle2J = 80 : c.Buckle2WH = 10 : c.Buckle2_Width = 12 : c.Buckle2_Width_reserve = 2
+        c.Buckle2_kle_reserve = 0.5 : c.Buckle2_kong = 2 : c.KaWei2 = 5
+        c.Share_Buckle2()
         c.leftWaiKuang()
         c.rightWaiKuang()
         c.lowerWaiKuang()
@@ -98,10 +101,11 @@ Public Class CabinetTests
         Dim grooves = All(Of Line)(db).Where(Function(l) Inside(l, 0, 342.8)).ToList()
         Assert.Equal({20.7, 322.1}, grooves.Select(Function(l) Math.Round(l.StartPoint.X, 6)).OrderBy(Function(x) x))
         Assert.All(grooves, Sub(l) Assert.Equal("图层3", l.Layer))
-        ' Five buckle slots where the board meets the left wall, at its height.
+        ' Where the board meets the left wall, at its height: five slots of buckle 1 and three of buckle 2.
         Dim slots = polys.Where(Function(p) p.ColorIndex = 1 AndAlso Inside(p, 0, 342.8)).ToList()
-        Assert.Equal(5, slots.Count)
-        Assert.All(slots, Sub(s) Assert.Equal(400 - 800 + 20 + 380 + 2, s.GeometricExtents.MinPoint.Y, 6))
+        Assert.Equal(5, slots.Where(Function(s) Math.Abs(s.GeometricExtents.MinPoint.Y - (400 - 800 + 20 + 380 + 2)) < 0.001).Count)
+        Assert.Equal(3, slots.Where(Function(s) Math.Abs(s.GeometricExtents.MinPoint.Y - (400 - 800 + 20 + 380 + 5)) < 0.001).Count)
+        Assert.Equal(8, slots.Count)
         Dim note = All(Of MText)(db).Single(Function(t) t.Text.Contains("展开面积"))
         Assert.Contains("材质: 201#", note.Text)
         Assert.Contains("总刨槽长度: ", note.Text)
