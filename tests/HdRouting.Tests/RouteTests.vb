@@ -5,13 +5,35 @@ Imports HdRouting
 
 ''' <summary>jmk's route unfolding, run behind the key check from getpolyortext.</summary>
 Public Class RouteTests
+    Implements IDisposable
     Private ReadOnly said As New IO.StringWriter
+    Private Shared ReadOnly file As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(route_open).Assembly.Location), "setting.xml")
+    Private ReadOnly keep As Byte() = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)
+
+    ''' <summary>The keys jmk and valrirel's parameter() read, with the values 012's REHDSET writes.</summary>
+    Private Shared ReadOnly Settings As XElement =
+        <Setting>
+            <Home Material="201"><Module2 RMthickness="0.5" K="0.33" NOpc="0" RMdmc="0" KandTH="1" Multiple="0.85" Half="0"/></Home>
+            <Page6 lineDZ="0" Dottedline="1" Dimdottedline="1" Cssmt="1" M304="0">
+                <Color Color1="255,255,255" Color2="255,0,0" Color3="255,165,0" Color4="0,255,0" Color5="0,255,0" Color6="255,0,0" Color7="50,205,50" Color8="127,255,0" Color9="127,255,0" Color10="255,0,0" Color11="255,0,0" DPColor1="255,0,0" DPColor2="255,0,0" DPColor3="255,0,0"/>
+                <Layer Layer1="图层1" Layer2="图层2" Layer3="图层3" Layer4="图层4" Bylayer1="0" Bylayer2="0" Bylayer3="0" Bylayer4="0"/>
+            </Page6>
+            <Page13 Ldmc="0" angle1="90" angle2="90" Length="1000" Chamfer="1" Haha="0"/>
+            <Page15 Value1="10" Value2="5" Value3="20" Value4="0" Useframe="0" UseST="1" Pcount="5" Dim="1" Precision="1" PrecisionINL="0"/>
+            <Page17 Color="0,255,64"/>
+            <Page18 Along="1" Alcor="1" Tal="2" EX="0" EXvalue="50" NUM="1" Prefix="A" Texthight="5" Smtt="20" Cnt="5" Hbex="0" HbexValue="5" HbG="0" HbGValue="2" CNCN="0" ROJoin="0" ROJoinPC="0" CirSn="0" ROJoinCir="0" Link="1" CIRsegmentation="2" CIRbend="0" CIRbend_Section="30" Rendering="1" Start="1" LenAndSet="1" ArcLenght="50"/>
+        </Setting>
 
     Public Sub New()
         Host.Output = said
+        Settings.Save(file)
     End Sub
 
-    ''' <summary>An L section (red face, white partner 2 inside) with its corner on the path start, the path given.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If keep Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllBytes(file, keep)
+    End Sub
+
+    ''' <summary>An L section (red face, white partner 2 inside) and the path, selected, then the placement point.</summary>
     Private Shared Function Drawing(path As Entity, ParamArray section As Double()) As Database
         Dim db = NewDrawing()
         Dim red = Poly(False, section(0), section(1), section(2), section(3), section(4), section(5))
@@ -21,18 +43,16 @@ Public Class RouteTests
         Return db
     End Function
 
-    ''' <summary>A path along +X for 800, a quarter bend of radius 200, then up for 600.</summary>
+    ''' <summary>A path along +X for 800, a quarter bend of radius 200, then up for 600; the section's corner on its start.</summary>
     Private Shared Function BentRoute() As Database
         Dim path = Poly(False, 0, 60, 800, 60, 1000, 260, 1000, 860)
         path.SetBulgeAt(1, Math.Tan(Math.PI / 8))
         Return Drawing(path, 40, 60, 0, 60, 0, 0, 40, 58, 2, 58, 2, 0)
     End Function
 
-    Private Shared Function Run(along As Integer) As route_open
-        Dim ro As New route_open With {.along = along}
-        ro.getpolyortext()
-        Return ro
-    End Function
+    Private Shared Sub Run(along As Integer)
+        Call New route_open With {.along = along}.getpolyortext()
+    End Sub
 
     Private Shared Function Measured(db As Database) As List(Of Double)
         Return All(Of Dimension)(db).Select(Function(d) Math.Round(d.Measurement, 2)).ToList()
@@ -43,13 +63,13 @@ Public Class RouteTests
         Dim db = BentRoute()
         Run(1)
         Dim texts = All(Of MText)(db).Select(Function(t) t.Contents).ToList()
-        Assert.Equal(2, texts.Where(Function(t) t = "A").Count())         ' on the path and on its strip
-        Assert.Equal(2, texts.Where(Function(t) t = "B").Count())         ' on the path and as the bend's sheet title
+        Assert.Equal(2, texts.Where(Function(t) t = "A").Count())    ' on the path and on its strip
+        Assert.Equal(2, texts.Where(Function(t) t = "B").Count())    ' on the path and as the bend's sheet title
         Assert.Contains("C", texts)
         Dim dims = Measured(db)
-        Assert.Contains(800.0, dims)                              ' the straights keep the path's lengths
+        Assert.Contains(800.0, dims)                                  ' the straights keep the path's lengths
         Assert.Contains(600.0, dims)
-        Assert.Contains(Math.Round(Math.PI / 2 * 201, 2), dims)  ' the bend's strip: the quarter bend at the sheet's middle
+        Assert.Contains(Math.Round(Math.PI / 2 * 201, 2), dims)       ' the bend's strip: the quarter bend at the sheet's middle
         Assert.Single(All(Of Entity)(db).OfType(Of SweptSurface)())
     End Sub
 
@@ -70,8 +90,7 @@ Public Class RouteTests
 
     <Fact>
     Public Sub A_circle_path_is_cut_into_the_set_number_of_pieces()
-        Dim file = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(route_open).Assembly.Location), "setting.xml")
-        Dim n = CInt(Xml.Linq.XDocument.Load(file).Root.Element("Page18").Attribute("CIRsegmentation").Value)
+        Dim n = CInt(Settings.<Page18>.@CIRsegmentation)
         Dim db = Drawing(New Circle(Point3d.Origin, Vector3d.ZAxis, 500), 460, 60, 500, 60, 500, 0, 460, 58, 498, 58, 498, 0)
         Run(1)
         Assert.Contains("当前材料下料" & n & "份", All(Of MText)(db).Select(Function(t) t.Contents))
