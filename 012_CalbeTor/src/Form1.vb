@@ -229,7 +229,8 @@ Public Class Form1
             End If
             ' Setting SelectedIndex above raises ComboBox1_SelectedIndexChanged when the index
             ' changes. That handler clears Panel7 and calls this method again before the loop
-            ' below runs.
+            ' below runs, so the page is cleared once more before it is built.
+            Panel7.Controls.Clear()
             Dim value As String = ComboBox1.Items(ComboBox1.SelectedIndex)
             Dim pcnList As List(Of String) = s.GetPatname(value)
 
@@ -836,6 +837,7 @@ Public Class Form1
         If mD8.FindD8(0, "FC8BAF85E30E187B", KeyPath) <> 0 Then
             MessageBox.Show("未找到加密锁,请插入加密锁后，再进行操作。", "错误", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Application.Exit()
+            Return
         Else
             Dim s As New Setting
             Dim result As DialogResult = MessageBox.Show("是否确认重置所有参数设置？", "确认重置", MessageBoxButtons.YesNo, MessageBoxIcon.Question)
@@ -847,7 +849,7 @@ Public Class Form1
                 save("Pal", "", "6")
             End If
         End If
-        ' A new Form1 opens whatever the outcome. Its Load closes every other open form.
+        ' A new Form1 opens unless the key is missing. Its Load closes every other open form.
         Dim aaa As New Form1
         aaa.Show()
     End Sub

@@ -156,7 +156,7 @@ Public Class Form15
         save("Value3", "", TextBox10.Text)
         save("Value2", "", TextBox8.Text)
         save("Value1", "", TextBox7.Text)
-        save("Value1", "", TextBox7.Text)
+        save("Pcount", "", TextBox2.Text)
         ' Stores the list index, not the shown text, matching how Load reads it back.
         save("Precision", "", ComboBox1.SelectedIndex)
         Me.Close()

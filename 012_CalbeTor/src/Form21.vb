@@ -254,6 +254,7 @@ Public Class Form21
     ''' Items are appended without clearing.
     ''' </summary>
     Private Sub getCb(ByVal CB As ComboBox) '更新combox下拉选项
+        If CB.Items.Count > 0 Then Return
         CB.Items.Add("线性拉伸")
         CB.Items.Add("文字标签")
         CB.Items.Add("待更新")
