@@ -1099,6 +1099,10 @@ Public Class Form1
     End Sub
 
     Private Sub HdButton24_Click(sender As Object, e As EventArgs) Handles HdButton24.Click
+        Dim dir = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
+        form22Instance = New Form22 With {.TopMost = True}
+        form22Instance.PictureBox1.Image = form22Instance.GetDwgImage(New HDkeyen().HDDG(Path.Combine(dir, "template\" & ComboBox1.Text & ".HDP"), Path.Combine(dir, "Buckle\Buckle2")))
+        form22Instance.Show()
     End Sub
 
     Private Sub HdButton17_Click(sender As Object, e As EventArgs) Handles HdButton17.Click

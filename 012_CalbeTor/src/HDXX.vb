@@ -22,7 +22,7 @@ Public Class MicroJoint
         Dim wr = ed.GetDouble(wo)
         If wr.Status <> PromptStatus.OK Then Return
         Dim w As Double = wr.Value
-        Using doc.LockDocument, tr As Transaction = doc.Database.TransactionManager.StartTransaction()
+        Using tr As Transaction = doc.Database.TransactionManager.StartTransaction()
             Dim ms As BlockTableRecord = tr.GetObject(doc.Database.CurrentSpaceId, OpenMode.ForWrite)
             For Each id As ObjectId In sel.Value.GetObjectIds()
                 Dim pl As Polyline = tr.GetObject(id, OpenMode.ForRead)
