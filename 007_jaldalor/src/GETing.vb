@@ -40,6 +40,11 @@ Public Class GETing
             ' not stop this method.
             Exit Sub
         End If
+        HDdrawRun()
+    End Sub
+
+    ''' <summary>HDdraw after the key check.</summary>
+    Public Sub HDdrawRun()
 
         '获得参数------------------------------------------------------------
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -120,7 +125,6 @@ Public Class GETing
                 ' appended below.
                 br.Explode(dbobjcollcetion)
                 '单线判断
-                If Linear.Count > 0 Then
                     If Not dbobjcollcetion Is Nothing Then
                         If dbobjcollcetion.Count > 0 Then
                             ' Types are matched exactly. Subclasses and other entity kinds
@@ -149,7 +153,6 @@ Public Class GETing
                             Next
                         End If
                     End If
-                End If
 
                 '标注文字判断
                 If Labelpr.Count > 0 Then
@@ -201,6 +204,11 @@ Public Class GETing
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
+        HDdrawexRun()
+    End Sub
+
+    ''' <summary>HDdrawex after the key check.</summary>
+    Public Sub HDdrawexRun()
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
@@ -262,7 +270,7 @@ Public Class GETing
             Dim Length As Double
             ' It starts at the lowest double so the first measured height always replaces it.
             Dim Hightmax As Double = Double.MinValue
-            Do
+            Do While patnameList.Count > 0
                 For Each patn As Patname In patnameList
                     '开始获得数据--------------------------------------------------------------------- 
                     Dim hdtexc1 As New GETex
@@ -270,8 +278,7 @@ Public Class GETing
                     ' starts at 1, so the first row read is the one just below that cell.
                     Dim aw = hdtexc1.GetCellValueByPosition(docpath, patn.EXC.ro + Linenumber, patn.EXC.co)
                     ' A blank cell in any variable's column ends the batch for every drawing,
-                    ' and values already written for that row are dropped. This GoTo and the
-                    ' lineErr exit are the only ways out of the Do loop.
+                    ' and values already written for that row are dropped.
                     If aw = "" Then
                         GoTo vb
                     End If
@@ -418,7 +425,7 @@ Public Class GETing
                 Linenumber = Linenumber + 1
             Loop
 
-' This is reached only from the blank-cell GoTo. It removes the working files and then calls
+' It removes the working files and then calls
 ' Calculate.
 vb:
             System.IO.File.Delete(DWGPath)
