@@ -208,7 +208,7 @@ Public Class Buckle1
 
         For Each polylineData As List(Of Tuple(Of Point2d, Double)) In polylinesData
             sb.AppendLine("Polyline Start")
-            For Each data In polylineData
+            For Each data As Tuple(Of Point2d, Double) In polylineData
                 ' The numbers are formatted with the current culture, and the reader parses them
                 ' with the current culture too.
                 sb.AppendLine(String.Format("{0},{1},{2}", data.Item1.X, data.Item1.Y, data.Item2))

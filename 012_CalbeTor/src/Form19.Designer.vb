@@ -1,0 +1,347 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class Form19
+    Inherits System.Windows.Forms.Form
+
+    'Form 重写 Dispose，以清理组件列表。
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Windows 窗体设计器所必需的
+    Private components As System.ComponentModel.IContainer
+
+    '注意: 以下过程是 Windows 窗体设计器所必需的
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.TextBox1 = New System.Windows.Forms.TextBox()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.TextBox2 = New System.Windows.Forms.TextBox()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.TextBox3 = New System.Windows.Forms.TextBox()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.TextBox4 = New System.Windows.Forms.TextBox()
+        Me.Label5 = New System.Windows.Forms.Label()
+        Me.TextBox5 = New System.Windows.Forms.TextBox()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.TextBox6 = New System.Windows.Forms.TextBox()
+        Me.Label7 = New System.Windows.Forms.Label()
+        Me.TextBox7 = New System.Windows.Forms.TextBox()
+        Me.Label8 = New System.Windows.Forms.Label()
+        Me.TextBox8 = New System.Windows.Forms.TextBox()
+        Me.Label9 = New System.Windows.Forms.Label()
+        Me.TextBox9 = New System.Windows.Forms.TextBox()
+        Me.Label10 = New System.Windows.Forms.Label()
+        Me.TextBox10 = New System.Windows.Forms.TextBox()
+        Me.Label11 = New System.Windows.Forms.Label()
+        Me.TextBox11 = New System.Windows.Forms.TextBox()
+        Me.Label12 = New System.Windows.Forms.Label()
+        Me.TextBox12 = New System.Windows.Forms.TextBox()
+        Me.HdButtonRun = New CalbeTor.HDButton()
+        Me.HdButton13 = New CalbeTor.HDButton()
+        Me.HdButton14 = New CalbeTor.HDButton()
+        Me.SuspendLayout()
+        '
+        'Label1
+        '
+        Me.Label1.Location = New System.Drawing.Point(12, 18)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(170, 20)
+        Me.Label1.Text = "圆角："
+        '
+        'TextBox1
+        '
+        Me.TextBox1.Location = New System.Drawing.Point(187, 15)
+        Me.TextBox1.Name = "TextBox1"
+        Me.TextBox1.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox1.Tag = "/Setting/Page19/@R"
+        '
+        'Label2
+        '
+        Me.Label2.Location = New System.Drawing.Point(12, 50)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(170, 20)
+        Me.Label2.Text = "长度："
+        '
+        'TextBox2
+        '
+        Me.TextBox2.Location = New System.Drawing.Point(187, 47)
+        Me.TextBox2.Name = "TextBox2"
+        Me.TextBox2.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox2.Tag = "/Setting/Page19/@Length"
+        '
+        'Label3
+        '
+        Me.Label3.Location = New System.Drawing.Point(12, 82)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(170, 20)
+        Me.Label3.Text = "宽度："
+        '
+        'TextBox3
+        '
+        Me.TextBox3.Location = New System.Drawing.Point(187, 79)
+        Me.TextBox3.Name = "TextBox3"
+        Me.TextBox3.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox3.Tag = "/Setting/Page19/@Width"
+        '
+        'Label4
+        '
+        Me.Label4.Location = New System.Drawing.Point(12, 114)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(170, 20)
+        Me.Label4.Text = "Value1："
+        '
+        'TextBox4
+        '
+        Me.TextBox4.Location = New System.Drawing.Point(187, 111)
+        Me.TextBox4.Name = "TextBox4"
+        Me.TextBox4.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox4.Tag = "/Setting/Page19/@Value1"
+        '
+        'Label5
+        '
+        Me.Label5.Location = New System.Drawing.Point(12, 146)
+        Me.Label5.Name = "Label5"
+        Me.Label5.Size = New System.Drawing.Size(170, 20)
+        Me.Label5.Text = "Value2："
+        '
+        'TextBox5
+        '
+        Me.TextBox5.Location = New System.Drawing.Point(187, 143)
+        Me.TextBox5.Name = "TextBox5"
+        Me.TextBox5.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox5.Tag = "/Setting/Page19/@Value2"
+        '
+        'Label6
+        '
+        Me.Label6.Location = New System.Drawing.Point(12, 178)
+        Me.Label6.Name = "Label6"
+        Me.Label6.Size = New System.Drawing.Size(170, 20)
+        Me.Label6.Text = "Value3："
+        '
+        'TextBox6
+        '
+        Me.TextBox6.Location = New System.Drawing.Point(187, 175)
+        Me.TextBox6.Name = "TextBox6"
+        Me.TextBox6.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox6.Tag = "/Setting/Page19/@Value3"
+        '
+        'Label7
+        '
+        Me.Label7.Location = New System.Drawing.Point(12, 210)
+        Me.Label7.Name = "Label7"
+        Me.Label7.Size = New System.Drawing.Size(170, 20)
+        Me.Label7.Text = "Value4："
+        '
+        'TextBox7
+        '
+        Me.TextBox7.Location = New System.Drawing.Point(187, 207)
+        Me.TextBox7.Name = "TextBox7"
+        Me.TextBox7.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox7.Tag = "/Setting/Page19/@Value4"
+        '
+        'Label8
+        '
+        Me.Label8.Location = New System.Drawing.Point(12, 242)
+        Me.Label8.Name = "Label8"
+        Me.Label8.Size = New System.Drawing.Size(170, 20)
+        Me.Label8.Text = "类型："
+        '
+        'TextBox8
+        '
+        Me.TextBox8.Location = New System.Drawing.Point(187, 239)
+        Me.TextBox8.Name = "TextBox8"
+        Me.TextBox8.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox8.Tag = "/Setting/Page19/@Type"
+        '
+        'Label9
+        '
+        Me.Label9.Location = New System.Drawing.Point(12, 274)
+        Me.Label9.Name = "Label9"
+        Me.Label9.Size = New System.Drawing.Size(170, 20)
+        Me.Label9.Text = "板厚："
+        '
+        'TextBox9
+        '
+        Me.TextBox9.Location = New System.Drawing.Point(187, 271)
+        Me.TextBox9.Name = "TextBox9"
+        Me.TextBox9.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox9.Tag = "/Setting/Page19/@Thickness"
+        '
+        'Label10
+        '
+        Me.Label10.Location = New System.Drawing.Point(12, 306)
+        Me.Label10.Name = "Label10"
+        Me.Label10.Size = New System.Drawing.Size(170, 20)
+        Me.Label10.Text = "CC："
+        '
+        'TextBox10
+        '
+        Me.TextBox10.Location = New System.Drawing.Point(187, 303)
+        Me.TextBox10.Name = "TextBox10"
+        Me.TextBox10.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox10.Tag = "/Setting/Page19/@CC"
+        '
+        'Label11
+        '
+        Me.Label11.Location = New System.Drawing.Point(12, 338)
+        Me.Label11.Name = "Label11"
+        Me.Label11.Size = New System.Drawing.Size(170, 20)
+        Me.Label11.Text = "接入表格："
+        '
+        'TextBox11
+        '
+        Me.TextBox11.Location = New System.Drawing.Point(187, 335)
+        Me.TextBox11.Name = "TextBox11"
+        Me.TextBox11.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox11.Tag = "/Setting/Page19/@EX"
+        '
+        'Label12
+        '
+        Me.Label12.Location = New System.Drawing.Point(12, 370)
+        Me.Label12.Name = "Label12"
+        Me.Label12.Size = New System.Drawing.Size(170, 20)
+        Me.Label12.Text = "表格路径："
+        '
+        'TextBox12
+        '
+        Me.TextBox12.Location = New System.Drawing.Point(187, 367)
+        Me.TextBox12.Name = "TextBox12"
+        Me.TextBox12.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox12.Tag = "/Setting/Page19/@Path"
+        '
+        'HdButtonRun
+        '
+        Me.HdButtonRun.BackColor = System.Drawing.Color.SandyBrown
+        Me.HdButtonRun.BorderColor = System.Drawing.Color.Firebrick
+        Me.HdButtonRun.BorderPadding = 3
+        Me.HdButtonRun.BorderSize = 2
+        Me.HdButtonRun.CornerRadius = 20
+        Me.HdButtonRun.FlatAppearance.BorderSize = 0
+        Me.HdButtonRun.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.HdButtonRun.HoverBackColor = System.Drawing.Color.Salmon
+        Me.HdButtonRun.Location = New System.Drawing.Point(20, 409)
+        Me.HdButtonRun.Name = "HdButtonRun"
+        Me.HdButtonRun.Size = New System.Drawing.Size(150, 35)
+        Me.HdButtonRun.Text = "生成盒子"
+        Me.HdButtonRun.TextOffsetX = 0
+        Me.HdButtonRun.TextOffsetY = 0
+        Me.HdButtonRun.UseVisualStyleBackColor = False
+        '
+        'HdButton13
+        '
+        Me.HdButton13.BackColor = System.Drawing.Color.SandyBrown
+        Me.HdButton13.BorderColor = System.Drawing.Color.Firebrick
+        Me.HdButton13.BorderPadding = 3
+        Me.HdButton13.BorderSize = 2
+        Me.HdButton13.CornerRadius = 20
+        Me.HdButton13.FlatAppearance.BorderSize = 0
+        Me.HdButton13.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.HdButton13.HoverBackColor = System.Drawing.Color.Salmon
+        Me.HdButton13.Location = New System.Drawing.Point(20, 464)
+        Me.HdButton13.Name = "HdButton13"
+        Me.HdButton13.Size = New System.Drawing.Size(100, 35)
+        Me.HdButton13.Text = "确定"
+        Me.HdButton13.TextOffsetX = 0
+        Me.HdButton13.TextOffsetY = 0
+        Me.HdButton13.UseVisualStyleBackColor = False
+        '
+        'HdButton14
+        '
+        Me.HdButton14.BackColor = System.Drawing.Color.SandyBrown
+        Me.HdButton14.BorderColor = System.Drawing.Color.Firebrick
+        Me.HdButton14.BorderPadding = 3
+        Me.HdButton14.BorderSize = 2
+        Me.HdButton14.CornerRadius = 20
+        Me.HdButton14.FlatAppearance.BorderSize = 0
+        Me.HdButton14.FlatStyle = System.Windows.Forms.FlatStyle.Flat
+        Me.HdButton14.HoverBackColor = System.Drawing.Color.Salmon
+        Me.HdButton14.Location = New System.Drawing.Point(180, 464)
+        Me.HdButton14.Name = "HdButton14"
+        Me.HdButton14.Size = New System.Drawing.Size(100, 35)
+        Me.HdButton14.Text = "取消"
+        Me.HdButton14.TextOffsetX = 0
+        Me.HdButton14.TextOffsetY = 0
+        Me.HdButton14.UseVisualStyleBackColor = False
+        '
+        'Form19
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
+        Me.AcceptButton = Me.HdButton13
+        Me.CancelButton = Me.HdButton14
+        Me.BackColor = System.Drawing.SystemColors.Info
+        Me.ClientSize = New System.Drawing.Size(342, 519)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.TextBox1)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.TextBox2)
+        Me.Controls.Add(Me.Label3)
+        Me.Controls.Add(Me.TextBox3)
+        Me.Controls.Add(Me.Label4)
+        Me.Controls.Add(Me.TextBox4)
+        Me.Controls.Add(Me.Label5)
+        Me.Controls.Add(Me.TextBox5)
+        Me.Controls.Add(Me.Label6)
+        Me.Controls.Add(Me.TextBox6)
+        Me.Controls.Add(Me.Label7)
+        Me.Controls.Add(Me.TextBox7)
+        Me.Controls.Add(Me.Label8)
+        Me.Controls.Add(Me.TextBox8)
+        Me.Controls.Add(Me.Label9)
+        Me.Controls.Add(Me.TextBox9)
+        Me.Controls.Add(Me.Label10)
+        Me.Controls.Add(Me.TextBox10)
+        Me.Controls.Add(Me.Label11)
+        Me.Controls.Add(Me.TextBox11)
+        Me.Controls.Add(Me.Label12)
+        Me.Controls.Add(Me.TextBox12)
+        Me.Controls.Add(Me.HdButtonRun)
+        Me.Controls.Add(Me.HdButton13)
+        Me.Controls.Add(Me.HdButton14)
+        Me.Font = New System.Drawing.Font("黑体", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.MaximizeBox = False
+        Me.Name = "Form19"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "盒子"
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents TextBox5 As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents TextBox6 As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents TextBox7 As System.Windows.Forms.TextBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents TextBox8 As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents TextBox9 As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents TextBox10 As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents TextBox11 As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents TextBox12 As System.Windows.Forms.TextBox
+    Friend WithEvents HdButtonRun As HDButton
+    Friend WithEvents HdButton13 As HDButton
+    Friend WithEvents HdButton14 As HDButton
+End Class

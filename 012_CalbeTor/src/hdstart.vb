@@ -1,0 +1,41 @@
+Imports Autodesk.AutoCAD.Runtime
+
+''' <summary>
+''' The start of the main window and the look every dialog shares: the icon, the arrow images
+''' (Resources\, shipped in the DLL) and the font rendering. HD opens the main window; the dialogs
+''' call ShowCustomForm1 when they close.
+''' </summary>
+Public Class hdstart
+    <CommandMethod("HD")>
+    Public Sub HD()
+        ShowCustomForm1()
+    End Sub
+
+    ''' <summary>Shows the open main window, or a new one, before it returns.</summary>
+    Public Sub ShowCustomForm1()
+        Dim f = TryCast(Application.OpenForms("Form1"), Form1)
+        If f Is Nothing OrElse f.IsDisposed Then f = New Form1()
+        f.Show()
+        f.BringToFront()
+    End Sub
+
+    Public Sub SetSmoothFontForControls(parent As Control)
+        For Each c As Control In parent.Controls
+            If TypeOf c Is Label Then CType(c, Label).UseCompatibleTextRendering = True
+            If TypeOf c Is ButtonBase Then CType(c, ButtonBase).UseCompatibleTextRendering = True
+            SetSmoothFontForControls(c)
+        Next
+    End Sub
+
+    Public Function GETicon() As Icon
+        Using s = GetType(hdstart).Assembly.GetManifestResourceStream("HD.ico")
+            Return New Icon(s)
+        End Using
+    End Function
+
+    Public Function GETBitmap(name As String) As Image
+        Using s = GetType(hdstart).Assembly.GetManifestResourceStream(name)
+            Return New Bitmap(Image.FromStream(s))
+        End Using
+    End Function
+End Class
