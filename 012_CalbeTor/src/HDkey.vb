@@ -4,8 +4,8 @@ Imports System.Windows.Forms.ComponentModel.Com2Interop
 Public Class HDkey
     ' 生成的密钥和IV
 
-    Private Shared ReadOnly Key As Byte() = Convert.FromBase64String("BASE64_AES_KEY_PLACEHOLDER")
-    Private Shared ReadOnly IV As Byte() = Convert.FromBase64String("BASE64_AES_IV_PLACEHOLDER")
+    Private Shared ReadOnly Key As Byte() = Convert.FromBase64String("AAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAAA=")
+    Private Shared ReadOnly IV As Byte() = Convert.FromBase64String("AAAAAAAAAAAAAAAAAAAAAA==")
 
     Public Sub [Main]()
         Dim aesAlg = Aes.Create()
