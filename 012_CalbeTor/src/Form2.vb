@@ -1077,10 +1077,9 @@ Public Class Form2
         Next
         Dim sb As New System.Text.StringBuilder()
         For Each pt In pointsList1
-            ' Points are written with default number formatting, but the read pattern accepts only
-            ' digits, '.' and '-'. A value written with a comma decimal separator or in exponent
-            ' form will not match on the next read, and that line is dropped.
-            sb.AppendLine($"X: {pt.X}, Y: {pt.Y}, Z: {pt.Z}")
+            ' The read pattern accepts only digits, '.' and '-'. A value written with a comma
+            ' decimal separator will not match on the next read, and that line is dropped.
+            sb.AppendLine($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}")
         Next
         For Each depth In deepValues
             sb.AppendLine($"position: {depth.position}, value: {depth.value}")
@@ -1155,7 +1154,7 @@ Public Class Form2
         Next
         Dim sb As New System.Text.StringBuilder()
         For Each pt In pointsList
-            sb.AppendLine($"X: {pt.X}, Y: {pt.Y}, Z: {pt.Z}")
+            sb.AppendLine($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}")
         Next
         For Each depth In deepValues
             sb.AppendLine($"position: {depth.position}, value: {depth.value}")
@@ -1228,7 +1227,7 @@ Public Class Form2
         Next
         Dim sb As New System.Text.StringBuilder()
         For Each pt In pointsList
-            sb.AppendLine($"X: {pt.X}, Y: {pt.Y}, Z: {pt.Z}")
+            sb.AppendLine($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}")
         Next
         For Each depth In deepValues
             sb.AppendLine($"position: {depth.position}, value: {depth.value}")
@@ -1307,7 +1306,7 @@ Public Class Form2
         Next
         Dim sb As New System.Text.StringBuilder()
         For Each pt In pointsList1
-            sb.AppendLine($"X: {pt.X}, Y: {pt.Y}, Z: {pt.Z}")
+            sb.AppendLine($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}")
         Next
         For Each depth In deepValues
             sb.AppendLine($"position: {depth.position}, value: {depth.value}")

@@ -254,6 +254,7 @@ Public Class GETpat
             ' 使用 XmlDocument 类加载 XML 文件
             Dim doc As New Xml.XmlDocument
             doc.Load(filePath)
+            File.Delete(filePath)
             ' 搜索指定的节点
             Dim node As Xml.XmlNode = doc.SelectSingleNode(name)
             If node IsNot Nothing Then

@@ -418,8 +418,6 @@ Public Class GETent
         Dim nameList As New List(Of String)
         Dim filePath As String = Path.Combine(Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly().Location), "template\bth.xml")
 
-        ' Only AutoCAD runtime exceptions are caught, so a missing or malformed bth.xml throws to
-        ' the caller.
         Try
             Dim xmlDoc As New XmlDocument()
             xmlDoc.Load(filePath)
@@ -433,7 +431,7 @@ Public Class GETent
                     nameList.Add(attr.Value)
                 Next
             End If
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ' 错误处理
             Console.WriteLine("读取XML文件时出错: " & ex.Message)
         End Try

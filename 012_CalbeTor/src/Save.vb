@@ -299,11 +299,8 @@ Public Class Save
                         ' always evaluated. pointsYmax therefore needs at least as many vertices
                         ' as pointsYmin.
                         If ll.StartPoint = pointsYmin.Item(i) And ll.EndPoint = pointsYmax.Item(i) Or ll.EndPoint = pointsYmin.Item(i) And ll.StartPoint = pointsYmax.Item(i) Then '如果线段为i与i
-                            ' dp has no initializer, and a VB local keeps its value across loop
-                            ' passes. A line whose color matches none of the three settings
-                            ' records the previous matched depth, or 0 if there is none. If two
-                            ' settings share a color, the later check wins.
-                            Dim dp As Double
+                            ' If two settings share a color, the later check wins.
+                            Dim dp As Double = 0
                             If ll.ColorIndex = z1.position Then
                                 dp = z1.value
                             End If
@@ -330,7 +327,7 @@ Public Class Save
                 ' decimal separator follows machine settings.
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X}, Y: {point.Y}, Z: {point.Z}")
+                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
                 Next
                 For Each deep1 In deepList
                     M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
@@ -559,7 +556,7 @@ Public Class Save
                 For Each ll In Lin
                     For i As Integer = 0 To pointsYmin.Count - 1 'i依次从0开始
                         If ll.StartPoint = pointsYmin.Item(i) And ll.EndPoint = pointsYmax.Item(i) Or ll.EndPoint = pointsYmin.Item(i) And ll.StartPoint = pointsYmax.Item(i) Then '如果线段为i与i
-                            Dim dp As Double
+                            Dim dp As Double = 0
                             If ll.ColorIndex = z1.position Then
                                 dp = z1.value
                             End If
@@ -580,7 +577,7 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X}, Y: {point.Y}, Z: {point.Z}")
+                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
                 Next
                 For Each deep1 In deepList
                     M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
@@ -665,6 +662,11 @@ Public Class Save
             System.Windows.Forms.Application.Exit()
             Return
         End If
+        upperProfile()
+    End Sub
+
+    ''' <summary>SQW after the key check: reads the selection and writes upper\Public\upper.HDs.</summary>
+    Public Sub upperProfile()
         Dim z1 As New DEEP(GETvalue("Deepen1"), GETvalue("Value1"))
         Dim z2 As New DEEP(GETvalue("Deepen2"), GETvalue("Value2"))
         Dim z3 As New DEEP(GETvalue("Deepen3"), GETvalue("Value3"))
@@ -757,7 +759,7 @@ Public Class Save
                 For Each ll In Lin
                     For i As Integer = 0 To pointsYmin.Count - 1 'i依次从0开始
                         If ll.StartPoint = pointsYmin.Item(i) And ll.EndPoint = pointsYmax.Item(i) Or ll.EndPoint = pointsYmin.Item(i) And ll.StartPoint = pointsYmax.Item(i) Then '如果线段为i与i
-                            Dim dp As Double
+                            Dim dp As Double = 0
                             If ll.ColorIndex = z1.position Then
                                 dp = z1.value
                             End If
@@ -778,7 +780,7 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X}, Y: {point.Y}, Z: {point.Z}")
+                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
                 Next
                 For Each deep1 In deepList
                     M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
@@ -940,7 +942,7 @@ Public Class Save
                 For Each ll In Lin
                     For i As Integer = 0 To pointsYmin.Count - 1 'i依次从0开始
                         If ll.StartPoint = pointsYmin.Item(i) And ll.EndPoint = pointsYmax.Item(i) Or ll.EndPoint = pointsYmin.Item(i) And ll.StartPoint = pointsYmax.Item(i) Then '如果线段为i与i
-                            Dim dp As Double
+                            Dim dp As Double = 0
                             If ll.ColorIndex = z1.position Then
                                 dp = z1.value
                             End If
@@ -960,7 +962,7 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X}, Y: {point.Y}, Z: {point.Z}")
+                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
                 Next
                 For Each deep1 In deepList
                     M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
@@ -1125,7 +1127,7 @@ Public Class Save
                         ' Both sides are always evaluated, so pointsY_2 needs at least as many
                         ' vertices as pointsY_1.
                         If ll.StartPoint = pointsY_1.Item(i) And ll.EndPoint = pointsY_2.Item(i) Or ll.EndPoint = pointsY_1.Item(i) And ll.StartPoint = pointsY_2.Item(i) Then '如果线段为i与i
-                            Dim dp As Double
+                            Dim dp As Double = 0
                             If ll.ColorIndex = z1.position Then
                                 dp = z1.value
                             End If
@@ -1148,7 +1150,7 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsY_1
-                    M1.AppendLine($"X: {point.X}, Y: {point.Y}, Z: {point.Z}")
+                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
                 Next
                 For Each deep1 In deepList
                     M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
@@ -1309,7 +1311,7 @@ Public Class Save
                 For Each ll In Lin
                     For i As Integer = 0 To pointsY_1.Count - 1 'i依次从0开始
                         If ll.StartPoint = pointsY_1.Item(i) And ll.EndPoint = pointsY_2.Item(i) Or ll.EndPoint = pointsY_1.Item(i) And ll.StartPoint = pointsY_2.Item(i) Then '如果线段为i与i
-                            Dim dp As Double
+                            Dim dp As Double = 0
                             If ll.ColorIndex = z1.position Then
                                 dp = z1.value
                             End If
@@ -1330,7 +1332,7 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsY_1
-                    M1.AppendLine($"X: {point.X}, Y: {point.Y}, Z: {point.Z}")
+                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
                 Next
                 For Each deep1 In deepList
                     M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
@@ -1499,7 +1501,7 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X}, Y: {point.Y}, Z: {point.Z}")
+                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
                 Next
 
                 Dim encryptedData As String = HDkey.EncryptString(M1.ToString()) '加密

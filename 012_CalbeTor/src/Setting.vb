@@ -220,6 +220,7 @@ Public Class Setting
             ' 创建XmlDocument对象并加载XML文件
             Dim doc As New Xml.XmlDocument()
             doc.Load(filrfath)
+            IO.File.Delete(filrfath)
 
             ' 查找包含文件路径的元素
             Dim node As Xml.XmlNode = doc.SelectSingleNode(name)
@@ -793,6 +794,7 @@ Public Class Setting
             ' 创建XmlDocument对象并加载XML文件
             Dim doc As New Xml.XmlDocument()
             doc.Load(homeHDP)
+            IO.File.Delete(homeHDP)
 
             ' 查询所有Patname节点
             Dim nodes As Xml.XmlNodeList = doc.SelectNodes("//Patname")
@@ -897,6 +899,7 @@ Public Class Setting
         ' 加载XML文档
         Dim doc As New Xml.XmlDocument()
         doc.Load(homeHDP)
+        IO.File.Delete(homeHDP)
 
         ' 查找所有Stty节点
         Dim sttyNodes As Xml.XmlNodeList = doc.SelectNodes("//Stty")

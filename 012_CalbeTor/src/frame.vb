@@ -5,7 +5,17 @@ Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.Runtime
 Imports System.Math
 Public Class frame
+    ''' <summary>The typed command: asks for the label and its height, then places it as fr does.</summary>
     <CommandMethod("HDframe")>
+    Public Sub HDframe()
+        Dim ed As Editor = Core.Application.DocumentManager.MdiActiveDocument.Editor
+        Dim txt = ed.GetString(New PromptStringOptions("请输入文字: ") With {.AllowSpaces = True})
+        If txt.Status <> PromptStatus.OK Then Exit Sub
+        Dim h = ed.GetDouble(New PromptDoubleOptions("请输入文字高度: ") With {.AllowNegative = False, .AllowZero = False})
+        If h.Status <> PromptStatus.OK Then Exit Sub
+        fr(txt.StringResult, h.Value)
+    End Sub
+
     Public Sub fr(txt As String, Texthight As Double)
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
