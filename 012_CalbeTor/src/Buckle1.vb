@@ -203,7 +203,11 @@ Public Class Buckle1
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
+        WritePolylinesData(polylinesData, filePath)
+    End Sub
 
+    ''' <summary>The write after the key check: the polylines as encrypted hex text.</summary>
+    Public Sub WritePolylinesData(ByVal polylinesData As List(Of List(Of Tuple(Of Point2d, Double))), ByVal filePath As String)
         Dim sb As New System.Text.StringBuilder()
 
         For Each polylineData As List(Of Tuple(Of Point2d, Double)) In polylinesData
@@ -245,7 +249,11 @@ Public Class Buckle1
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
+        BucklepreviewDraw()
+    End Sub
 
+    ''' <summary>HDFZC1 after the key check: places the stored buckle and its mirror at a picked point.</summary>
+    Public Sub BucklepreviewDraw()
 
         Dim form As New CalbeTor.Form4()
 
