@@ -40,7 +40,7 @@ Partial Class Form13
         '
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(170, 20)
+        Me.Label1.AutoSize = True
         Me.Label1.Text = "Ldmc："
         '
         'TextBox1
@@ -54,7 +54,7 @@ Partial Class Form13
         '
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(170, 20)
+        Me.Label2.AutoSize = True
         Me.Label2.Text = "角度1："
         '
         'TextBox2
@@ -68,7 +68,7 @@ Partial Class Form13
         '
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(170, 20)
+        Me.Label3.AutoSize = True
         Me.Label3.Text = "角度2："
         '
         'TextBox3
@@ -82,7 +82,7 @@ Partial Class Form13
         '
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(170, 20)
+        Me.Label4.AutoSize = True
         Me.Label4.Text = "长度："
         '
         'TextBox4
@@ -96,7 +96,7 @@ Partial Class Form13
         '
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(170, 20)
+        Me.Label5.AutoSize = True
         Me.Label5.Text = "倒角："
         '
         'TextBox5
@@ -110,7 +110,7 @@ Partial Class Form13
         '
         Me.Label6.Location = New System.Drawing.Point(12, 178)
         Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(170, 20)
+        Me.Label6.AutoSize = True
         Me.Label6.Text = "Haha："
         '
         'TextBox6

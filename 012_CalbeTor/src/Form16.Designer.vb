@@ -44,7 +44,7 @@ Partial Class Form16
         '
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(170, 20)
+        Me.Label1.AutoSize = True
         Me.Label1.Text = "槽宽："
         '
         'TextBox1
@@ -58,7 +58,7 @@ Partial Class Form16
         '
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(170, 20)
+        Me.Label2.AutoSize = True
         Me.Label2.Text = "孔边距："
         '
         'TextBox2
@@ -72,7 +72,7 @@ Partial Class Form16
         '
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(170, 20)
+        Me.Label3.AutoSize = True
         Me.Label3.Text = "孔数："
         '
         'TextBox3
@@ -86,7 +86,7 @@ Partial Class Form16
         '
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(170, 20)
+        Me.Label4.AutoSize = True
         Me.Label4.Text = "背板间距："
         '
         'TextBox4
@@ -100,7 +100,7 @@ Partial Class Form16
         '
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(170, 20)
+        Me.Label5.AutoSize = True
         Me.Label5.Text = "K_K："
         '
         'TextBox5
@@ -114,7 +114,7 @@ Partial Class Form16
         '
         Me.Label6.Location = New System.Drawing.Point(12, 178)
         Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(170, 20)
+        Me.Label6.AutoSize = True
         Me.Label6.Text = "HK："
         '
         'TextBox6
@@ -128,7 +128,7 @@ Partial Class Form16
         '
         Me.Label7.Location = New System.Drawing.Point(12, 210)
         Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(170, 20)
+        Me.Label7.AutoSize = True
         Me.Label7.Text = "HK_HK："
         '
         'TextBox7
@@ -142,7 +142,7 @@ Partial Class Form16
         '
         Me.Label8.Location = New System.Drawing.Point(12, 242)
         Me.Label8.Name = "Label8"
-        Me.Label8.Size = New System.Drawing.Size(170, 20)
+        Me.Label8.AutoSize = True
         Me.Label8.Text = "J_J："
         '
         'TextBox8

@@ -78,7 +78,7 @@ Partial Class Form18
         '
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(170, 20)
+        Me.Label1.AutoSize = True
         Me.Label1.Text = "Along："
         '
         'TextBox1
@@ -92,7 +92,7 @@ Partial Class Form18
         '
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(170, 20)
+        Me.Label2.AutoSize = True
         Me.Label2.Text = "Alcor："
         '
         'TextBox2
@@ -106,7 +106,7 @@ Partial Class Form18
         '
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(170, 20)
+        Me.Label3.AutoSize = True
         Me.Label3.Text = "Tal："
         '
         'TextBox3
@@ -120,7 +120,7 @@ Partial Class Form18
         '
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(170, 20)
+        Me.Label4.AutoSize = True
         Me.Label4.Text = "EX："
         '
         'TextBox4
@@ -134,7 +134,7 @@ Partial Class Form18
         '
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(170, 20)
+        Me.Label5.AutoSize = True
         Me.Label5.Text = "EXvalue："
         '
         'TextBox5
@@ -148,7 +148,7 @@ Partial Class Form18
         '
         Me.Label6.Location = New System.Drawing.Point(12, 178)
         Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(170, 20)
+        Me.Label6.AutoSize = True
         Me.Label6.Text = "NUM："
         '
         'TextBox6
@@ -162,7 +162,7 @@ Partial Class Form18
         '
         Me.Label7.Location = New System.Drawing.Point(12, 210)
         Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(170, 20)
+        Me.Label7.AutoSize = True
         Me.Label7.Text = "Prefix："
         '
         'TextBox7
@@ -176,7 +176,7 @@ Partial Class Form18
         '
         Me.Label8.Location = New System.Drawing.Point(12, 242)
         Me.Label8.Name = "Label8"
-        Me.Label8.Size = New System.Drawing.Size(170, 20)
+        Me.Label8.AutoSize = True
         Me.Label8.Text = "Texthight："
         '
         'TextBox8
@@ -190,7 +190,7 @@ Partial Class Form18
         '
         Me.Label9.Location = New System.Drawing.Point(12, 274)
         Me.Label9.Name = "Label9"
-        Me.Label9.Size = New System.Drawing.Size(170, 20)
+        Me.Label9.AutoSize = True
         Me.Label9.Text = "Smtt："
         '
         'TextBox9
@@ -204,7 +204,7 @@ Partial Class Form18
         '
         Me.Label10.Location = New System.Drawing.Point(12, 306)
         Me.Label10.Name = "Label10"
-        Me.Label10.Size = New System.Drawing.Size(170, 20)
+        Me.Label10.AutoSize = True
         Me.Label10.Text = "Cnt："
         '
         'TextBox10
@@ -218,7 +218,7 @@ Partial Class Form18
         '
         Me.Label11.Location = New System.Drawing.Point(12, 338)
         Me.Label11.Name = "Label11"
-        Me.Label11.Size = New System.Drawing.Size(170, 20)
+        Me.Label11.AutoSize = True
         Me.Label11.Text = "Hbex："
         '
         'TextBox11
@@ -232,7 +232,7 @@ Partial Class Form18
         '
         Me.Label12.Location = New System.Drawing.Point(12, 370)
         Me.Label12.Name = "Label12"
-        Me.Label12.Size = New System.Drawing.Size(170, 20)
+        Me.Label12.AutoSize = True
         Me.Label12.Text = "HbexValue："
         '
         'TextBox12
@@ -246,7 +246,7 @@ Partial Class Form18
         '
         Me.Label13.Location = New System.Drawing.Point(12, 402)
         Me.Label13.Name = "Label13"
-        Me.Label13.Size = New System.Drawing.Size(170, 20)
+        Me.Label13.AutoSize = True
         Me.Label13.Text = "HbG："
         '
         'TextBox13
@@ -260,7 +260,7 @@ Partial Class Form18
         '
         Me.Label14.Location = New System.Drawing.Point(342, 18)
         Me.Label14.Name = "Label14"
-        Me.Label14.Size = New System.Drawing.Size(170, 20)
+        Me.Label14.AutoSize = True
         Me.Label14.Text = "HbGValue："
         '
         'TextBox14
@@ -274,7 +274,7 @@ Partial Class Form18
         '
         Me.Label15.Location = New System.Drawing.Point(342, 50)
         Me.Label15.Name = "Label15"
-        Me.Label15.Size = New System.Drawing.Size(170, 20)
+        Me.Label15.AutoSize = True
         Me.Label15.Text = "CNCN："
         '
         'TextBox15
@@ -288,7 +288,7 @@ Partial Class Form18
         '
         Me.Label16.Location = New System.Drawing.Point(342, 82)
         Me.Label16.Name = "Label16"
-        Me.Label16.Size = New System.Drawing.Size(170, 20)
+        Me.Label16.AutoSize = True
         Me.Label16.Text = "ROJoin："
         '
         'TextBox16
@@ -302,7 +302,7 @@ Partial Class Form18
         '
         Me.Label17.Location = New System.Drawing.Point(342, 114)
         Me.Label17.Name = "Label17"
-        Me.Label17.Size = New System.Drawing.Size(170, 20)
+        Me.Label17.AutoSize = True
         Me.Label17.Text = "ROJoinPC："
         '
         'TextBox17
@@ -316,7 +316,7 @@ Partial Class Form18
         '
         Me.Label18.Location = New System.Drawing.Point(342, 146)
         Me.Label18.Name = "Label18"
-        Me.Label18.Size = New System.Drawing.Size(170, 20)
+        Me.Label18.AutoSize = True
         Me.Label18.Text = "CirSn："
         '
         'TextBox18
@@ -330,7 +330,7 @@ Partial Class Form18
         '
         Me.Label19.Location = New System.Drawing.Point(342, 178)
         Me.Label19.Name = "Label19"
-        Me.Label19.Size = New System.Drawing.Size(170, 20)
+        Me.Label19.AutoSize = True
         Me.Label19.Text = "Link："
         '
         'TextBox19
@@ -344,7 +344,7 @@ Partial Class Form18
         '
         Me.Label20.Location = New System.Drawing.Point(342, 210)
         Me.Label20.Name = "Label20"
-        Me.Label20.Size = New System.Drawing.Size(170, 20)
+        Me.Label20.AutoSize = True
         Me.Label20.Text = "CIRbend："
         '
         'TextBox20
@@ -358,7 +358,7 @@ Partial Class Form18
         '
         Me.Label21.Location = New System.Drawing.Point(342, 242)
         Me.Label21.Name = "Label21"
-        Me.Label21.Size = New System.Drawing.Size(170, 20)
+        Me.Label21.AutoSize = True
         Me.Label21.Text = "CIRbend_Section："
         '
         'TextBox21
@@ -372,7 +372,7 @@ Partial Class Form18
         '
         Me.Label22.Location = New System.Drawing.Point(342, 274)
         Me.Label22.Name = "Label22"
-        Me.Label22.Size = New System.Drawing.Size(170, 20)
+        Me.Label22.AutoSize = True
         Me.Label22.Text = "Rendering："
         '
         'TextBox22
@@ -386,7 +386,7 @@ Partial Class Form18
         '
         Me.Label23.Location = New System.Drawing.Point(342, 306)
         Me.Label23.Name = "Label23"
-        Me.Label23.Size = New System.Drawing.Size(170, 20)
+        Me.Label23.AutoSize = True
         Me.Label23.Text = "Start："
         '
         'TextBox23
@@ -400,7 +400,7 @@ Partial Class Form18
         '
         Me.Label24.Location = New System.Drawing.Point(342, 338)
         Me.Label24.Name = "Label24"
-        Me.Label24.Size = New System.Drawing.Size(170, 20)
+        Me.Label24.AutoSize = True
         Me.Label24.Text = "LenAndSet："
         '
         'TextBox24
@@ -414,7 +414,7 @@ Partial Class Form18
         '
         Me.Label25.Location = New System.Drawing.Point(342, 370)
         Me.Label25.Name = "Label25"
-        Me.Label25.Size = New System.Drawing.Size(170, 20)
+        Me.Label25.AutoSize = True
         Me.Label25.Text = "ArcLenght："
         '
         'TextBox25

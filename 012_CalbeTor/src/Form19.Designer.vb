@@ -53,7 +53,7 @@ Partial Class Form19
         '
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(170, 20)
+        Me.Label1.AutoSize = True
         Me.Label1.Text = "圆角："
         '
         'TextBox1
@@ -67,7 +67,7 @@ Partial Class Form19
         '
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(170, 20)
+        Me.Label2.AutoSize = True
         Me.Label2.Text = "长度："
         '
         'TextBox2
@@ -81,7 +81,7 @@ Partial Class Form19
         '
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(170, 20)
+        Me.Label3.AutoSize = True
         Me.Label3.Text = "宽度："
         '
         'TextBox3
@@ -95,7 +95,7 @@ Partial Class Form19
         '
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(170, 20)
+        Me.Label4.AutoSize = True
         Me.Label4.Text = "Value1："
         '
         'TextBox4
@@ -109,7 +109,7 @@ Partial Class Form19
         '
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(170, 20)
+        Me.Label5.AutoSize = True
         Me.Label5.Text = "Value2："
         '
         'TextBox5
@@ -123,7 +123,7 @@ Partial Class Form19
         '
         Me.Label6.Location = New System.Drawing.Point(12, 178)
         Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(170, 20)
+        Me.Label6.AutoSize = True
         Me.Label6.Text = "Value3："
         '
         'TextBox6
@@ -137,7 +137,7 @@ Partial Class Form19
         '
         Me.Label7.Location = New System.Drawing.Point(12, 210)
         Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(170, 20)
+        Me.Label7.AutoSize = True
         Me.Label7.Text = "Value4："
         '
         'TextBox7
@@ -151,7 +151,7 @@ Partial Class Form19
         '
         Me.Label8.Location = New System.Drawing.Point(12, 242)
         Me.Label8.Name = "Label8"
-        Me.Label8.Size = New System.Drawing.Size(170, 20)
+        Me.Label8.AutoSize = True
         Me.Label8.Text = "类型："
         '
         'TextBox8
@@ -165,7 +165,7 @@ Partial Class Form19
         '
         Me.Label9.Location = New System.Drawing.Point(12, 274)
         Me.Label9.Name = "Label9"
-        Me.Label9.Size = New System.Drawing.Size(170, 20)
+        Me.Label9.AutoSize = True
         Me.Label9.Text = "板厚："
         '
         'TextBox9
@@ -179,7 +179,7 @@ Partial Class Form19
         '
         Me.Label10.Location = New System.Drawing.Point(12, 306)
         Me.Label10.Name = "Label10"
-        Me.Label10.Size = New System.Drawing.Size(170, 20)
+        Me.Label10.AutoSize = True
         Me.Label10.Text = "CC："
         '
         'TextBox10
@@ -193,7 +193,7 @@ Partial Class Form19
         '
         Me.Label11.Location = New System.Drawing.Point(12, 338)
         Me.Label11.Name = "Label11"
-        Me.Label11.Size = New System.Drawing.Size(170, 20)
+        Me.Label11.AutoSize = True
         Me.Label11.Text = "接入表格："
         '
         'TextBox11
@@ -207,7 +207,7 @@ Partial Class Form19
         '
         Me.Label12.Location = New System.Drawing.Point(12, 370)
         Me.Label12.Name = "Label12"
-        Me.Label12.Size = New System.Drawing.Size(170, 20)
+        Me.Label12.AutoSize = True
         Me.Label12.Text = "表格路径："
         '
         'TextBox12

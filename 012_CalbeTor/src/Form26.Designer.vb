@@ -43,7 +43,7 @@ Partial Class Form26
         '
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(170, 20)
+        Me.Label1.AutoSize = True
         Me.Label1.Text = "Slot："
         '
         'TextBox1
@@ -57,7 +57,7 @@ Partial Class Form26
         '
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(170, 20)
+        Me.Label2.AutoSize = True
         Me.Label2.Text = "Slotvalue："
         '
         'TextBox2
@@ -71,7 +71,7 @@ Partial Class Form26
         '
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(170, 20)
+        Me.Label3.AutoSize = True
         Me.Label3.Text = "JTSlot："
         '
         'TextBox3
@@ -85,7 +85,7 @@ Partial Class Form26
         '
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(170, 20)
+        Me.Label4.AutoSize = True
         Me.Label4.Text = "Aid_H："
         '
         'TextBox4
@@ -99,7 +99,7 @@ Partial Class Form26
         '
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(170, 20)
+        Me.Label5.AutoSize = True
         Me.Label5.Text = "Aid_V："
         '
         'TextBox5
@@ -113,7 +113,7 @@ Partial Class Form26
         '
         Me.Label6.Location = New System.Drawing.Point(12, 178)
         Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(170, 20)
+        Me.Label6.AutoSize = True
         Me.Label6.Text = "ErrMG："
         '
         'TextBox6
@@ -127,7 +127,7 @@ Partial Class Form26
         '
         Me.Label7.Location = New System.Drawing.Point(12, 210)
         Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(170, 20)
+        Me.Label7.AutoSize = True
         Me.Label7.Text = "PCLP："
         '
         'TextBox7

@@ -66,7 +66,7 @@ Partial Class Form4
         '
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(170, 20)
+        Me.Label1.AutoSize = True
         Me.Label1.Text = "卡扣孔宽："
         '
         'TextBox1
@@ -80,7 +80,7 @@ Partial Class Form4
         '
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(170, 20)
+        Me.Label2.AutoSize = True
         Me.Label2.Text = "卡扣1高度："
         '
         'TextBox2
@@ -94,7 +94,7 @@ Partial Class Form4
         '
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(170, 20)
+        Me.Label3.AutoSize = True
         Me.Label3.Text = "卡扣1按料厚："
         '
         'TextBox3
@@ -108,7 +108,7 @@ Partial Class Form4
         '
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(170, 20)
+        Me.Label4.AutoSize = True
         Me.Label4.Text = "卡扣1间距："
         '
         'TextBox4
@@ -122,7 +122,7 @@ Partial Class Form4
         '
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(170, 20)
+        Me.Label5.AutoSize = True
         Me.Label5.Text = "卡扣1边距："
         '
         'TextBox5
@@ -136,7 +136,7 @@ Partial Class Form4
         '
         Me.Label6.Location = New System.Drawing.Point(12, 178)
         Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(170, 20)
+        Me.Label6.AutoSize = True
         Me.Label6.Text = "卡扣1孔宽加量："
         '
         'TextBox6
@@ -150,7 +150,7 @@ Partial Class Form4
         '
         Me.Label7.Location = New System.Drawing.Point(12, 210)
         Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(170, 20)
+        Me.Label7.AutoSize = True
         Me.Label7.Text = "卡扣1宽度预留："
         '
         'TextBox7
@@ -164,7 +164,7 @@ Partial Class Form4
         '
         Me.Label8.Location = New System.Drawing.Point(12, 242)
         Me.Label8.Name = "Label8"
-        Me.Label8.Size = New System.Drawing.Size(170, 20)
+        Me.Label8.AutoSize = True
         Me.Label8.Text = "卡扣1高度预留："
         '
         'TextBox8
@@ -178,7 +178,7 @@ Partial Class Form4
         '
         Me.Label9.Location = New System.Drawing.Point(12, 274)
         Me.Label9.Name = "Label9"
-        Me.Label9.Size = New System.Drawing.Size(170, 20)
+        Me.Label9.AutoSize = True
         Me.Label9.Text = "卡扣1方向："
         '
         'TextBox9
@@ -192,7 +192,7 @@ Partial Class Form4
         '
         Me.Label10.Location = New System.Drawing.Point(342, 18)
         Me.Label10.Name = "Label10"
-        Me.Label10.Size = New System.Drawing.Size(170, 20)
+        Me.Label10.AutoSize = True
         Me.Label10.Text = "卡扣2高度："
         '
         'TextBox10
@@ -206,7 +206,7 @@ Partial Class Form4
         '
         Me.Label11.Location = New System.Drawing.Point(342, 50)
         Me.Label11.Name = "Label11"
-        Me.Label11.Size = New System.Drawing.Size(170, 20)
+        Me.Label11.AutoSize = True
         Me.Label11.Text = "卡扣2按料厚："
         '
         'TextBox11
@@ -220,7 +220,7 @@ Partial Class Form4
         '
         Me.Label12.Location = New System.Drawing.Point(342, 82)
         Me.Label12.Name = "Label12"
-        Me.Label12.Size = New System.Drawing.Size(170, 20)
+        Me.Label12.AutoSize = True
         Me.Label12.Text = "卡扣2间距："
         '
         'TextBox12
@@ -234,7 +234,7 @@ Partial Class Form4
         '
         Me.Label13.Location = New System.Drawing.Point(342, 114)
         Me.Label13.Name = "Label13"
-        Me.Label13.Size = New System.Drawing.Size(170, 20)
+        Me.Label13.AutoSize = True
         Me.Label13.Text = "卡扣2边距："
         '
         'TextBox13
@@ -248,7 +248,7 @@ Partial Class Form4
         '
         Me.Label14.Location = New System.Drawing.Point(342, 146)
         Me.Label14.Name = "Label14"
-        Me.Label14.Size = New System.Drawing.Size(170, 20)
+        Me.Label14.AutoSize = True
         Me.Label14.Text = "卡扣2孔宽加量："
         '
         'TextBox14
@@ -262,7 +262,7 @@ Partial Class Form4
         '
         Me.Label15.Location = New System.Drawing.Point(342, 178)
         Me.Label15.Name = "Label15"
-        Me.Label15.Size = New System.Drawing.Size(170, 20)
+        Me.Label15.AutoSize = True
         Me.Label15.Text = "卡扣2宽度预留："
         '
         'TextBox15
@@ -276,7 +276,7 @@ Partial Class Form4
         '
         Me.Label16.Location = New System.Drawing.Point(342, 210)
         Me.Label16.Name = "Label16"
-        Me.Label16.Size = New System.Drawing.Size(170, 20)
+        Me.Label16.AutoSize = True
         Me.Label16.Text = "卡扣2高度预留："
         '
         'TextBox16
@@ -290,7 +290,7 @@ Partial Class Form4
         '
         Me.Label17.Location = New System.Drawing.Point(342, 242)
         Me.Label17.Name = "Label17"
-        Me.Label17.Size = New System.Drawing.Size(170, 20)
+        Me.Label17.AutoSize = True
         Me.Label17.Text = "卡扣2方向："
         '
         'TextBox17

@@ -52,7 +52,7 @@ Partial Class Form5
         '
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(170, 20)
+        Me.Label1.AutoSize = True
         Me.Label1.Text = "刨槽："
         '
         'TextBox1
@@ -66,7 +66,7 @@ Partial Class Form5
         '
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(170, 20)
+        Me.Label2.AutoSize = True
         Me.Label2.Text = "生成编号："
         '
         'TextBox2
@@ -80,7 +80,7 @@ Partial Class Form5
         '
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
-        Me.Label3.Size = New System.Drawing.Size(170, 20)
+        Me.Label3.AutoSize = True
         Me.Label3.Text = "编号文字："
         '
         'TextBox3
@@ -94,7 +94,7 @@ Partial Class Form5
         '
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
-        Me.Label4.Size = New System.Drawing.Size(170, 20)
+        Me.Label4.AutoSize = True
         Me.Label4.Text = "编号颜色："
         '
         'TextBox4
@@ -108,7 +108,7 @@ Partial Class Form5
         '
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(170, 20)
+        Me.Label5.AutoSize = True
         Me.Label5.Text = "编号前缀："
         '
         'TextBox5
@@ -122,7 +122,7 @@ Partial Class Form5
         '
         Me.Label6.Location = New System.Drawing.Point(12, 178)
         Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(170, 20)
+        Me.Label6.AutoSize = True
         Me.Label6.Text = "编号字高："
         '
         'TextBox6
@@ -136,7 +136,7 @@ Partial Class Form5
         '
         Me.Label7.Location = New System.Drawing.Point(12, 210)
         Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(170, 20)
+        Me.Label7.AutoSize = True
         Me.Label7.Text = "零件字高："
         '
         'TextBox7
@@ -150,7 +150,7 @@ Partial Class Form5
         '
         Me.Label8.Location = New System.Drawing.Point(12, 242)
         Me.Label8.Name = "Label8"
-        Me.Label8.Size = New System.Drawing.Size(170, 20)
+        Me.Label8.AutoSize = True
         Me.Label8.Text = "编号X偏移："
         '
         'TextBox8
@@ -164,7 +164,7 @@ Partial Class Form5
         '
         Me.Label9.Location = New System.Drawing.Point(12, 274)
         Me.Label9.Name = "Label9"
-        Me.Label9.Size = New System.Drawing.Size(170, 20)
+        Me.Label9.AutoSize = True
         Me.Label9.Text = "编号Y偏移："
         '
         'TextBox9
@@ -178,7 +178,7 @@ Partial Class Form5
         '
         Me.Label10.Location = New System.Drawing.Point(12, 306)
         Me.Label10.Name = "Label10"
-        Me.Label10.Size = New System.Drawing.Size(170, 20)
+        Me.Label10.AutoSize = True
         Me.Label10.Text = "线孔直径："
         '
         'TextBox10
@@ -192,7 +192,7 @@ Partial Class Form5
         '
         Me.Label11.Location = New System.Drawing.Point(12, 338)
         Me.Label11.Name = "Label11"
-        Me.Label11.Size = New System.Drawing.Size(170, 20)
+        Me.Label11.AutoSize = True
         Me.Label11.Text = "线孔间距："
         '
         'TextBox11
@@ -206,7 +206,7 @@ Partial Class Form5
         '
         Me.Label12.Location = New System.Drawing.Point(12, 370)
         Me.Label12.Name = "Label12"
-        Me.Label12.Size = New System.Drawing.Size(170, 20)
+        Me.Label12.AutoSize = True
         Me.Label12.Text = "线孔边距："
         '
         'TextBox12
