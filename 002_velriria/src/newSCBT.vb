@@ -116,12 +116,12 @@ Public Class newSCBT
                     ' the database.
                     tr.AddNewlyCreatedDBObject(layer, True)
                 End If
+                tr.Commit()
             Catch aa As Autodesk.AutoCAD.Runtime.Exception
                 doc.Editor.WriteMessage(("ErrorBZ: " & aa.Message + vbCrLf))
                 tr.Abort()
             End Try
 
-            tr.Commit()
         End Using
     End Sub
 
@@ -191,6 +191,11 @@ Public Class newSCBT
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
+        Call runScbt()
+    End Sub
+
+    ''' <summary>SDC behind the key check: settings, selection, placement point, then openW.</summary>
+    Public Sub runScbt()
         ' All sizes, colours and the layer name are fields filled by public_value, so it must run
         ' before openW.
         Call public_value()
@@ -1234,12 +1239,6 @@ Public Class newSCBT
                         Dim ew As Double = poly2.GeometricExtents.MaxPoint.Y - poly2.GeometricExtents.MinPoint.Y
                         showStart = New Point3d(ST.X + backTckWidth - Kong_BJ + K_K / 2, ST.Y + (poly2.GeometricExtents.MinPoint.Y - poly1.GeometricExtents.MinPoint.Y) - J_J / 2, 0)
                         allHoLe.Add(New HOLE(showStart, ew))
-                        ' In getV the slots for each touching T piece are added here as they are
-                        ' found, before the duplicate pass below.
-                        For Each rfd As Polyline In hole(-jianju + K_K, -Buk_w, ew + J_J, Hcount, showStart, 1)
-                            rfd.Closed = True
-                            result.Add(rfd)
-                        Next
                     End If
                 End If
             Next

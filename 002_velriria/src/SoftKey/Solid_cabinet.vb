@@ -216,7 +216,7 @@ Public Class Solid_cabinet
         Dim LastErr1 As Integer = mD8.FindD8(0, "FC8BAF85E30E187B", KeyPath)
         If LastErr1 <> 0 Then
             MessageBox.Show("未找到加密锁,请插入加密锁后，再进行操作。", "错误", MessageBoxButtons.OK, MessageBoxIcon.Error)
-            Application.Exit()
+            System.Windows.Forms.Application.Exit()
             Return
         Else
 

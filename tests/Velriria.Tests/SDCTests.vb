@@ -1,0 +1,92 @@
+Imports System.IO
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.Geometry
+Imports Autodesk.AutoCAD.StandIn
+Imports velriria
+
+''' <summary>SDC behind the key check (runScbt, or public_value then openW) with the settings' defaults: panel
+''' depth 300, back thickness 5, slot width 12, end margin 10, 3 slots, back spacing 100, clearance 3.</summary>
+Public Class SDCTests
+    ' A cabinet front 1000 x 600 with walls 20 thick, an upright from floor to top and a shelf from it to the right wall.
+    Private ReadOnly Outer As Polyline = Poly(True, 0, 0, 1000, 0, 1000, 600, 0, 600)
+    Private ReadOnly Inner As Polyline = Poly(True, 20, 20, 980, 20, 980, 580, 20, 580)
+    Private ReadOnly Shelf As Polyline = Poly(True, 510, 280, 980, 280, 980, 300, 510, 300)
+    Private ReadOnly Upright As Polyline = Poly(True, 490, 20, 510, 20, 510, 580, 490, 580)
+
+    ''' <summary>Each dimension as "x,y length", in the order drawn.</summary>
+    Private Shared Function Dims(db As Database) As String()
+        Return All(Of RotatedDimension)(db).Select(Function(d) $"{d.XLine1Point.X},{d.XLine1Point.Y} {d.Measurement}").ToArray()
+    End Function
+
+    ''' <summary>The open slot outlines drawn along an edge at x (vertical edge) or y (horizontal edge).</summary>
+    Private Shared Function Slots(db As Database, Optional x As Double = Double.NaN, Optional y As Double = Double.NaN) As List(Of Point3d)
+        Return All(Of Polyline)(db).Where(Function(p) Not p.Closed AndAlso (p.GetPoint3dAt(0).X = x OrElse p.GetPoint3dAt(0).Y = y)).Select(Function(p) p.GetPoint3dAt(0)).ToList()
+    End Function
+
+    <Fact>
+    Public Sub SDC_draws_side_panels_panels_3_and_4_the_back_panel_and_one_panel_per_piece()
+        Dim db = NewDrawing("ALL", "2000,0")
+        Add(db, Outer, Inner, Shelf, Upright)
+        Call New newSCBT().runScbt()
+        ' Two side panels 300 x 600 (the outer height), panels 3 and 4 300 x 960 (the inner width), the back
+        ' panel 1000 x 600, then the shelf's panel 300 x 470 and the upright's 300 x 560.
+        Assert.Equal({"2000,600 300", "2000,0 600", "2600,600 300", "2600,0 600",
+                      "3200,960 300", "3200,0 960", "3800,960 300", "3800,0 960",
+                      "4400,600 1000", "4400,0 600", "6000,470 300", "6000,0 470", "6600,560 300", "6600,0 560"}, Dims(db))
+        Dim drawn = All(Of Entity)(db).Where(Function(e) (TypeOf e Is Line OrElse TypeOf e Is Polyline) AndAlso e.GeometricExtents.MinPoint.X >= 2000).ToList()
+        Assert.All(drawn, Sub(e) Assert.Equal("图层1", e.Layer))
+        ' Mortises: the shelf's right end in side panel 2, the upright's head and foot in panels 3 and 4, the
+        ' shelf's and the upright's back tabs (5 each) in the back panel, the shelf's left end in the upright's panel.
+        Dim closed = drawn.OfType(Of Polyline)().Where(Function(p) p.Closed).Select(Function(p) p.GetPoint3dAt(0).X).ToList()
+        Dim inPanel = Function(x0 As Double, x1 As Double) closed.Where(Function(x) x >= x0 AndAlso x <= x1).Count()
+        Assert.Equal({0, 3, 3, 3, 10, 0, 3}, {inPanel(2000, 2300), inPanel(2600, 2900), inPanel(3200, 3500), inPanel(3800, 4100), inPanel(4400, 5400), inPanel(6000, 6300), inPanel(6600, 6900)})
+    End Sub
+
+    <Fact>
+    Public Sub End_slots_share_the_depth_evenly_and_back_slots_are_as_many_as_fit_centred()
+        Dim db = NewDrawing()
+        Dim low = Poly(True, 0, 0, 1000, 0, 1000, 570, 0, 570)
+        Dim sdc As New newSCBT()
+        sdc.public_value()
+        sdc.openW(low, Poly(True, 20, 20, 980, 20, 980, 550, 20, 550), New Point3d(2000, 0, 0), New List(Of Polyline), New List(Of Polyline))
+        ' Side panel 1's top edge: 3 slots 15 wide (12 + clearance 3), 8.5 from each end, 134 apart.
+        Assert.Equal({2008.5, 2142.5, 2276.5}, Slots(db, y:=570).Where(Function(p) p.X < 2300).Select(Function(p) p.X))
+        ' Its back edge: 6 slots at spacing 100 would need 572 of the 570, so 5, with 55 left at each end.
+        Assert.Equal({55.0, 167, 279, 391, 503}, Slots(db, x:=2300).Select(Function(p) p.Y))
+    End Sub
+
+    <Fact>
+    Public Sub With_Nob_there_is_no_back_panel_and_the_back_edges_are_straight()
+        Dim db = NewDrawing()
+        Add(db, Outer, Inner, Shelf, Upright)
+        Dim sdc As New newSCBT()
+        sdc.public_value()
+        sdc.Nob = True
+        sdc.openW(Outer, Inner, New Point3d(2000, 0, 0), New List(Of Polyline) From {Shelf}, New List(Of Polyline) From {Upright})
+        Assert.Equal({"2000,600 300", "2000,0 600", "2600,600 300", "2600,0 600",
+                      "3200,960 300", "3200,0 960", "3800,960 300", "3800,0 960",
+                      "4700,470 300", "4700,0 470", "5300,560 300", "5300,0 560"}, Dims(db))
+        Dim lines = All(Of Line)(db).Select(Function(l) $"{l.StartPoint.X},{l.StartPoint.Y} {l.EndPoint.X},{l.EndPoint.Y}").ToList()
+        Assert.Contains("2300,0 2300,600", lines)
+        Assert.Contains("2600,0 2600,600", lines)
+        Assert.Contains("4700,0 4700,470", lines)
+        Assert.Contains("5300,0 5300,560", lines)
+        Assert.DoesNotContain(All(Of Polyline)(db), Function(p) p.GeometricExtents.MaxPoint.X - p.GeometricExtents.MinPoint.X = 5)
+    End Sub
+
+    <Fact>
+    Public Sub Fewer_than_three_polylines_are_refused()
+        Dim db = NewDrawing("ALL", "2000,0")
+        Add(db, Outer, Inner)
+        Dim said As New StringWriter(), was = Host.Output
+        Host.Output = said
+        Try
+            Call New newSCBT().runScbt()
+        Finally
+            Host.Output = was
+        End Try
+        Assert.Contains("图形有误", said.ToString())
+        Assert.DoesNotContain("请选择放置位置", said.ToString())
+        Assert.Equal(2, All(Of Entity)(db).Count)
+    End Sub
+End Class
