@@ -1,0 +1,6 @@
+' velriria.SoftKey.D8 is the key driver of valrirel.dll (SoftKey/D8.vb), named in this part's namespace.
+Namespace SoftKey
+    Public Class D8
+        Inherits Global.valrirel.SoftKey.D8
+    End Class
+End Namespace
