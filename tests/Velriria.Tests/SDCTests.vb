@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Xml.Linq
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.StandIn
@@ -7,6 +8,29 @@ Imports velriria
 ''' <summary>SDC behind the key check (runScbt, or public_value then openW) with the settings' defaults: panel
 ''' depth 300, back thickness 5, slot width 12, end margin 10, 3 slots, back spacing 100, clearance 3.</summary>
 Public Class SDCTests
+    Implements IDisposable
+    Private Shared ReadOnly file As String = Path.Combine(Path.GetDirectoryName(GetType(newSCBT).Assembly.Location), "setting.xml")
+    Private ReadOnly keep As Byte() = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)
+
+    ''' <summary>The keys SDC reads, with the values 012's REHDSET writes.</summary>
+    Private Shared ReadOnly Settings As XElement =
+        <Setting>
+            <Home><Module3 Fdepth="300" Bthickness="5" Hea="0" Tea="0" Nob="0"/></Home>
+            <Page6>
+                <Color Color1="255,255,255" Color7="50,205,50" Color8="127,255,0" Color9="127,255,0"/>
+                <Layer Layer1="图层1"/>
+            </Page6>
+            <Page16 Value1="12" Value2="10" Value3="3" Value4="100" Value5="3" Value6="0.1" Value7="0.1" Value8="0.1"/>
+        </Setting>
+
+    Public Sub New()
+        Settings.Save(file)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If keep Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllBytes(file, keep)
+    End Sub
+
     ' A cabinet front 1000 x 600 with walls 20 thick, an upright from floor to top and a shelf from it to the right wall.
     Private ReadOnly Outer As Polyline = Poly(True, 0, 0, 1000, 0, 1000, 600, 0, 600)
     Private ReadOnly Inner As Polyline = Poly(True, 20, 20, 980, 20, 980, 580, 20, 580)
