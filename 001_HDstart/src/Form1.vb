@@ -25,6 +25,9 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' Mono measures a label of spaces as empty: keep the width of the designer text for the Paint handlers.
+        Label1.MinimumSize = Label1.Size
+        Label2.MinimumSize = Label2.Size
 
     End Sub
 
