@@ -14,11 +14,11 @@ Public Class TemplateDrawingTests
     Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(GETing).Assembly.Location)
     Private Shared ReadOnly SettingFile As String = Path.Combine(Dir, "setting.xml")
     Private Const Name As String = "h007测试模板"
-    Private ReadOnly savedSetting As String = If(File.Exists(SettingFile), File.ReadAllText(SettingFile), Nothing)
+    Private ReadOnly savedSetting As Byte() = If(File.Exists(SettingFile), File.ReadAllBytes(SettingFile), Nothing)
     Private ReadOnly xlsx As String = Path.Combine(Dir, "h007表格.xlsx")
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If savedSetting Is Nothing Then File.Delete(SettingFile) Else File.WriteAllText(SettingFile, savedSetting)
+        If savedSetting Is Nothing Then File.Delete(SettingFile) Else File.WriteAllBytes(SettingFile, savedSetting)
         File.Delete(TemplateFile)
         File.Delete(xlsx)
     End Sub
