@@ -26,7 +26,7 @@ Public Class Box
     Dim _type As Integer
     Dim _num As String
     Public Sheet_Metal As New Sheet_Metal
-    Public GT As New GETvalue
+    Public GT As New valrirel.GETvalue
     Property R() As Double
         Get
             R = _R
@@ -143,7 +143,12 @@ Public Class Box
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
-
+        startRun()
+    End Sub
+    ''' <summary>
+    ''' What HDbox does once the key is found.
+    ''' </summary>
+    Public Sub startRun()
         ' When EX is true, parts come from the spreadsheet at Path. When it is false, one part is
         ' read from Page19 into this instance.
         Dim GTBOOL As Boolean = GT.GETBoolean("Page19", "", "EX")
@@ -244,7 +249,7 @@ Public Class Box
                 Dim CELLstr As String = ex.GetCellValueByPosition(EXpath, EXco(i).ro + row1, EXco(i).co)
                 If CELLstr = "" Then
                     CELLnull = CELLnull + 1
-                ElseIf Not IsNumeric(CELLstr) And i < 9 And i > 0 Then
+                ElseIf Not IsNumeric(CELLstr) And i < 10 And i > 0 Then
                     CELLnull = 10
                     Exit For
                 End If
@@ -314,7 +319,7 @@ Public Class Box
                         End If
                 End Select
             Next
-            ' Only a row with all ten cells empty, or with non-numeric text in columns 1 to 8,
+            ' Only a row with all ten cells empty, or with non-numeric text in columns 1 to 9,
             ' ends the list. Nothing else stops the Do loop. A partly empty row is kept and its
             ' blanks take the Page19 values.
             If CELLnull = 10 Then
@@ -1162,6 +1167,11 @@ Public Class Box
             Entitys.Add(LeftUpArcEnArc)
             Entitys.Add(RightUpArcEnArc)
         End If
+        For Each piece As Entity In New Entity() {leftUp, clones, clonesx, clonesy, Lefttopline, Righttopline, LeftUpArcEnLine, RightUpArcEnline, LeftUpArcEnArc, RightUpArcEnArc, LeftDowmLine, RightDowmLine}
+            piece.Layer = Sheet_Metal.layerName1
+            piece.ColorIndex = Sheet_Metal.acColor_JG
+            piece.Linetype = "Continuous"
+        Next
         Return Entitys
     End Function
     ''' <summary>
@@ -1322,6 +1332,11 @@ Public Class Box
         End If
         Dim LineHXline As Line = New Line(LineHX, st)
         Entitys.Add(LineHXline)
+        For Each piece As Entity In New Entity() {LineR1, LineR3, LineR2UP, LineR2, LineR3_2, LineR4UP, LineR4, LineR4_1, LineHXline}
+            piece.Layer = Sheet_Metal.layerName1
+            piece.ColorIndex = Sheet_Metal.acColor_JG
+            piece.Linetype = "Continuous"
+        Next
 
         ' Mirrors the tab lines to the right about x = startPoint.X. Cases 4 to 7 are skipped
         ' without a third fold, so only lines that were added get copied.

@@ -1075,7 +1075,7 @@ Public Class Box_tsm
             Return 0
         End If
         If correctoredir = False Then
-            [GET].ReversePolyline(Poly11)
+            Poly11 = [GET].ReversePolyline(Poly11)
         End If
 
         ' Rounding to 3 places lets walls of the same gauge compare equal in GetTWOSm.

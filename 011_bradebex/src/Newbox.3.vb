@@ -225,7 +225,7 @@ Partial Public Class Newbox
             ' DT2 instead.
             If j < p1st.Count - 1 Then
                 Dim uppoint3 As Point3d = TWpoly.outside2.GetPoint3dAt(p1st(j) + 2)
-                Call direction(uppoint1, uppoint2, uppoint3, openU_angel, openU_dir)
+                Call SM.direction(uppoint1, uppoint2, uppoint3, openU_angel, openU_dir)
                 ' Half of the supplement of the bend angle, so 120 gives 30.
                 openU_angel = (180 - openU_angel) / 2
             End If
@@ -283,16 +283,16 @@ Partial Public Class Newbox
                         If ROT_openEdge1.Count > 0 Then
                             Dim Arc_center1 As Point3d = CalculateExtendedIntersection(ROT_openEdge1(3), eld_rightline)
                             Dim Arcsnew As Arc = CreateCenteredArc(Arc_center1, ROT_openEdge1(3), eld_rightline, 1)
-                            Arcsnew.Layer = layerName1
-                            Arcsnew.ColorIndex = acColor_JG
+                            Arcsnew.Layer = SM.layerName1
+                            Arcsnew.ColorIndex = SM.acColor_JG
                             acBlkTblRec.AppendEntity(Arcsnew)
                             trans.AddNewlyCreatedDBObject(Arcsnew, True)
                         End If
                         If Allrightedges.Count > 0 Then
                             Dim Allrightedges_center2 As Point3d = CalculateExtendedIntersection(Allrightedges(3), eld_leftline)
                             Dim Arcsnew2 As Arc = CreateCenteredArc(Allrightedges_center2, Allrightedges(3), eld_leftline, 2)
-                            Arcsnew2.Layer = layerName1
-                            Arcsnew2.ColorIndex = acColor_JG
+                            Arcsnew2.Layer = SM.layerName1
+                            Arcsnew2.ColorIndex = SM.acColor_JG
                             acBlkTblRec.AppendEntity(Arcsnew2)
                             trans.AddNewlyCreatedDBObject(Arcsnew2, True)
                         End If
@@ -392,16 +392,16 @@ Partial Public Class Newbox
                         If ROT_openEdge1.Count > 0 Then
                             Dim Arc_center1 As Point3d = CalculateExtendedIntersection(ROT_openEdge1(2), eld_rightline)
                             Dim Arcsnew As Arc = CreateCenteredArc(Arc_center1, ROT_openEdge1(2), eld_rightline, 2)
-                            Arcsnew.Layer = layerName1
-                            Arcsnew.ColorIndex = acColor_JG
+                            Arcsnew.Layer = SM.layerName1
+                            Arcsnew.ColorIndex = SM.acColor_JG
                             acBlkTblRec.AppendEntity(Arcsnew)
                             trans.AddNewlyCreatedDBObject(Arcsnew, True)
                         End If
                         If Allrightedges.Count > 0 Then
                             Dim Allrightedges_center2 As Point3d = CalculateExtendedIntersection(Allrightedges(2), eld_leftline)
                             Dim Arcsnew2 As Arc = CreateCenteredArc(Allrightedges_center2, Allrightedges(2), eld_leftline, 1)
-                            Arcsnew2.Layer = layerName1
-                            Arcsnew2.ColorIndex = acColor_JG
+                            Arcsnew2.Layer = SM.layerName1
+                            Arcsnew2.ColorIndex = SM.acColor_JG
                             acBlkTblRec.AppendEntity(Arcsnew2)
                             trans.AddNewlyCreatedDBObject(Arcsnew2, True)
                         End If
@@ -531,8 +531,8 @@ Partial Public Class Newbox
         If Slot = 0 Then
             Dim plgns As List(Of Polyline) = NOSlot(ROT_openEdge1, Allrightedges, upopenedge1, lowopenedge1)
             For Each plgn As Polyline In plgns
-                plgn.Layer = layerName1
-                plgn.ColorIndex = acColor_JG
+                plgn.Layer = SM.layerName1
+                plgn.ColorIndex = SM.acColor_JG
                 acBlkTblRec.AppendEntity(plgn)
                 trans.AddNewlyCreatedDBObject(plgn, True)
             Next
@@ -540,8 +540,8 @@ Partial Public Class Newbox
         If Slot = 1 Then '开方槽
             Dim plgns As List(Of Polyline) = REC(ROT_openEdge1, Allrightedges, upopenedge1, lowopenedge1)
             For Each plgn As Polyline In plgns
-                plgn.Layer = layerName1
-                plgn.ColorIndex = acColor_JG
+                plgn.Layer = SM.layerName1
+                plgn.ColorIndex = SM.acColor_JG
                 acBlkTblRec.AppendEntity(plgn)
                 trans.AddNewlyCreatedDBObject(plgn, True)
             Next
@@ -549,8 +549,8 @@ Partial Public Class Newbox
         If Slot = 2 Then '开连接槽
             Dim arcs1 As List(Of Arc) = ARC(ROT_openEdge1, Allrightedges, upopenedge1, lowopenedge1)
             For Each A1 As Arc In arcs1
-                A1.Layer = layerName1
-                A1.ColorIndex = acColor_JG
+                A1.Layer = SM.layerName1
+                A1.ColorIndex = SM.acColor_JG
                 acBlkTblRec.AppendEntity(A1)
                 trans.AddNewlyCreatedDBObject(A1, True)
             Next
@@ -558,8 +558,8 @@ Partial Public Class Newbox
         If Slot = 3 Then '开弧槽
             Dim plgns As List(Of Polyline) = REC_P(ROT_openEdge1, Allrightedges, upopenedge1, lowopenedge1, Maxplate, Minplate)
             For Each plgn As Polyline In plgns
-                plgn.Layer = layerName1
-                plgn.ColorIndex = acColor_JG
+                plgn.Layer = SM.layerName1
+                plgn.ColorIndex = SM.acColor_JG
                 acBlkTblRec.AppendEntity(plgn)
                 trans.AddNewlyCreatedDBObject(plgn, True)
             Next

@@ -28,18 +28,18 @@ Partial Public Class Newbox
         Dim copenpoly1_RP As Polyline
         Dim copenpoly2_RP As Polyline
         Dim startpoint As Integer
-        ' 正竖 works on the outside outlines and counts startpoint forward. 负竖 works on the back
-        ' outlines and counts from the far end.
+        ' 正竖 works on the second section's outlines and counts startpoint forward. 负竖 works on
+        ' their reversed copies and counts from the far end.
         If poly_direction = "正竖" Then
-            copenpoly1 = CPoly1
-            copenpoly2 = CPoly2
+            copenpoly1 = CPoly2
+            copenpoly2 = HPoly2
             copenpoly1_RP = CPoly1_RP
             copenpoly2_RP = CPoly2_RP
             startpoint = poly_startpoint + 1
         End If
         If poly_direction = "负竖" Then
-            copenpoly1 = HPoly1
-            copenpoly2 = HPoly2
+            copenpoly1 = CPoly2_RP
+            copenpoly2 = HPoly2_RP
             copenpoly1_RP = HPoly1_RP
             copenpoly2_RP = HPoly2_RP
 

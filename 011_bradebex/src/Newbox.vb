@@ -23,7 +23,7 @@ Partial Public Class Newbox
     Public JTSlot, Aid_H, Aid_V, ErrMG As Boolean
     Public PCLP As Boolean
 
-    Public GT As New GETvalue
+    Public GT As New valrirel.GETvalue
     Public Maxbaseplate, Minbaseplate As Point3d
     Public Sub GETvalue()
         ' Every public instance Boolean field is reset to False by reflection before the settings
@@ -62,6 +62,13 @@ Partial Public Class Newbox
             System.Windows.Forms.Application.Exit()
             Return
         Else
+            BoxstartRun()
+        End If
+    End Sub
+    ''' <summary>
+    ''' What JMN does once the key is found.
+    ''' </summary>
+    Public Sub BoxstartRun()
             ' Keep this order: GETvalue reads SM.NOpc after SM.parameter has run.
             SM.parameter()
             GETvalue()
@@ -162,7 +169,6 @@ Partial Public Class Newbox
                     End If
                 End If
             End If
-        End If
     End Sub
 
     ''' <summary>
@@ -201,8 +207,7 @@ Partial Public Class Newbox
                 ED.WriteMessage(message)
                 Return
             End If
-            ' trimpoly replaces only its first argument, turning outsidepoly1 to run the same way
-            ' as backpoly1.
+            ' trimpoly turns outsidepoly1 to run the same way as backpoly1.
             message = trimpoly(outsidepoly1, backpoly1)
             If message <> "" Then
                 ED.WriteMessage(message)
@@ -418,8 +423,8 @@ Partial Public Class Newbox
     ''' <summary>
     ''' Collinear vertices are stripped first, and both outlines must then have the same vertex
     ''' count. Two unit segment directions whose difference is under 0.1, about 5.7 degrees apart,
-    ''' count as the same direction. Segments where poly1 has a bulge are not judged. Only poly1 is
-    ''' reassigned, and an empty string means success.
+    ''' count as the same direction. Segments where poly1 has a bulge are not judged. An empty
+    ''' string means success.
     ''' </summary>
     Private Function trimpoly(ByRef poly1 As Polyline, ByRef poly2 As Polyline) As String
         Dim outPolyline1 As Polyline = SM.RDVpolyline(poly1)
@@ -467,6 +472,7 @@ Partial Public Class Newbox
             newPolyline3 = SM.ReversePolyline(outPolyline1)
         End If
         poly1 = newPolyline3
+        poly2 = outPolyline2
         Return ""
     End Function
     ''' <summary>

@@ -13,14 +13,14 @@ Public Class Open
     Public Thickness As Double
     Public RMThickness As Double
     Public Deepen As List(Of Autodesk.AutoCAD.DatabaseServices.Line)
-    Public DT As jaldalor.DT.AngelDT
+    Public DT As AngelDT
     Public STlength As Double
 
     Public CCst As Double
 
     Public TMN As Boolean
 
-    Public Sub New(ByVal Newbox As Newbox, ByVal DT As jaldalor.DT.AngelDT, ByVal STlength As Double, ByVal CCst As Double, ByVal TMN As Boolean)
+    Public Sub New(ByVal Newbox As Newbox, ByVal DT As AngelDT, ByVal STlength As Double, ByVal CCst As Double, ByVal TMN As Boolean)
         Thickness = Newbox.Thickness
         RMThickness = Newbox.RMThickness
         Deepen = Newbox.Deepen
@@ -402,7 +402,7 @@ Public Class Open
                     from1 = New Point3d(lineStart1.X - stCC, lineStart1.Y + shift3, 0)
                 End If
                 If afterArc2 And stCC < 0 Then
-                    Dim slope4 As Double = Atan(yLen1 / segLength)
+                    Dim slope4 As Double = Atan(yLen2 / segLength)
                     Dim shift4 As Double = stCC * Tan(slope4)
                     from2 = New Point3d(lineStart2.X - stCC, lineStart2.Y - shift4, 0)
                 End If
