@@ -5,7 +5,7 @@ Imports bradebex
 <Collection("drawing")>
 Public Class NewboxTests
     ''' <summary>Two cross-sections of a tray with lips, 1 thick: across (200 wide) and along (100 long), crossing at their bases.
-    ''' Each is a red outer face and its back face; a groove line (colour 5) marks the lip bend at 200,30.</summary>
+    ''' Each is a red outer face and its back face; a groove line in the first groove colour (Page6/Deepen) marks the lip bend at 200,30.</summary>
     Private Shared Function Sections(db As Database) As String
         Dim outer1 = Poly(False, 10, 30, 0, 30, 0, 0, 200, 0, 200, 30, 190, 30)
         Dim back1 = Poly(False, 10, 29, 1, 29, 1, 1, 199, 1, 199, 29, 190, 29)
@@ -14,14 +14,7 @@ Public Class NewboxTests
         outer1.ColorIndex = 1
         outer2.ColorIndex = 1
         Dim groove As New Line(New Point3d(200, 30, 0), New Point3d(199, 29, 0))
-        groove.ColorIndex = 5
-        Using tr = db.TransactionManager.StartTransaction()   ' the dimension style the patterns' dimensions take
-            Dim styles = CType(tr.GetObject(db.DimStyleTableId, OpenMode.ForWrite), DimStyleTable)
-            Dim style As New DimStyleTableRecord With {.Name = "CalbeTor"}
-            styles.Add(style)
-            tr.AddNewlyCreatedDBObject(style, True)
-            tr.Commit()
-        End Using
+        groove.ColorIndex = CInt(New valrirel.GETvalue().GETdouble("Page6", "Deepen", "Deepen1"))
         Return Add(db, outer1, back1, outer2, back2, groove)
     End Function
 
@@ -45,22 +38,23 @@ Public Class NewboxTests
     <Fact>
     Public Sub JMN_draws_the_flat_pattern_with_groove_lines()
         SetSetting("Page26", "Slot", "0", "Slotvalue", "0", "JTSlot", "0", "Aid_H", "0", "Aid_V", "0", "ErrMG", "0", "PCLP", "0")
-        SetSetting("Page6/Deepen", "Deepen1", "5", "Value1", "0.2")
         Dim db = NewDrawing()
         Autodesk.AutoCAD.StandIn.Host.Feed(Sections(db), "500,0")
         Dim nb As New Newbox
-        Try
-            nb.BoxstartRun()
-        Catch ex As Exception
-            Console.WriteLine(ex.ToString())
-        End Try
-        For Each e In All(Of Entity)(db)
-            Dim l = TryCast(e, Line)
-            If l IsNot Nothing Then
-                Console.WriteLine($"{l.Layer} {l.ColorIndex} {l.StartPoint} {l.EndPoint}")
-            Else
-                Console.WriteLine($"{e.GetType().Name} {e.Layer} {e.ColorIndex}")
-            End If
-        Next
+        Try : nb.BoxstartRun() : Catch ex As DllNotFoundException : End Try
+        Dim lines = All(Of Line)(db).Where(Function(l) l.StartPoint.X >= 300).ToList()
+        Dim vertical = Function(x As Double) lines.Single(Function(l) Math.Abs(l.StartPoint.X - x) < 0.001 AndAlso Math.Abs(l.EndPoint.X - x) < 0.001 AndAlso l.Length = 100)
+        ' the base, 200 x 100 about the picked point, bent up on all four edges
+        Assert.Equal(4, lines.Where(Function(l) l.Layer = nb.SM.layerName2 AndAlso {l.StartPoint, l.EndPoint}.All(Function(p) Math.Abs(p.X - 500) <= 100 AndAlso Math.Abs(p.Y) <= 50)).Count)
+        ' across: 30 up to a plain lip bend, 10 more to the cut edge; the grooved lip bend on the groove layer
+        Assert.Equal(nb.SM.layerName2, vertical(371.5).Layer)
+        Assert.Equal(nb.SM.layerName1, vertical(362).Layer)
+        Dim grooved = vertical(628.6)
+        Assert.Equal(nb.SM.DPlayerName1, grooved.Layer)
+        Assert.Equal(nb.SM.DPColor1, grooved.ColorIndex)
+        ' along: one fold of 30 each way, cut
+        Assert.Equal(nb.SM.layerName1, lines.Single(Function(l) l.StartPoint.Y = 79 AndAlso l.EndPoint.Y = 79).Layer)
+        Assert.Equal(nb.SM.layerName1, lines.Single(Function(l) l.StartPoint.Y = -79 AndAlso l.EndPoint.Y = -79).Layer)
+        Assert.Equal(8, All(Of RotatedDimension)(db).Count)
     End Sub
 End Class
