@@ -41,7 +41,7 @@ Public Class NewboxTests
         Dim db = NewDrawing()
         Autodesk.AutoCAD.StandIn.Host.Feed(Sections(db), "500,0")
         Dim nb As New Newbox
-        Try : nb.BoxstartRun() : Catch ex As DllNotFoundException : End Try
+        nb.BoxstartRun()
         Dim lines = All(Of Line)(db).Where(Function(l) l.StartPoint.X >= 300).ToList()
         Dim vertical = Function(x As Double) lines.Single(Function(l) Math.Abs(l.StartPoint.X - x) < 0.001 AndAlso Math.Abs(l.EndPoint.X - x) < 0.001 AndAlso l.Length = 100)
         ' the base, 200 x 100 about the picked point, bent up on all four edges
