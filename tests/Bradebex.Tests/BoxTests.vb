@@ -3,13 +3,16 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports bradebex
 
+''' <summary>HDbox, run behind the key check from Box.startRun.</summary>
 <Collection("drawing")>
 Public Class BoxTests
-    ''' <summary>Page19 of a 300 x 200 tray, CC 1, with the depths given (value1 to value4).</summary>
-    Private Shared Sub Page19(r As String, ParamArray depths As String())
-        SetSetting("Page19", "EX", "0", "R", r, "Length", "300", "Width", "200", "Value1", depths(0), "Value2", depths(1),
-                   "Value3", depths(2), "Value4", depths(3), "Type", "0", "Thickness", "1", "CC", "1")
-    End Sub
+    ''' <summary>Draws Page19's tray (300 x 200, CC 1, the corner radius and fold depths given) at 0,0 and returns the box.</summary>
+    Private Shared Function Tray(db As Database, r As String, ParamArray depths As String()) As Box
+        Dim box As New Box
+        WithSettings(<Page19 EX="0" R=<%= r %> Length="300" Width="200" Value1=<%= depths(0) %> Value2=<%= depths(1) %>
+                         Value3=<%= depths(2) %> Value4=<%= depths(3) %> Type="0" Thickness="1" CC="1"/>, AddressOf box.startRun)
+        Return box
+    End Function
 
     ''' <summary>The line between the two points (either way round), or Nothing.</summary>
     Private Shared Function LineAt(lines As List(Of Line), x1 As Double, y1 As Double, x2 As Double, y2 As Double) As Line
@@ -20,10 +23,8 @@ Public Class BoxTests
 
     <Fact>
     Public Sub HDbox_draws_the_tray_with_its_flanges_folds_and_corner_reliefs_at_the_Page19_sizes()
-        Page19("0", "30", "20", "0", "0")
         Dim db = NewDrawing("0,0")
-        Dim box As New Box
-        box.startRun()
+        Dim box = Tray(db, "0", "30", "20", "0", "0")
         Dim lines = All(Of Line)(db)
         Dim cut = box.Sheet_Metal.layerName1, bend = box.Sheet_Metal.layerName2
         Assert.Equal(28, lines.Count)
@@ -44,10 +45,8 @@ Public Class BoxTests
 
     <Fact>
     Public Sub Folds_end_at_the_first_zero_depth_and_rounded_corners_are_cut_lines()
-        Page19("10", "30", "5", "0", "15")
         Dim db = NewDrawing("0,0")
-        Dim box As New Box
-        box.startRun()
+        Dim box = Tray(db, "10", "30", "5", "0", "15")
         Dim lines = All(Of Line)(db)
         Dim cut = box.Sheet_Metal.layerName1, bend = box.Sheet_Metal.layerName2
         Assert.Equal(bend, LineAt(lines, -177, 90, -177, -90).Layer)
@@ -62,18 +61,14 @@ Public Class BoxTests
 
     <Fact>
     Public Sub The_size_table_draws_a_tray_per_row_until_a_row_with_text()
-        SetSetting("Page19", "EX", "1", "Path", Path.Combine(Path.GetDirectoryName(GetType(BoxTests).Assembly.Location), "boxes.xlsx"))
-        Try
-            Dim db = NewDrawing("0,0")
-            Call New Box().startRun()
-            Dim labels = All(Of MText)(db).OrderBy(Function(t) t.Location.X).ToList()
-            Assert.Equal({"A1", "A2"}, labels.Select(Function(t) t.Contents))
-            Assert.Equal(New Point3d(600, 0, 0), labels(1).Location)   ' the next tray two of the first one's lengths on
-            Dim lines = All(Of Line)(db)
-            Assert.NotNull(LineAt(lines, -196, 80, -196, -80))          ' row A1: 300 x 200, folds 30 and 20
-            Assert.NotNull(LineAt(lines, 600 - 200 + 1 - 40 + 1, 124, 600 - 200 + 1 - 40 + 1, -124))   ' row A2: 400 x 250, one fold of 40
-        Finally
-            SetSetting("Page19", "EX", "0")
-        End Try
+        Dim db = NewDrawing("0,0")
+        Dim table = Path.Combine(Path.GetDirectoryName(GetType(BoxTests).Assembly.Location), "boxes.xlsx")
+        WithSettings(<Page19 EX="1" Path=<%= table %>/>, AddressOf New Box().startRun)
+        Dim labels = All(Of MText)(db).OrderBy(Function(t) t.Location.X).ToList()
+        Assert.Equal({"A1", "A2"}, labels.Select(Function(t) t.Contents))
+        Assert.Equal(New Point3d(600, 0, 0), labels(1).Location)   ' the next tray two of the first one's lengths on
+        Dim lines = All(Of Line)(db)
+        Assert.NotNull(LineAt(lines, -196, 80, -196, -80))          ' row A1: 300 x 200, folds 30 and 20
+        Assert.NotNull(LineAt(lines, 362, 124, 362, -124))          ' row A2: 400 x 250 about 600,0, one fold of 40
     End Sub
 End Class

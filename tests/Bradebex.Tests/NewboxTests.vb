@@ -2,10 +2,11 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
 Imports bradebex
 
+''' <summary>JMN, run behind the key check from Newbox.BoxstartRun.</summary>
 <Collection("drawing")>
 Public Class NewboxTests
     ''' <summary>Two cross-sections of a tray with lips, 1 thick: across (200 wide) and along (100 long), crossing at their bases.
-    ''' Each is a red outer face and its back face; a groove line in the first groove colour (Page6/Deepen) marks the lip bend at 200,30.</summary>
+    ''' Each is a red outer face and its back face; a groove line in the first groove colour (Page6/Deepen/@Deepen1, 1) marks the lip bend at 200,30.</summary>
     Private Shared Function Sections(db As Database) As String
         Dim outer1 = Poly(False, 10, 30, 0, 30, 0, 0, 200, 0, 200, 30, 190, 30)
         Dim back1 = Poly(False, 10, 29, 1, 29, 1, 1, 199, 1, 199, 29, 190, 29)
@@ -14,7 +15,7 @@ Public Class NewboxTests
         outer1.ColorIndex = 1
         outer2.ColorIndex = 1
         Dim groove As New Line(New Point3d(200, 30, 0), New Point3d(199, 29, 0))
-        groove.ColorIndex = CInt(New valrirel.GETvalue().GETdouble("Page6", "Deepen", "Deepen1"))
+        groove.ColorIndex = 1
         Return Add(db, outer1, back1, outer2, back2, groove)
     End Function
 
@@ -27,7 +28,7 @@ Public Class NewboxTests
         Dim said As New IO.StringWriter, before = Autodesk.AutoCAD.StandIn.Host.Output
         Autodesk.AutoCAD.StandIn.Host.Output = said
         Try
-            Call New Newbox().BoxstartRun()
+            WithSettings(<Page26/>, AddressOf New Newbox().BoxstartRun)
         Finally
             Autodesk.AutoCAD.StandIn.Host.Output = before
         End Try
@@ -37,11 +38,10 @@ Public Class NewboxTests
 
     <Fact>
     Public Sub JMN_draws_the_flat_pattern_with_groove_lines()
-        SetSetting("Page26", "Slot", "0", "Slotvalue", "0", "JTSlot", "0", "Aid_H", "0", "Aid_V", "0", "ErrMG", "0", "PCLP", "0")
         Dim db = NewDrawing()
         Autodesk.AutoCAD.StandIn.Host.Feed(Sections(db), "500,0")
         Dim nb As New Newbox
-        nb.BoxstartRun()
+        WithSettings(<Page26 Slot="0" Slotvalue="0" JTSlot="0" Aid_H="0" Aid_V="0" ErrMG="0" PCLP="0"/>, AddressOf nb.BoxstartRun)
         Dim lines = All(Of Line)(db).Where(Function(l) l.StartPoint.X >= 300).ToList()
         Dim vertical = Function(x As Double) lines.Single(Function(l) Math.Abs(l.StartPoint.X - x) < 0.001 AndAlso Math.Abs(l.EndPoint.X - x) < 0.001 AndAlso l.Length = 100)
         ' the base, 200 x 100 about the picked point, bent up on all four edges
