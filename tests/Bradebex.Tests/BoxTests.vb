@@ -4,7 +4,6 @@ Imports Autodesk.AutoCAD.Geometry
 Imports bradebex
 
 ''' <summary>HDbox, run behind the key check from Box.startRun.</summary>
-<Collection("drawing")>
 Public Class BoxTests
     ''' <summary>Draws Page19's tray (300 x 200, CC 1, the corner radius and fold depths given) at 0,0 and returns the box.</summary>
     Private Shared Function Tray(db As Database, r As String, ParamArray depths As String()) As Box

@@ -3,7 +3,6 @@ Imports Autodesk.AutoCAD.Geometry
 Imports bradebex
 
 ''' <summary>JMN, run behind the key check from Newbox.BoxstartRun.</summary>
-<Collection("drawing")>
 Public Class NewboxTests
     ''' <summary>Two cross-sections of a tray with lips, 1 thick: across (200 wide) and along (100 long), crossing at their bases.
     ''' Each is a red outer face and its back face; a groove line in the first groove colour (Page6/Deepen/@Deepen1, 1) marks the lip bend at 200,30.</summary>
