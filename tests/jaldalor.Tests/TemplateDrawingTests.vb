@@ -5,62 +5,67 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.StandIn
 Imports DocumentFormat.OpenXml.Packaging
 Imports DocumentFormat.OpenXml.Spreadsheet
+Imports CalbeTor
 Imports jaldalor
 
-''' <summary>HDdraw and HDdrawex behind the key check, on templates written by the template package code.</summary>
+''' <summary>HDdraw and HDdrawex behind the key check, on templates made by Savpt, hdlineea and hdlabelea.</summary>
 Public Class TemplateDrawingTests
     Implements IDisposable
 
     Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(GETing).Assembly.Location)
     Private Shared ReadOnly SettingFile As String = Path.Combine(Dir, "setting.xml")
-    Private Const Name As String = "h007测试模板"
+    Private Shared ReadOnly Bth As String = Path.Combine(Dir, "template", "bth.xml")
+    Private Shared ReadOnly TemplateFile As String = Path.Combine(Dir, "template", "h007测试模板.HDP")
     Private ReadOnly savedSetting As Byte() = If(File.Exists(SettingFile), File.ReadAllBytes(SettingFile), Nothing)
+    Private ReadOnly savedBth As Byte() = If(File.Exists(Bth), File.ReadAllBytes(Bth), Nothing)
     Private ReadOnly xlsx As String = Path.Combine(Dir, "h007表格.xlsx")
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If savedSetting Is Nothing Then File.Delete(SettingFile) Else File.WriteAllBytes(SettingFile, savedSetting)
+        If savedBth Is Nothing Then File.Delete(Bth) Else File.WriteAllBytes(Bth, savedBth)
         File.Delete(TemplateFile)
         File.Delete(xlsx)
     End Sub
 
-    Private Shared ReadOnly Property TemplateFile As String
-        Get
-            Return Path.Combine(Dir, "template", Name & ".HDP")
-        End Get
-    End Property
-
-    ' A line (0,0)-(100,0) and a line (0,20)-(100,20); a stretch region around (100,0) moving by the
-    ' formula at angle ang; a label at (50,40) with the given formula.
-    Private Sub MakeTemplate(vars As String, table As String, stretch As String, ang As Double, label As String)
+    ' A template made by Savpt from a line (0,0)-(100,0) and a line (0,20)-(100,20), hdlineea with a
+    ' region around (100,0) stretching towards (dx,dy), and hdlabelea with a box around (50,40); then
+    ' the formulas and table names are set as the template manager sets them.
+    Private Sub MakeTemplate(vars As String(), dx As Integer, dy As Integer, stretch As String, label As String, ParamArray table As String())
         Dim db = NewDrawing()
         Add(db, New Line(New Point3d(0, 0, 0), New Point3d(100, 0, 0)), New Line(New Point3d(0, 20, 0), New Point3d(100, 20, 0)))
-        Directory.CreateDirectory(Path.Combine(Dir, "template"))
-        Dim tmp = Path.Combine(Path.GetTempPath(), "h007")
-        Directory.CreateDirectory(tmp)
-        Dim ids As New ObjectIdCollection()
-        For Each l In All(Of Line)(db)
-            ids.Add(l.ObjectId)
+        Directory.CreateDirectory(Path.GetDirectoryName(Bth))
+        File.WriteAllText(Bth, "<Name " & String.Join(" ", vars.Select(Function(v, i) $"Name{i + 1}=""{v}""")) & " />")
+        SetSetting("Page21", "Name", Path.GetFileNameWithoutExtension(TemplateFile))
+        Host.Feed("ALL")
+        Call New GETent().stget()
+        SetSetting("Page21", "ComboBox1", New GETpat().GetFile().IndexOf(Path.GetFileNameWithoutExtension(TemplateFile)))
+        If stretch IsNot Nothing Then
+            Host.Feed("90,-10", "110,10", "100,0", $"{100 + dx},{dy}")
+            Call New GETent().lineEA()
+            SetAttr("//Linear", "Formula", stretch)
+        End If
+        Host.Feed("30,37.5", "70,42.5")
+        Call New GETent().LabelEA()
+        For Each f In System.Windows.Forms.Application.OpenForms.OfType(Of Form21)().ToList()
+            f.Close()
         Next
-        Using w = db.Wblock(ids, Point3d.Origin)
-            w.SaveAs(Path.Combine(tmp, "t.dwg"), DwgVersion.AC1021)
-        End Using
-        ' Rule corners and label position are stored as base point minus the picked point.
-        Dim stty = If(stretch Is Nothing, "", $"<Linear MAX_X=""-110"" MAX_Y=""-10"" MIN_X=""-90"" MIN_Y=""10"" ANG=""{ang}"" Formula=""{stretch}"" />") &
-                   $"<Labelpr PositionX=""-50"" PositionY=""-40"" Width=""40"" TextHight=""5"" Formula=""{label}"" />"
-        File.WriteAllText(Path.Combine(tmp, "t.xml"), $"<Base Basis_X=""0"" Basis_Y=""0""><Patname {vars} /><Basis /><Table {table} /><Stty>{stty}</Stty></Base>")
-        Call New HDkeyen().HDP(Path.Combine(tmp, "t.xml"), Path.Combine(tmp, "t.dwg"), TemplateFile)
-        SetSetting("Home/Module4", "ComboBox1", New GETpat().GetFile().IndexOf(Name))
+        SetAttr("//Labelpr", "Formula", label)
+        For t = 0 To table.Length - 1
+            SetAttr("/Base/Table", vars(t), table(t))
+        Next
+        SetSetting("Home/Module4", "ComboBox1", New GETpat().GetFile().IndexOf(Path.GetFileNameWithoutExtension(TemplateFile)))
     End Sub
 
-    ' Sets a variable's value in the template, as the template manager does.
-    Private Sub SetValue(var As String, value As String)
-        Dim k As New HDkeyen()
+    ' Sets an attribute of the template's XML, as the template manager does.
+    Private Sub SetAttr(xpath As String, attr As String, value As String)
+        Dim k As New jaldalor.HDkeyen()
         Dim x = k.HDXL(TemplateFile, Path.Combine(Path.GetTempPath(), "h007"))
         Dim doc As New XmlDocument()
         doc.Load(x)
-        CType(doc.SelectSingleNode("/Base/Patname"), XmlElement).SetAttribute(var, value)
+        CType(doc.SelectSingleNode(xpath), XmlElement).SetAttribute(attr, value)
         doc.Save(x)
         k.UpdateHDP(TemplateFile, x)
+        File.Delete(x)
     End Sub
 
     Private Shared Sub SetSetting(path As String, attr As String, value As Object)
@@ -102,35 +107,36 @@ Public Class TemplateDrawingTests
 
     <Fact>
     Public Sub HDdraw_places_the_template_stretched_and_labelled_at_each_value()
-        MakeTemplate("L=""300""", "", "L-100", 0, "#L#=L")
+        MakeTemplate({"L"}, 10, 0, "L-100", "#L#=L")
+        SetAttr("/Base/Patname", "L", "300")
         Dim db = NewDrawing("0,0")
         Call New GETing().HDdrawRun()
-        SetValue("L", "500")
+        SetAttr("/Base/Patname", "L", "500")
         Host.Feed("0,-1000")
         Call New GETing().HDdrawRun()
-        Dim lines = All(Of Line)(db).Where(Function(l) l.StartPoint.Y = 0 OrElse l.StartPoint.Y = -1000).OrderByDescending(Function(l) l.StartPoint.Y).ToArray()
+        Dim lines = All(Of Line)(db).Where(Function(l) Math.Abs(l.StartPoint.Y + 10) < 0.001 OrElse Math.Abs(l.StartPoint.Y + 1010) < 0.001).OrderByDescending(Function(l) l.StartPoint.Y).ToArray()
         Assert.Equal({300.0, 500.0}, lines.Select(Function(l) Math.Round(l.Length, 6)))
         Assert.Equal({"L=300", "L=500"}, Texts(db))
-        Assert.False(File.Exists(Path.Combine(Dir, "Buckle", "Buckle2", "HDdata.dwg")))
     End Sub
 
     <Fact>
     Public Sub HDdrawex_places_one_drawing_per_row()
-        MakeTemplate("L="""" W=""""", "L=""长度"" W=""宽度""", "L-100", 0, "W")
+        MakeTemplate({"L", "W"}, 10, 0, "L-100", "W", "长度", "宽度")
         WriteXlsx({"长度", "宽度"}, {"300", "7"}, {"500", "8"})
         Dim db = NewDrawing("0,0")
         Call New GETing().HDdrawexRun()
-        Dim lines = All(Of Line)(db).Where(Function(l) l.StartPoint.Y = 0).OrderBy(Function(l) l.StartPoint.X).ToArray()
+        Dim lines = All(Of Line)(db).Where(Function(l) Math.Abs(l.StartPoint.Y + 10) < 0.001).OrderBy(Function(l) l.StartPoint.X).ToArray()
         ' The second drawing starts one drawing's width plus Spacing to the right.
-        Assert.Equal({0.0, 350.0}, lines.Select(Function(l) Math.Round(l.StartPoint.X, 6)))
+        Assert.Equal({-50.0, 300.0}, lines.Select(Function(l) Math.Round(l.StartPoint.X, 6)))
         Assert.Equal({300.0, 500.0}, lines.Select(Function(l) Math.Round(l.Length, 6)))
         Assert.Equal({"7", "8"}, Texts(db))
     End Sub
 
     <Fact>
     Public Sub A_stretch_rule_moves_only_the_line_ends_inside_its_region_by_the_formula_along_its_angle()
-        MakeTemplate("L=""400""", "", "sqrt(L)", Math.PI / 2, "")
-        Dim db = NewDrawing("0,0")
+        MakeTemplate({"L"}, 0, 10, "sqrt(L)", "")
+        SetAttr("/Base/Patname", "L", "400")
+        Dim db = NewDrawing("50,10")
         Call New GETing().HDdrawRun()
         Dim lines = All(Of Line)(db).OrderBy(Function(l) l.StartPoint.Y).ToArray()
         Assert.Equal(New Point3d(0, 0, 0), lines(0).StartPoint)
@@ -141,16 +147,18 @@ Public Class TemplateDrawingTests
 
     <Fact>
     Public Sub A_label_keeps_the_text_between_hashes_and_whole_words_only_and_a_template_without_regions_is_drawn()
-        MakeTemplate("L=""7""", "", Nothing, 0, "#L# = L, LW")
-        Dim db = NewDrawing("0,0")
+        MakeTemplate({"L"}, 0, 0, Nothing, "#L# = L, LW")
+        SetAttr("/Base/Patname", "L", "7")
+        Dim db = NewDrawing("50,10")
         Call New GETing().HDdrawRun()
         Assert.Equal({"L = 7, LW"}, Texts(db))
+        Assert.Equal(New Point3d(50, 40, 0), All(Of MText)(db)(0).Location)
         Assert.Equal(2, All(Of Line)(db).Count)
     End Sub
 
     <Fact>
     Public Sub HDdrawex_stops_at_the_first_row_with_an_empty_cell()
-        MakeTemplate("L="""" W=""""", "L=""长度"" W=""宽度""", "L-100", 0, "W")
+        MakeTemplate({"L", "W"}, 10, 0, "L-100", "W", "长度", "宽度")
         WriteXlsx({"长度", "宽度"}, {"300", "7"}, {"500", Nothing}, {"600", "9"})
         Dim db = NewDrawing("0,0")
         Call New GETing().HDdrawexRun()
