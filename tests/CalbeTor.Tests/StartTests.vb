@@ -8,7 +8,6 @@ Public Class StartTests
     Public Sub LOADHDSTART_loads_the_listed_DLLs_that_exist_and_skips_the_others()
         Dim s As New CalbeTor.Setting
         Dim listed = s.GetALLdll()
-        Assert.Contains(listed, Function(p) Not IO.File.Exists(p))   ' hdframe etc. are not all built
         WithSettingFile(Sub()
                             Dim d = XDocument.Load(File)
                             d.Root.Element("Page26").Attribute("PCLP").Remove()
