@@ -8,6 +8,10 @@ Public Class StartTests
     Public Sub LOADHDSTART_loads_the_listed_DLLs_that_exist_and_skips_the_others()
         Dim s As New CalbeTor.Setting
         Dim listed = s.GetALLdll()
+        Dim before = AppDomain.CurrentDomain.GetAssemblies().Where(Function(a) Not a.IsDynamic).Select(Function(a) Path.GetFullPath(a.Location)).ToList()
+        Dim skipped = listed.First(Function(p) IO.File.Exists(p) AndAlso Not before.Contains(Path.GetFullPath(p)))
+        IO.File.Move(skipped, skipped & ".away")
+        Try
         WithSettingFile(Sub()
                             Dim d = XDocument.Load(File)
                             d.Root.Element("Page26").Attribute("PCLP").Remove()
@@ -16,9 +20,12 @@ Public Class StartTests
                             ' The defaults after the loading ran, so no listed DLL stopped it.
                             Assert.Equal("1", Value("/Setting/Page26/@PCLP"))
                         End Sub)
+        Finally
+            IO.File.Move(skipped & ".away", skipped)
+        End Try
         Dim loaded = AppDomain.CurrentDomain.GetAssemblies().Where(Function(a) Not a.IsDynamic).Select(Function(a) Path.GetFullPath(a.Location)).ToList()
         For Each p In listed
-            Assert.Equal(IO.File.Exists(p), loaded.Contains(Path.GetFullPath(p)))
+            Assert.Equal(p <> skipped AndAlso IO.File.Exists(p), loaded.Contains(Path.GetFullPath(p)))
         Next
     End Sub
 
