@@ -70,6 +70,8 @@ Partial Class Form18
         Me.TextBox24 = New System.Windows.Forms.TextBox()
         Me.Label25 = New System.Windows.Forms.Label()
         Me.TextBox25 = New System.Windows.Forms.TextBox()
+        Me.Label26 = New System.Windows.Forms.Label()
+        Me.TextBox26 = New System.Windows.Forms.TextBox()
         Me.HdButton13 = New CalbeTor.HDButton()
         Me.HdButton14 = New CalbeTor.HDButton()
         Me.SuspendLayout()
@@ -424,6 +426,20 @@ Partial Class Form18
         Me.TextBox25.Size = New System.Drawing.Size(130, 26)
         Me.TextBox25.Tag = "/Setting/Page18/@ArcLenght"
         '
+        'Label26
+        '
+        Me.Label26.Location = New System.Drawing.Point(342, 402)
+        Me.Label26.Name = "Label26"
+        Me.Label26.AutoSize = True
+        Me.Label26.Text = "CIRsegmentation："
+        '
+        'TextBox26
+        '
+        Me.TextBox26.Location = New System.Drawing.Point(517, 399)
+        Me.TextBox26.Name = "TextBox26"
+        Me.TextBox26.Size = New System.Drawing.Size(130, 26)
+        Me.TextBox26.Tag = "/Setting/Page18/@CIRsegmentation"
+        '
         'HdButton13
         '
         Me.HdButton13.BackColor = System.Drawing.Color.SandyBrown
@@ -518,6 +534,8 @@ Partial Class Form18
         Me.Controls.Add(Me.TextBox24)
         Me.Controls.Add(Me.Label25)
         Me.Controls.Add(Me.TextBox25)
+        Me.Controls.Add(Me.Label26)
+        Me.Controls.Add(Me.TextBox26)
         Me.Controls.Add(Me.HdButton13)
         Me.Controls.Add(Me.HdButton14)
         Me.Font = New System.Drawing.Font("黑体", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
@@ -581,6 +599,8 @@ Partial Class Form18
     Friend WithEvents TextBox24 As System.Windows.Forms.TextBox
     Friend WithEvents Label25 As System.Windows.Forms.Label
     Friend WithEvents TextBox25 As System.Windows.Forms.TextBox
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents TextBox26 As System.Windows.Forms.TextBox
     Friend WithEvents HdButton13 As HDButton
     Friend WithEvents HdButton14 As HDButton
 End Class

@@ -1,0 +1,54 @@
+Imports System.Reflection
+Imports Autodesk.AutoCAD.DatabaseServices
+Imports Autodesk.AutoCAD.StandIn
+Imports CalbeTor
+
+''' <summary>The setting dialogs save what their readers use; HDXX cuts the micro-joint gaps.</summary>
+<Collection("setting.xml")>
+Public Class FormTests
+    ''' <summary>A designer control, by its name.</summary>
+    Private Shared Function Ctl(Of T)(f As Form, name As String) As T
+        Return CType(f.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), T)
+    End Function
+
+    ''' <summary>Shows the form, types the value into the box and presses 确定; closing the main window it re-opens.</summary>
+    Private Shared Sub SaveThrough(f As Form, box As TextBox, value As String)
+        f.Show()
+        box.Text = value
+        Ctl(Of Button)(f, "HdButton13").PerformClick()
+        Application.OpenForms("Form1")?.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Form15_saves_the_count_per_row()
+        WithSettingFile(Sub()
+                            Dim f As New Form15
+                            SaveThrough(f, Ctl(Of TextBox)(f, "TextBox2"), "13")
+                            Assert.Equal("13", Value("/Setting/Page15/@Pcount"))
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Form18_saves_the_route_mode_that_jmk_reads()
+        WithSettingFile(Sub()
+                            Call New Setting().save("/Setting/Page18/@Tal", "2")
+                            Dim f As New Form18
+                            Dim tal = f.Controls.OfType(Of TextBox)().Single(Function(b) CStr(b.Tag) = "/Setting/Page18/@Tal")
+                            SaveThrough(f, tal, "1")
+                            NewDrawing()
+                            Dim r As New HdRouting.route_open
+                            r.getpolyortext()       ' reads Page18, then the selection is cancelled
+                            Assert.True(r.InRoute)
+                            Assert.False(r.OutRo)
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HDXX_cuts_a_gap_at_the_middle_of_each_side_of_a_closed_polyline()
+        Dim db = NewDrawing()
+        Host.Feed(Add(db, Poly(True, 0, 0, 100, 0, 100, 50, 0, 50)), "4")
+        Call New MicroJoint().HDXX()
+        Dim pieces = All(Of Polyline)(db).Select(Function(p) String.Join(" ", Enumerable.Range(0, p.NumberOfVertices).Select(Function(i) p.GetPoint2dAt(i).X & "," & p.GetPoint2dAt(i).Y)) & If(p.Closed, " closed", "")).ToArray()
+        Assert.Equal({"52,0 100,0 100,23", "100,27 100,50 52,50", "48,50 0,50 0,27", "0,23 0,0 48,0"}, pieces)
+    End Sub
+End Class
