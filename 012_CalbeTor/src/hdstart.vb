@@ -22,6 +22,8 @@ Public Class hdstart
     Public Sub SetSmoothFontForControls(parent As Control)
         For Each c As Control In parent.Controls
             If TypeOf c Is Label Then CType(c, Label).UseCompatibleTextRendering = True
+            ' A label shorter than its font's line draws no text at all under Mono; it grows to the line.
+            If TypeOf c Is Label AndAlso c.Height < CType(c, Label).PreferredHeight Then c.Height = CType(c, Label).PreferredHeight
             If TypeOf c Is ButtonBase Then CType(c, ButtonBase).UseCompatibleTextRendering = True
             SetSmoothFontForControls(c)
         Next
