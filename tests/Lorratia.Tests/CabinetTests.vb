@@ -11,12 +11,23 @@ Imports lorratia.SoftKey
 ''' 600 x 800 cabinet (walls 20 thick) holding one horizontal board from x 20 to 580 at y 400 to 418.
 ''' </summary>
 Public Class CabinetTests
+    Implements IDisposable
     Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(Cabinet).Assembly.Location)
+    ''' <summary>The files found before a test wrote its own (Nothing: there was none), put back after it.</summary>
+    Private Shared ReadOnly Found As New Dictionary(Of String, Byte())
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each kv In Found
+            If kv.Value Is Nothing Then File.Delete(kv.Key) Else File.WriteAllBytes(kv.Key, kv.Value)
+        Next
+        Found.Clear()
+    End Sub
 
     ''' <summary>Stores text as SQ* and Buckle1 do: encrypted by HDkey, written as hex of its UTF-8 bytes.</summary>
     Private Shared Sub Save(rel As String, text As String)
         Dim f = Path.Combine(Dir, rel)
         Directory.CreateDirectory(Path.GetDirectoryName(f))
+        If Not Found.ContainsKey(f) Then Found(f) = If(File.Exists(f), File.ReadAllBytes(f), Nothing)
         File.WriteAllText(f, String.Concat(Encoding.UTF8.GetBytes(HDkey.EncryptString(text)).Select(Function(b) b.ToString("X2"))))
     End Sub
 
