@@ -53,10 +53,10 @@ Public Class ProfileTests
     <Fact>
     Public Sub SQS_with_one_outline_writes_nothing()
         Dim file = Path.Combine(Dir, "lower", "Public", "lower.HDs")
-        IO.File.WriteAllText(file, "kept")
+        Dim shipped = IO.File.ReadAllBytes(file)
         Dim db = NewDrawing()
         Host.Feed(Add(db, Poly(False, 0, 0, 100, 0, 100, 50)))
         Assert.ThrowsAny(Of Exception)(Sub() Call New Save().lowerGetPolylinePoints())
-        Assert.Equal("kept", IO.File.ReadAllText(file))
+        Assert.Equal(shipped, IO.File.ReadAllBytes(file))
     End Sub
 End Class
