@@ -13,7 +13,9 @@ Public Class one
     Private Function writenum(ByVal num As Double, ByVal KeyPath As String, ByVal mD8 As D8) As Boolean
         ' The count is stored as UTF-16 text.
         Dim s As String = num
-        Dim data As Byte() = Encoding.Unicode.GetBytes(s)
+        Dim data As Byte() = Enumerable.Repeat(CByte(&HFF), 14).ToArray()
+        Dim text As Byte() = Encoding.Unicode.GetBytes(s)
+        Array.Copy(text, data, Math.Min(text.Length, data.Length))
         mD8.WriteEprom(data, 0, data.Length, "FFFFFFFF", "FFFFFFFF", KeyPath)
     End Function
 

@@ -669,7 +669,7 @@ Partial Public Class Cabinet
         End Using
         ' The usage count runs only when the command gets past the transaction block without
         ' leaving early.
-        Dim oneObj As New UsageCounter
+        Dim oneObj As New valrirel.one
         oneObj.Calculate(KeyPath, _defaults)
     End Sub
 End Class
