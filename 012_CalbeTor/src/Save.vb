@@ -134,6 +134,11 @@ Public Class Save
             System.Windows.Forms.Application.Exit()
             Return
         End If
+        transverseProfile()
+    End Sub
+
+    ''' <summary>SQT after the key check: reads the selection and writes transverse\Public\transverse.HDs.</summary>
+    Public Sub transverseProfile()
         ' Each pair of settings builds a DEEP. Its position is compared with a line's ColorIndex,
         ' and its value becomes the depth recorded for that line.
         Dim z1 As New DEEP(GETvalue("Deepen1"), GETvalue("Value1"))
@@ -420,6 +425,11 @@ Public Class Save
             System.Windows.Forms.Application.Exit()
             Return
         End If
+        VerticalProfile()
+    End Sub
+
+    ''' <summary>SQV after the key check: reads the selection and writes Vertical\Public\Vertical.HDs.</summary>
+    Public Sub VerticalProfile()
         Dim z1 As New DEEP(GETvalue("Deepen1"), GETvalue("Value1"))
         Dim z2 As New DEEP(GETvalue("Deepen2"), GETvalue("Value2"))
         Dim z3 As New DEEP(GETvalue("Deepen3"), GETvalue("Value3"))

@@ -51,6 +51,20 @@ Public Class ProfileTests
     End Sub
 
     <Fact>
+    Public Sub SQT_behind_the_key_writes_the_board_outline_and_its_wire_hole()
+        WithSettingFile(Sub()
+                            Dim db = NewDrawing()
+                            Host.Feed(Add(db, Poly(False, 0, 0, 100, 0, 100, 50), Poly(False, 10, 10, 90, 10, 90, 50),
+                                          New Circle(New Point3d(50, 30, 0), Vector3d.ZAxis, 4)))
+                            Call New Save().transverseProfile()
+                            Dim lines = Decrypted(Path.Combine(Dir, "transverse", "Public", "transverse.HDs")).Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries)
+                            Assert.Equal(3, lines.Count(Function(l) l.StartsWith("X: ")))
+                            ' The hole is placed from the lowest, leftmost corner of the two outlines.
+                            Assert.Equal({"shape: 0, x: 46, y: 26, w: 8, h: 8"}, lines.Where(Function(l) l.StartsWith("shape")).ToArray())
+                        End Sub)
+    End Sub
+
+    <Fact>
     Public Sub SQS_with_one_outline_writes_nothing()
         Dim file = Path.Combine(Dir, "lower", "Public", "lower.HDs")
         Dim shipped = IO.File.ReadAllBytes(file)
