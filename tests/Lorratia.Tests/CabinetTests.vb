@@ -25,10 +25,40 @@ Public Class CabinetTests
 
     ''' <summary>Stores text as SQ* and Buckle1 do: encrypted by HDkey, written as hex of its UTF-8 bytes.</summary>
     Private Shared Sub Save(rel As String, text As String)
+        File.WriteAllText(Kept(rel), String.Concat(Encoding.UTF8.GetBytes(HDkey.EncryptString(text)).Select(Function(b) b.ToString("X2"))))
+    End Sub
+
+    ''' <summary>The file at rel, kept to be put back, in its folder (the add-in's folders exist beside it).</summary>
+    Private Shared Function Kept(rel As String) As String
         Dim f = Path.Combine(Dir, rel)
         Directory.CreateDirectory(Path.GetDirectoryName(f))
         If Not Found.ContainsKey(f) Then Found(f) = If(File.Exists(f), File.ReadAllBytes(f), Nothing)
-        File.WriteAllText(f, String.Concat(Encoding.UTF8.GetBytes(HDkey.EncryptString(text)).Select(Function(b) b.ToString("X2"))))
+        Return f
+    End Function
+
+    ''' <summary>
+    ''' The sections and the buckle made as a user makes them: each section two open outlines of a sheet 1 thick,
+    ''' stored by its SQ command past the key check, the buckle by Buckle1's store past its check. SQA and SQD
+    ''' keep the outline reaching lowest in Y, turned so that the other lies on its left, and Share_Buckle1 cuts
+    ''' left-wall slots on rising segments, right-wall ones on falling: they agree when the side sections open
+    ''' outwards (the left one to -X). SQW, SQS and Share_Buckle1 agree likewise when top and bottom open outwards.
+    ''' </summary>
+    Private Shared Sub Drawn()
+        For Each rel In {"left/Public/left.HDs", "right/Public/right.HDs", "upper/Public/upper.HDs", "lower/Public/lower.HDs", "transverse/Public/transverse.HDs", "Vertical/Public/Vertical.HDs"}
+            Kept(rel)
+        Next
+        Dim db = NewDrawing()
+        Host.Feed(Add(db, Poly(False, 0, 0, 20, 0, 20, 300, 0, 300), Poly(False, 0, 1, 19, 1, 19, 299, 0, 299)),
+                  Add(db, Poly(False, 20, 0, 0, 0, 0, 300, 20, 300), Poly(False, 20, 1, 1, 1, 1, 299, 20, 299)),
+                  Add(db, Poly(False, 0, 20, 0, 0, 300, 0, 300, 20), Poly(False, 1, 20, 1, 1, 299, 1, 299, 20)),
+                  Add(db, Poly(False, 0, 0, 0, 20, 300, 20, 300, 0), Poly(False, 1, 0, 1, 19, 299, 19, 299, 0)),
+                  Add(db, Poly(False, 0, 18, 300, 18, 300, 0, 0, 0), Poly(False, 1, 17, 299, 17, 299, 1, 1, 1)),
+                  Add(db, Poly(False, 18, 0, 18, 300, 0, 300, 0, 0), Poly(False, 17, 1, 17, 299, 1, 299, 1, 1)))
+        Dim sq As New CalbeTor.Save()
+        sq.leftGetPolylinePoints() : sq.rightGetPolylinePoints() : sq.upperProfile() : sq.lowerGetPolylinePoints()
+        sq.transverseProfile() : sq.VerticalProfile()
+        Dim slot = {New Point2d(0, 0), New Point2d(10, 0), New Point2d(10, 3), New Point2d(0, 3)}.Select(Function(p) Tuple.Create(p, 0.0)).ToList()
+        Call New CalbeTor.Buckle1().WritePolylinesData({slot}.ToList(), Kept("Buckle/Buckle1/Buckle1.HDs"))
     End Sub
 
     Private Shared Sub Section(rel As String, ParamArray xy As Double())
@@ -39,8 +69,8 @@ Public Class CabinetTests
         Save(rel, sb.ToString())
     End Sub
 
-    ''' <summary>The profiles and buckle written, and the cabinet as callacColor and bk leave it before the walls.</summary>
-    Private Shared Function Prepared(db As Database) As Cabinet
+    ''' <summary>The profiles and buckle written by hand, for the rules.</summary>
+    Private Shared Sub HandWritten()
         Section("left/Public/left.HDs", 20, 0, 0, 0, 0, 300, 20, 300)
         Section("right/Public/right.HDs", 0, 300, 20, 300, 20, 0, 0, 0)
         Section("upper/Public/upper.HDs", 300, 0, 300, 20, 0, 20, 0, 0)
@@ -48,6 +78,11 @@ Public Class CabinetTests
         Section("transverse/Public/transverse.HDs", 0, 18, 300, 18, 300, 0, 0, 0)
         Section("Vertical/Public/Vertical.HDs", 18, 0, 18, 300, 0, 300, 0, 0)
         Save("Buckle/Buckle1/Buckle1.HDs", String.Join(Environment.NewLine, "Polyline Start", "0,0,0", "10,0,0", "10,3,0", "0,3,0", "Polyline End"))
+    End Sub
+
+    ''' <summary>The profiles and buckle (written by hand unless drawn), and the cabinet as callacColor and bk leave it before the walls.</summary>
+    Private Shared Function Prepared(db As Database, Optional drawn As Boolean = False) As Cabinet
+        If Not drawn Then HandWritten()
         Dim c As New Cabinet With {
             .acColor_JG = 7, .acColor_KKK = 1, .acColor_PC = 3, .acColor_PC_fan = 4, .acColor_BZX = 2, .acColor_BQ = 6,
             .layerName1 = "图层1", .layerName2 = "图层2", .layerName3 = "图层3", .layerName4 = "图层4",
@@ -85,8 +120,9 @@ Public Class CabinetTests
 
     <Fact>
     Public Sub Bk_draws_the_walls_the_back_and_a_board_as_flat_panels_with_the_summary_note()
+        Drawn()
         Dim db = NewDrawing()
-        Dim c = Prepared(db)
+        Dim c = Prepared(db, True)
         c.Buckle2B = 30 : c.Buckle2J = 80 : c.Buckle2WH = 10 : c.Buckle2_Width = 12 : c.Buckle2_Width_reserve = 2
         c.Buckle2_kle_reserve = 0.5 : c.Buckle2_kong = 2 : c.KaWei2 = 5
         c.Share_Buckle2()
@@ -106,14 +142,14 @@ Public Class CabinetTests
         Assert.Equal(2, outlines.Where(Function(p) Math.Abs(p.GeometricExtents.MaxPoint.Y - p.GeometricExtents.MinPoint.Y - 600) < 0.001).Count)
         Assert.Single(outlines.Where(Function(p) Math.Abs(p.Area - 560 * 760) < 0.001))
         Assert.Single(outlines.Where(Function(p) Math.Abs(p.GeometricExtents.MaxPoint.Y - p.GeometricExtents.MinPoint.Y - 560) < 0.001))
-        ' Left section 20 + 300 + 20 with two inside bends, each lengthening both sides by 1 - 0.3.
+        ' Left section 20 + 300 + 20 as stored, with two outside bends, each shortening both sides by 0.3.
         Dim left = outlines.First(Function(p) p.GeometricExtents.MinPoint.X = 0)
-        Assert.Equal(342.8, left.GeometricExtents.MaxPoint.X, 6)
-        Dim grooves = All(Of Line)(db).Where(Function(l) Inside(l, 0, 342.8)).ToList()
-        Assert.Equal({20.7, 322.1}, grooves.Select(Function(l) Math.Round(l.StartPoint.X, 6)).OrderBy(Function(x) x))
-        Assert.All(grooves, Sub(l) Assert.Equal("图层3", l.Layer))
+        Assert.Equal(338.8, left.GeometricExtents.MaxPoint.X, 6)
+        Dim grooves = All(Of Line)(db).Where(Function(l) Inside(l, 0, 338.8)).ToList()
+        Assert.Equal({19.7, 319.1}, grooves.Select(Function(l) Math.Round(l.StartPoint.X, 6)).OrderBy(Function(x) x))
+        Assert.All(grooves, Sub(l) Assert.Equal("图层2", l.Layer))
         ' Where the board meets the left wall, at its height: five slots of buckle 1 and three of buckle 2.
-        Dim slots = polys.Where(Function(p) p.ColorIndex = 1 AndAlso Inside(p, 0, 342.8)).ToList()
+        Dim slots = polys.Where(Function(p) p.ColorIndex = 1 AndAlso Inside(p, 0, 338.8)).ToList()
         Assert.Equal(5, slots.Where(Function(s) Math.Abs(s.GeometricExtents.MinPoint.Y - (400 - 800 + 20 + 380 + 2)) < 0.001).Count)
         Assert.Equal(3, slots.Where(Function(s) Math.Abs(s.GeometricExtents.MinPoint.Y - (400 - 800 + 20 + 380 + 5)) < 0.001).Count)
         Assert.Equal(8, slots.Count)
