@@ -18,42 +18,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Dimexo { get; set; } = 0.625;
         public double Dimscale { get; set; } = 1;
         public double Dimgap { get; set; } = 0.625;
-        public double Dimlfac { get; set; } = 1;
-        public double Dimrnd { get; set; } = 0;
-        public double Dimcen { get; set; } = 2.5;
-        public double Dimdli { get; set; } = 3.75;
-        public double Dimtfac { get; set; } = 1;
         public LineWeight Dimlwd { get; set; } = LineWeight.ByBlock;
-        public LineWeight Dimlwe { get; set; } = LineWeight.ByBlock;
         public int Dimdec { get; set; } = 2;
         public int Dimzin { get; set; } = 8;
         public int Dimtad { get; set; } = 1;
         public int Dimtmove { get; set; } = 0;
-        public int Dimjust { get; set; } = 0;
-        public int Dimlunit { get; set; } = 2;
-        public int Dimadec { get; set; } = 0;
-        public int Dimfit { get; set; } = 3;
-        public int Dimatfit { get; set; } = 3;
-        public bool Dimtih { get; set; } = false;
-        public bool Dimtoh { get; set; } = false;
-        public bool Dimtix { get; set; } = false;
-        public bool Dimse1 { get; set; } = false;
-        public bool Dimse2 { get; set; } = false;
-        public bool Dimsd1 { get; set; } = false;
-        public bool Dimsd2 { get; set; } = false;
-        public bool Dimtofl { get; set; } = true;
-        public bool Dimsoxd { get; set; } = false;
-        public bool Dimsah { get; set; } = false;
-        public string Dimpost { get; set; } = "";
-        public string Dimblk { get; set; } = "";
-        public char Dimdsep { get; set; } = '.';
         public Color Dimclrd { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
         public Color Dimclre { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
         public Color Dimclrt { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
-        public ObjectId Dimtxsty { get; set; } = ObjectId.Null;
-        public ObjectId Dimblk1 { get; set; } = ObjectId.Null;
-        public ObjectId Dimblk2 { get; set; } = ObjectId.Null;
-        public ObjectId Dimldrblk { get; set; } = ObjectId.Null;
     }
 
     public abstract partial class Dimension : Entity
@@ -64,52 +36,20 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Dimexo { get; set; } = 0.625;
         public double Dimscale { get; set; } = 1;
         public double Dimgap { get; set; } = 0.625;
-        public double Dimlfac { get; set; } = 1;
-        public double Dimrnd { get; set; } = 0;
-        public double Dimcen { get; set; } = 2.5;
-        public double Dimdli { get; set; } = 3.75;
-        public double Dimtfac { get; set; } = 1;
         public LineWeight Dimlwd { get; set; } = LineWeight.ByBlock;
-        public LineWeight Dimlwe { get; set; } = LineWeight.ByBlock;
         public int Dimdec { get; set; } = 2;
         public int Dimzin { get; set; } = 8;
         public int Dimtad { get; set; } = 1;
         public int Dimtmove { get; set; } = 0;
-        public int Dimjust { get; set; } = 0;
-        public int Dimlunit { get; set; } = 2;
-        public int Dimadec { get; set; } = 0;
-        public int Dimfit { get; set; } = 3;
-        public int Dimatfit { get; set; } = 3;
-        public bool Dimtih { get; set; } = false;
-        public bool Dimtoh { get; set; } = false;
-        public bool Dimtix { get; set; } = false;
-        public bool Dimse1 { get; set; } = false;
-        public bool Dimse2 { get; set; } = false;
-        public bool Dimsd1 { get; set; } = false;
-        public bool Dimsd2 { get; set; } = false;
-        public bool Dimtofl { get; set; } = true;
-        public bool Dimsoxd { get; set; } = false;
-        public bool Dimsah { get; set; } = false;
-        public string Dimpost { get; set; } = "";
-        public string Dimblk { get; set; } = "";
-        public char Dimdsep { get; set; } = '.';
         public Color Dimclrd { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
         public Color Dimclre { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
         public Color Dimclrt { get; set; } = Color.FromColorIndex(ColorMethod.ByBlock, 0);
-        public ObjectId Dimtxsty { get; set; } = ObjectId.Null;
-        public ObjectId Dimblk1 { get; set; } = ObjectId.Null;
-        public ObjectId Dimblk2 { get; set; } = ObjectId.Null;
-        public ObjectId Dimldrblk { get; set; } = ObjectId.Null;
         public string DimensionText { get; set; } = "";
         public Point3d TextPosition { get; set; }
         public double TextRotation { get; set; }
-        public bool UsingDefaultTextPosition { get; set; } = true;
-        public AttachmentPoint TextAttachment { get; set; } = AttachmentPoint.MiddleCenter;
-        public double HorizontalRotation { get; set; }
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
         private ObjectId style;
         public ObjectId DimensionStyle { get => style; set { style = value; if (value.Obj is DimStyleTableRecord s) CopyStyle(s); } }
-        public string DimensionStyleName { get => (style.Obj as DimStyleTableRecord)?.Name ?? "Standard"; set { } }
         private void CopyStyle(DimStyleTableRecord s)
         {
             Dimasz = s.Dimasz;
@@ -118,54 +58,24 @@ namespace Autodesk.AutoCAD.DatabaseServices
             Dimexo = s.Dimexo;
             Dimscale = s.Dimscale;
             Dimgap = s.Dimgap;
-            Dimlfac = s.Dimlfac;
-            Dimrnd = s.Dimrnd;
-            Dimcen = s.Dimcen;
-            Dimdli = s.Dimdli;
-            Dimtfac = s.Dimtfac;
             Dimlwd = s.Dimlwd;
-            Dimlwe = s.Dimlwe;
             Dimdec = s.Dimdec;
             Dimzin = s.Dimzin;
             Dimtad = s.Dimtad;
             Dimtmove = s.Dimtmove;
-            Dimjust = s.Dimjust;
-            Dimlunit = s.Dimlunit;
-            Dimadec = s.Dimadec;
-            Dimfit = s.Dimfit;
-            Dimatfit = s.Dimatfit;
-            Dimtih = s.Dimtih;
-            Dimtoh = s.Dimtoh;
-            Dimtix = s.Dimtix;
-            Dimse1 = s.Dimse1;
-            Dimse2 = s.Dimse2;
-            Dimsd1 = s.Dimsd1;
-            Dimsd2 = s.Dimsd2;
-            Dimtofl = s.Dimtofl;
-            Dimsoxd = s.Dimsoxd;
-            Dimsah = s.Dimsah;
-            Dimpost = s.Dimpost;
-            Dimblk = s.Dimblk;
-            Dimdsep = s.Dimdsep;
             Dimclrd = s.Dimclrd;
             Dimclre = s.Dimclre;
             Dimclrt = s.Dimclrt;
-            Dimtxsty = s.Dimtxsty;
-            Dimblk1 = s.Dimblk1;
-            Dimblk2 = s.Dimblk2;
-            Dimldrblk = s.Dimldrblk;
         }
         public abstract double Measurement { get; }
-        /// <summary>The measurement as AutoCAD writes it: scaled by Dimlfac, rounded to Dimdec places.</summary>
+        /// <summary>The measurement as AutoCAD writes it: rounded to Dimdec places, trailing zeros dropped with Dimzin 8.</summary>
         public string FormattedMeasurement
         {
             get
             {
-                double m = Measurement * Dimlfac;
-                if (Dimrnd > 0) m = Math.Round(m / Dimrnd) * Dimrnd;
-                string s = m.ToString("F" + Dimdec, System.Globalization.CultureInfo.InvariantCulture);
+                string s = Measurement.ToString("F" + Dimdec, System.Globalization.CultureInfo.InvariantCulture);
                 if ((Dimzin & 8) != 0 && s.Contains(".")) s = s.TrimEnd('0').TrimEnd('.');
-                return s + Dimpost;
+                return s;
             }
         }
         /// <summary>The text shown: the override with &lt;&gt; replaced by the measurement, or the measurement.</summary>
@@ -178,7 +88,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             for (int i = 0; i + 1 < pts.Count; i += 2) result.Add(new Line(pts[i], pts[i + 1]) { Layer = Layer });
             result.Add(new MText { Location = TextPosition, Contents = ShownText, TextHeight = Dimtxt * Dimscale, Attachment = AttachmentPoint.MiddleCenter, Layer = Layer });
         }
-        public void RecomputeDimensionBlock(bool force) { }
     }
 
     public partial class RotatedDimension : Dimension
@@ -305,7 +214,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         private List<List<Cell>> cells = new List<List<Cell>>();
         private List<double> widths = new List<double>(), heights = new List<double>();
         public Point3d Position { get; set; }
-        public ObjectId TableStyle { get; set; }
         public Table() { }
         protected override void CopyData()
         {
@@ -335,12 +243,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void SetRowHeight(double h) { for (int i = 0; i < rows; i++) heights[i] = h; }
         public void SetRowHeight(int r, double h) => heights[r] = h;
         public void SetTextString(int r, int c, string s) => CellAt(r, c).TextString = s;
-        public string GetTextString(int r, int c, int content) => CellAt(r, c).TextString;
         public void SetTextHeight(int r, int c, double h) => CellAt(r, c).TextHeight = h;
         public void SetTextHeight(double h) { foreach (var row in cells) foreach (var c in row) c.TextHeight = h; }
         public void SetAlignment(CellAlignment a) { foreach (var row in cells) foreach (var c in row) c.Alignment = a; }
         public void SetAlignment(int r, int c, CellAlignment a) => CellAt(r, c).Alignment = a;
-        public void GenerateLayout() { }
         public double Width => widths.Take(cols).Sum();
         public double Height => heights.Take(rows).Sum();
         internal override IEnumerable<Point3d> ExtentPoints() => new[] { Position, Position + new Vector3d(Width, -Height, 0) };

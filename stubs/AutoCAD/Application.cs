@@ -18,14 +18,11 @@ namespace Autodesk.AutoCAD.ApplicationServices
         public Editor Editor { get; }
         public string Name { get; internal set; } = "Drawing1.dwg";
         public Windows.Window Window { get; } = new Windows.Window();
-        public Hashtable UserData { get; } = new Hashtable();
-        public bool IsActive => true;
         internal Document(Database db) { Database = db; Editor = new Editor(this); }
         public DatabaseServices.TransactionManager TransactionManager => Database.TransactionManager;
         public DocumentLock LockDocument() => new DocumentLock();
         public void SendStringToExecute(string command, bool activate, bool wrapUpInactiveDoc, bool echoCommand) => Host.Queue(command);
         internal void Replace(Database db) { Database = db; }
-        public string CommandInProgress => Host.Current ?? "";
     }
 
     public partial class DocumentCollection : IEnumerable
@@ -44,7 +41,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
         }
         public Document Add(string template) { var d = new Document(new Database()); docs.Add(d); MdiActiveDocument = d; return d; }
         public IEnumerator GetEnumerator() => docs.GetEnumerator();
-        public Document GetDocument(Database db) => docs.Find(d => d.Database == db);
     }
 }
 
@@ -52,8 +48,6 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
 {
     public static partial class Application
     {
-        private static readonly Dictionary<string, object> sysvars = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase)
-        { ["FILEDIA"] = (short)1, ["CMDECHO"] = (short)1, ["OSMODE"] = (short)0, ["LUNITS"] = (short)2, ["DIMSCALE"] = 1.0, ["ACADVER"] = "stand-in" };
         public static DocumentCollection DocumentManager { get; } = NewManager();
         private static DocumentCollection NewManager()
         {
@@ -61,12 +55,8 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
             var d = new Document(new Database()); m.docs.Add(d); m.MdiActiveDocument = d;
             return m;
         }
-        public static object GetSystemVariable(string name) => sysvars.TryGetValue(name, out var v) ? v : null;
-        public static void SetSystemVariable(string name, object value) => sysvars[name] = value;
-        public static void ShowAlertDialog(string message) => Host.Out(message);
         public static System.Windows.Forms.DialogResult ShowModalDialog(System.Windows.Forms.Form f) => f.ShowDialog();
         public static System.Windows.Forms.DialogResult ShowModalDialog(System.Windows.Forms.IWin32Window owner, System.Windows.Forms.Form f) => f.ShowDialog();
-        public static void ShowModelessDialog(System.Windows.Forms.Form f) => f.Show();
         /// <summary>Quits the host program.</summary>
         public static void Quit() => Host.Quit();
         public static string Version => "stand-in";
@@ -77,8 +67,7 @@ namespace Autodesk.AutoCAD.Windows
 {
     public partial class Window
     {
-        public bool Focused { get; private set; }
-        public void Focus() { Focused = true; }
+        public void Focus() { }
         public string Text { get; set; } = "AutoCAD stand-in";
     }
 }
@@ -94,7 +83,6 @@ namespace Autodesk.AutoCAD.GraphicsInterface
     public partial class WorldDraw
     {
         public WorldGeometry Geometry { get; } = new WorldGeometry();
-        public bool RegenAbort => false;
     }
 }
 
@@ -114,7 +102,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public Point3d BasePoint { get; set; }
         public bool UseBasePoint { get; set; }
     }
-    public partial class JigPromptDistanceOptions : JigPromptOptions { public JigPromptDistanceOptions(string m) : base(m) { } public Point3d BasePoint { get; set; } public bool UseBasePoint { get; set; } }
     /// <summary>The stand-in's jig takes the next point from the prompt, then samples once.</summary>
     public partial class JigPrompts
     {
@@ -127,8 +114,6 @@ namespace Autodesk.AutoCAD.EditorInput
             var r = ed.GetPoint(new PromptPointOptions(o.Message) { AllowNone = (o.UserInputControls & UserInputControls.NullResponseAccepted) != 0 });
             Last = r; return r;
         }
-        public PromptDoubleResult AcquireDistance(JigPromptDistanceOptions o) { var r = ed.GetDouble(o.Message); Last = r; return r; }
-        public PromptDoubleResult AcquireDistance(string message) { var r = ed.GetDouble(message); Last = r; return r; }
     }
     public abstract partial class Jig
     {

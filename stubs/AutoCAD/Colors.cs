@@ -24,10 +24,6 @@ namespace Autodesk.AutoCAD.Colors
             return new Color(method, index, rgb.R, rgb.G, rgb.B);
         }
         public static Color FromRgb(byte r, byte g, byte b) => new Color(ColorMethod.ByColor, Aci.Nearest(r, g, b), r, g, b);
-        public static Color FromColor(System.Drawing.Color c) => FromRgb(c.R, c.G, c.B);
-        public bool IsByLayer => ColorMethod == ColorMethod.ByLayer;
-        public bool IsByBlock => ColorMethod == ColorMethod.ByBlock;
-        public bool IsByAci => ColorMethod == ColorMethod.ByAci;
         public System.Drawing.Color ColorValue => System.Drawing.Color.FromArgb(Red, Green, Blue);
         public string ColorNameForDisplay => ColorMethod == ColorMethod.ByColor ? $"{Red},{Green},{Blue}" : ToString();
         public override string ToString()

@@ -27,12 +27,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal ObjectId(DBObject o) { Obj = o; }
         public static ObjectId Null => default(ObjectId);
         public bool IsNull => Obj == null;
-        public bool IsValid => Obj != null && Obj.Database != null;
         public bool IsErased => Obj != null && Obj.IsErased;
-        public bool IsEffectivelyErased => IsErased;
         public Handle Handle => Obj == null ? new Handle(0) : Obj.Handle;
         public Database Database => Obj?.Database;
-        public RXClass ObjectClass => Obj == null ? null : new RXClass(Obj.GetType());
         public DBObject GetObject(OpenMode mode) => Obj.Database.TransactionManager.GetObject(this, mode);
         public static bool operator ==(ObjectId a, ObjectId b) => ReferenceEquals(a.Obj, b.Obj);
         public static bool operator !=(ObjectId a, ObjectId b) => !ReferenceEquals(a.Obj, b.Obj);
@@ -73,13 +70,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Database Database => db;
         public Handle Handle => new Handle(handle);
         public bool IsErased => erased;
-        public bool IsNewObject => db == null;
-        public bool IsWriteEnabled => true;
-        public bool IsReadEnabled => true;
         public void Erase() => Erase(true);
         public void Erase(bool erasing) { Touch(); erased = erasing; }
         public void UpgradeOpen() => Touch();
-        public void DowngradeOpen() { }
         public void Close() { }
         /// <summary>Records the object's state in the running transaction before it is changed.</summary>
         protected internal void Touch() => db?.TransactionManager.TopTransaction?.Snapshot(this);
@@ -154,10 +147,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public const string PaperSpace = "*Paper_Space";
         internal readonly List<Entity> entities = new List<Entity>();
         public Point3d Origin { get; set; }
-        public string Comments { get; set; } = "";
         public bool IsLayout => Name.StartsWith("*");
-        public bool IsAnonymous => Name.StartsWith("*U");
-        public bool IsFromExternalReference => false;
         public ObjectId AppendEntity(Entity e)
         {
             if (db == null) throw new Runtime.Exception(ErrorStatus.NotInDatabase, "eNoDatabase");
@@ -175,32 +165,17 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Colors.Color Color { get; set; } = Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, 7);
         public ObjectId LinetypeObjectId { get; set; }
         public LineWeight LineWeight { get; set; } = LineWeight.ByLineWeightDefault;
-        public bool IsOff { get; set; }
-        public bool IsFrozen { get; set; }
-        public bool IsLocked { get; set; }
-        public bool IsPlottable { get; set; } = true;
         public string Description { get; set; } = "";
     }
 
     public partial class LinetypeTableRecord : SymbolTableRecord
     {
-        private double[] dashes = new double[0];
-        public string AsciiDescription { get; set; } = "";
-        public string Comments { get; set; } = "";
-        public double PatternLength { get; set; }
-        public int NumDashes { get => dashes.Length; set => Array.Resize(ref dashes, value); }
-        public void SetDashLengthAt(int i, double v) => dashes[i] = v;
-        public double DashLengthAt(int i) => dashes[i];
-        protected override void CopyData() { dashes = (double[])dashes.Clone(); }
     }
 
     public partial class TextStyleTableRecord : SymbolTableRecord
     {
         public string FileName { get; set; } = "txt";
-        public string BigFontFileName { get; set; } = "";
         public double TextSize { get; set; }
-        public double XScale { get; set; } = 1;
-        public double ObliquingAngle { get; set; }
     }
 
     public partial class ViewTableRecord : SymbolTableRecord
@@ -209,7 +184,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Height { get; set; } = 600;
         public Point2d CenterPoint { get; set; }
         public Point3d Target { get; set; }
-        public Vector3d ViewDirection { get; set; } = Vector3d.ZAxis;
     }
 
     public partial class RegAppTableRecord : SymbolTableRecord { }
@@ -220,9 +194,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal readonly List<Transaction> stack = new List<Transaction>();
         internal TransactionManager(Database d) { db = d; }
         public Transaction StartTransaction() { var t = new Transaction(this, db); stack.Add(t); return t; }
-        public Transaction StartOpenCloseTransaction() => StartTransaction();
         public Transaction TopTransaction => stack.Count == 0 ? null : stack[stack.Count - 1];
-        public int NumberOfActiveTransactions => stack.Count;
         public DBObject GetObject(ObjectId id, OpenMode mode) => GetObject(id, mode, false);
         public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased)
         {
@@ -294,12 +266,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public ObjectId Dimstyle { get; set; }
         public ObjectId Celtype { get; set; }
         public ObjectId CurrentSpaceId { get; private set; }
-        public double Ltscale { get; set; } = 1;
         public double Dimscale { get; set; } = 1;
         public Point3d Insbase { get; set; }
         public string Filename { get; internal set; } = "";
         public DwgVersion LastSavedAsVersion { get; internal set; } = DwgVersion.Current;
-        public DwgVersion OriginalFileVersion { get; internal set; } = DwgVersion.Current;
 
         public Database() : this(true, true) { }
         public Database(bool buildDefaultDrawing, bool noDocument)
@@ -319,7 +289,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             var lt = (LinetypeTable)LinetypeTableId.Obj;
             Celtype = lt.Add(new LinetypeTableRecord { Name = "ByLayer" });
             lt.Add(new LinetypeTableRecord { Name = "ByBlock" });
-            lt.Add(new LinetypeTableRecord { Name = "Continuous", AsciiDescription = "Solid line" });
+            lt.Add(new LinetypeTableRecord { Name = "Continuous" });
             ((LayerTableRecord)Clayer.Obj).LinetypeObjectId = lt["Continuous"];
             Textstyle = ((TextStyleTable)TextStyleTableId.Obj).Add(new TextStyleTableRecord { Name = "Standard" });
             Dimstyle = ((DimStyleTable)DimStyleTableId.Obj).Add(new DimStyleTableRecord { Name = "Standard" });
@@ -342,8 +312,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (o.ownerId.Obj is SymbolTable st && o is SymbolTableRecord r) st.records.Remove(r);
             o.db = null;
         }
-        public ObjectId GetObjectId(bool createIfNotFound, Handle h, int reserved) =>
-            objects.TryGetValue(h.Value, out var o) ? o.ObjectId : throw new Runtime.Exception(ErrorStatus.KeyNotFound, "eUnknownHandle");
         internal BlockTableRecord ModelSpaceRecord => (BlockTableRecord)((BlockTable)BlockTableId.Obj)[BlockTableRecord.ModelSpace].Obj;
         internal T Table<T>() where T : SymbolTable => objects.Values.OfType<T>().First();
         internal long HandleSeed { get => nextHandle; set => nextHandle = Math.Max(nextHandle, value); }

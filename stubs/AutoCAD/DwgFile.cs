@@ -111,7 +111,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 case AlignedDimension d: return $"{e.Handle} DIMALI {Name(e.Layer)} {C(e)} {P(d.XLine1Point)} {P(d.XLine2Point)} {P(d.DimLinePoint)} {P(d.TextPosition)} {Q(d.DimensionText)} ={d.ShownText}";
                 case BlockReference b: return $"{head} {Q(b.Name)} {P(b.Position)} {N(b.ScaleFactors.X)} {Deg(b.Rotation)}";
                 case Spline s: return $"{head} {string.Join(";", Enumerable.Range(0, s.NumFitPoints).Select(i => P(s.GetFitPointAt(i))))}";
-                case DBPoint pt: return $"{head} {P(pt.Position)}";
                 case Table t:
                     {
                         var cells = new List<string>();
@@ -227,7 +226,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
                         foreach (var s in a[0].Split(';')) pc.Add(Pt(s));
                         return new Spline(pc, 4, 0);
                     }
-                case "POINT": return new DBPoint(Pt(a[0]));
                 case "LEADER": { var l = new Leader(); foreach (var p in a[0].Split(';')) l.AppendVertex(Pt(p)); return l; }
                 case "ACAD_TABLE":
                     {

@@ -19,7 +19,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public void Add(string globalName) => Add(globalName, globalName, globalName);
         public void Add(string globalName, string localName) => Add(globalName, localName, localName);
         public void Add(string globalName, string localName, string displayName) => Add(new Keyword { GlobalName = globalName, LocalName = localName, DisplayName = displayName });
-        public string Default { get; set; }
         internal string Match(string s) => this.FirstOrDefault(k => string.Equals(k.LocalName, s, StringComparison.OrdinalIgnoreCase) || string.Equals(k.GlobalName, s, StringComparison.OrdinalIgnoreCase))?.GlobalName
             ?? this.FirstOrDefault(k => s.Length > 0 && k.LocalName.StartsWith(s, StringComparison.OrdinalIgnoreCase))?.GlobalName;
     }
@@ -44,21 +43,11 @@ namespace Autodesk.AutoCAD.EditorInput
         public bool AllowNone { get; set; }
         public bool UseBasePoint { get; set; }
         public Point3d BasePoint { get; set; }
-        public bool UseDashedLine { get; set; }
         public bool AllowArbitraryInput { get; set; }
     }
     public partial class PromptCornerOptions : PromptPointOptions
     {
         public PromptCornerOptions(string message, Point3d basePoint) : base(message) { BasePoint = basePoint; UseBasePoint = true; }
-    }
-    public partial class PromptDistanceOptions : PromptPointOptions
-    {
-        public PromptDistanceOptions(string message) : base(message) { }
-        public bool AllowNegative { get; set; }
-        public bool AllowZero { get; set; } = true;
-        public double DefaultValue { get; set; }
-        public bool UseDefaultValue { get; set; }
-        public bool Only2d { get; set; }
     }
     public partial class PromptDoubleOptions : PromptOptions
     {
@@ -69,29 +58,12 @@ namespace Autodesk.AutoCAD.EditorInput
         public double DefaultValue { get; set; }
         public bool UseDefaultValue { get; set; }
     }
-    public partial class PromptIntegerOptions : PromptOptions
-    {
-        public PromptIntegerOptions(string message) : base(message) { }
-        public bool AllowNegative { get; set; } = true;
-        public bool AllowZero { get; set; } = true;
-        public bool AllowNone { get; set; }
-        public int DefaultValue { get; set; }
-        public bool UseDefaultValue { get; set; }
-        public int LowerLimit { get; set; } = int.MinValue;
-        public int UpperLimit { get; set; } = int.MaxValue;
-    }
     public partial class PromptStringOptions : PromptOptions
     {
         public PromptStringOptions(string message) : base(message) { }
         public bool AllowSpaces { get; set; } = true;
         public string DefaultValue { get; set; } = "";
         public bool UseDefaultValue { get; set; }
-    }
-    public partial class PromptKeywordOptions : PromptOptions
-    {
-        public PromptKeywordOptions(string message) : base(message) { }
-        public PromptKeywordOptions(string message, string keywords) : base(message) { SetMessageAndKeywords(message, keywords); }
-        public bool AllowNone { get; set; }
     }
     public partial class PromptEntityOptions : PromptOptions
     {
@@ -101,15 +73,11 @@ namespace Autodesk.AutoCAD.EditorInput
         public bool AllowNone { get; set; }
         public void SetRejectMessage(string m) => RejectMessage = m;
         public void AddAllowedClass(Type t, bool exactMatch) => allowed.Add(t);
-        public void RemoveAllowedClass(Type t) => allowed.Remove(t);
     }
     public partial class PromptSelectionOptions
     {
         public string MessageForAdding { get; set; } = "Select objects";
-        public string MessageForRemoval { get; set; }
         public bool SingleOnly { get; set; }
-        public bool AllowDuplicates { get; set; }
-        public bool RejectObjectsOnLockedLayers { get; set; }
         public KeywordCollection Keywords { get; } = new KeywordCollection();
     }
 
@@ -122,7 +90,6 @@ namespace Autodesk.AutoCAD.EditorInput
     }
     public partial class PromptPointResult : PromptResult { internal PromptPointResult(PromptStatus s, Point3d v) : base(s) { Value = v; } public Point3d Value { get; } }
     public partial class PromptDoubleResult : PromptResult { internal PromptDoubleResult(PromptStatus s, double v) : base(s) { Value = v; } public double Value { get; } }
-    public partial class PromptIntegerResult : PromptResult { internal PromptIntegerResult(PromptStatus s, int v) : base(s) { Value = v; } public int Value { get; } }
     public partial class PromptEntityResult : PromptResult
     {
         internal PromptEntityResult(PromptStatus s, ObjectId id, Point3d p) : base(s) { ObjectId = id; PickedPoint = p; }
@@ -151,7 +118,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public SelectedObject this[int i] => new SelectedObject(ids[i]);
         public IEnumerator<SelectedObject> GetEnumerator() => ids.Select(i => new SelectedObject(i)).GetEnumerator();
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() => GetEnumerator();
-        public static SelectionSet FromObjectIds(ObjectId[] ids) => new SelectionSet(ids);
     }
 
     /// <summary>Filters by entity type (DXF code 0, comma list, * wildcard), layer (8) and colour (62).</summary>
@@ -159,7 +125,6 @@ namespace Autodesk.AutoCAD.EditorInput
     {
         private readonly TypedValue[] values;
         public SelectionFilter(TypedValue[] values) { this.values = values; }
-        public TypedValue[] GetFilter() => values;
         internal bool Accepts(Entity e)
         {
             foreach (var v in values)
@@ -190,14 +155,9 @@ namespace Autodesk.AutoCAD.EditorInput
         private readonly Document doc;
         internal Editor(Document d) { doc = d; }
         public Document Document => doc;
-        public bool IsQuiescent => true;
-        public Matrix3d CurrentUserCoordinateSystem { get; set; } = Matrix3d.Identity;
 
         public void WriteMessage(string message) => Host.Out(message);
         public void WriteMessage(string format, params object[] args) => Host.Out(args == null || args.Length == 0 ? format : string.Format(format, args));
-        public void Regen() { }
-        public void UpdateScreen() { }
-        public void UpdateTiledViewportsFromDatabase() { }
         public ViewTableRecord GetCurrentView()
         {
             var v = new ViewTableRecord();
@@ -210,7 +170,6 @@ namespace Autodesk.AutoCAD.EditorInput
             catch (Runtime.Exception) { }
             return v;
         }
-        public void SetCurrentView(ViewTableRecord v) { }
 
         private static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
         internal static bool TryPoint(string s, out Point3d p)
@@ -245,12 +204,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptPointResult GetCorner(string message, Point3d basePoint) => GetPoint(new PromptCornerOptions(message, basePoint));
         public PromptPointResult GetCorner(PromptCornerOptions o) => GetPoint(o);
 
-        public PromptDoubleResult GetDistance(string message) => GetDistance(new PromptDistanceOptions(message));
-        public PromptDoubleResult GetDistance(PromptDistanceOptions o)
-        {
-            var d = GetDouble(new PromptDoubleOptions(o.Message) { AllowNegative = o.AllowNegative, AllowZero = o.AllowZero, DefaultValue = o.DefaultValue, UseDefaultValue = o.UseDefaultValue, AllowNone = o.AllowNone });
-            return d;
-        }
         public PromptDoubleResult GetDouble(string message) => GetDouble(new PromptDoubleOptions(message));
         public PromptDoubleResult GetDouble(PromptDoubleOptions o)
         {
@@ -274,28 +227,6 @@ namespace Autodesk.AutoCAD.EditorInput
                 Host.Out("Requires numeric value.");
             }
         }
-        public PromptIntegerResult GetInteger(string message) => GetInteger(new PromptIntegerOptions(message));
-        public PromptIntegerResult GetInteger(PromptIntegerOptions o)
-        {
-            while (true)
-            {
-                var s = Ask(o.Message, o);
-                if (s == null)
-                {
-                    if (o.UseDefaultValue) return new PromptIntegerResult(PromptStatus.OK, o.DefaultValue);
-                    return new PromptIntegerResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel, 0);
-                }
-                if (s == Host.CancelToken) return new PromptIntegerResult(PromptStatus.Cancel, 0);
-                if (int.TryParse(s, NumberStyles.Integer, Inv, out var v))
-                {
-                    if ((v < 0 && !o.AllowNegative) || (v == 0 && !o.AllowZero) || v < o.LowerLimit || v > o.UpperLimit) { Host.Out("Value out of range."); continue; }
-                    return new PromptIntegerResult(PromptStatus.OK, v);
-                }
-                var k = o.Keywords.Match(s);
-                if (k != null) return new PromptIntegerResult(PromptStatus.Keyword, 0) { StringResult = k };
-                Host.Out("Requires an integer value.");
-            }
-        }
         public PromptResult GetString(string message) => GetString(new PromptStringOptions(message));
         public PromptResult GetString(PromptStringOptions o)
         {
@@ -303,27 +234,6 @@ namespace Autodesk.AutoCAD.EditorInput
             if (s == Host.CancelToken) return new PromptResult(PromptStatus.Cancel);
             if (s == null) return new PromptResult(PromptStatus.OK) { StringResult = o.UseDefaultValue ? o.DefaultValue : "" };
             return new PromptResult(PromptStatus.OK) { StringResult = s };
-        }
-        public PromptResult GetKeywords(string message, params string[] keywords)
-        {
-            var o = new PromptKeywordOptions(message); foreach (var k in keywords) o.Keywords.Add(k);
-            return GetKeywords(o);
-        }
-        public PromptResult GetKeywords(PromptKeywordOptions o)
-        {
-            while (true)
-            {
-                var s = Ask(o.Message, o);
-                if (s == Host.CancelToken) return new PromptResult(PromptStatus.Cancel);
-                if (s == null)
-                {
-                    if (o.Keywords.Default != null) return new PromptResult(PromptStatus.OK) { StringResult = o.Keywords.Default };
-                    return new PromptResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel);
-                }
-                var k = o.Keywords.Match(s);
-                if (k != null) return new PromptResult(PromptStatus.OK) { StringResult = k };
-                Host.Out("Invalid option keyword.");
-            }
         }
 
         public PromptEntityResult GetEntity(string message) => GetEntity(new PromptEntityOptions(message));
@@ -362,19 +272,6 @@ namespace Autodesk.AutoCAD.EditorInput
                 return new PromptSelectionResult(PromptStatus.OK, new SelectionSet(o.SingleOnly ? ids.Take(1) : ids));
             }
         }
-        public PromptSelectionResult SelectAll() => SelectAll(null);
-        public PromptSelectionResult SelectAll(SelectionFilter f)
-        {
-            var ids = Pick("ALL", f);
-            return new PromptSelectionResult(ids.Count == 0 ? PromptStatus.Error : PromptStatus.OK, ids.Count == 0 ? null : new SelectionSet(ids));
-        }
-        public PromptSelectionResult SelectImplied() => new PromptSelectionResult(PromptStatus.Error, null);
-        public void SetImpliedSelection(ObjectId[] ids) { }
-        public PromptSelectionResult SelectWindow(Point3d a, Point3d b) => SelectWindow(a, b, null);
-        public PromptSelectionResult SelectWindow(Point3d a, Point3d b, SelectionFilter f) => Result(Window(a, b, f, false));
-        public PromptSelectionResult SelectCrossingWindow(Point3d a, Point3d b) => SelectCrossingWindow(a, b, null);
-        public PromptSelectionResult SelectCrossingWindow(Point3d a, Point3d b, SelectionFilter f) => Result(Window(a, b, f, true));
-        private static PromptSelectionResult Result(List<ObjectId> ids) => new PromptSelectionResult(ids.Count == 0 ? PromptStatus.Error : PromptStatus.OK, ids.Count == 0 ? null : new SelectionSet(ids));
 
         private IEnumerable<Entity> Live(SelectionFilter f) => doc.Database.ModelSpaceRecord.Live.Where(e => f == null || f.Accepts(e)).ToList();
         private List<ObjectId> Window(Point3d a, Point3d b, SelectionFilter f, bool crossing)
@@ -409,8 +306,6 @@ namespace Autodesk.AutoCAD.EditorInput
         }
 
         public PromptResult Drag(Jig jig) => jig.Run(this);
-        public PromptResult Drag(SelectionSet ss, string message, DragCallback callback) => new PromptResult(PromptStatus.OK);
     }
 
-    public delegate SamplerStatus DragCallback(Point3d pt, ref Matrix3d mat);
 }

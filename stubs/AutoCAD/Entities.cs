@@ -12,8 +12,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public enum Intersect { OnBothOperands = 0, ExtendThis = 1, ExtendArgument = 2, ExtendBoth = 3 }
     public enum LineWeight { ByLayer = -1, ByBlock = -2, ByLineWeightDefault = -3, LineWeight000 = 0, LineWeight005 = 5, LineWeight009 = 9, LineWeight013 = 13, LineWeight015 = 15, LineWeight018 = 18, LineWeight020 = 20, LineWeight025 = 25, LineWeight030 = 30, LineWeight035 = 35, LineWeight040 = 40, LineWeight050 = 50, LineWeight053 = 53, LineWeight060 = 60, LineWeight070 = 70, LineWeight080 = 80, LineWeight090 = 90, LineWeight100 = 100, LineWeight106 = 106, LineWeight120 = 120, LineWeight140 = 140, LineWeight158 = 158, LineWeight200 = 200, LineWeight211 = 211 }
     public enum AttachmentPoint { TopLeft = 1, TopCenter = 2, TopRight = 3, MiddleLeft = 4, MiddleCenter = 5, MiddleRight = 6, BottomLeft = 7, BottomCenter = 8, BottomRight = 9 }
-    public enum TextHorizontalMode { TextLeft = 0, TextCenter = 1, TextRight = 2, TextAlign = 3, TextMid = 4, TextFit = 5 }
-    public enum TextVerticalMode { TextBase = 0, TextBottom = 1, TextVerticalMid = 2, TextTop = 3 }
     public enum SegmentType { Line = 0, Arc = 1, Coincident = 2, Point = 3, Empty = 4 }
 
     public partial struct Extents3d
@@ -26,7 +24,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             MinPoint = new Point3d(Math.Min(MinPoint.X, p.X), Math.Min(MinPoint.Y, p.Y), Math.Min(MinPoint.Z, p.Z));
             MaxPoint = new Point3d(Math.Max(MaxPoint.X, p.X), Math.Max(MaxPoint.Y, p.Y), Math.Max(MaxPoint.Z, p.Z));
         }
-        public void AddExtents(Extents3d e) { AddPoint(e.MinPoint); AddPoint(e.MaxPoint); }
         internal static Extents3d Of(IEnumerable<Point3d> pts)
         {
             var list = pts.ToList();
@@ -99,23 +96,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
         private Color color = Color.FromColorIndex(ColorMethod.ByLayer, 256);
         private string linetype = "ByLayer";
         public string Layer { get => layer; set { Touch(); layer = value; } }
-        public ObjectId LayerId
-        {
-            get { var lt = db?.Table<LayerTable>(); return lt != null && lt.Has(layer) ? lt[layer] : ObjectId.Null; }
-            set { if (value.Obj is LayerTableRecord r) Layer = r.Name; }
-        }
         public Color Color { get => color; set { Touch(); color = value; } }
         public int ColorIndex { get => color.ColorIndex; set { Touch(); color = Color.FromColorIndex(ColorMethod.ByAci, (short)value); } }
         public string Linetype { get => linetype; set { Touch(); linetype = value; } }
-        public ObjectId LinetypeId
-        {
-            get { var lt = db?.Table<LinetypeTable>(); return lt != null && lt.Has(linetype) ? lt[linetype] : ObjectId.Null; }
-            set { if (value.Obj is LinetypeTableRecord r) Linetype = r.Name; }
-        }
         public double LinetypeScale { get; set; } = 1;
         public LineWeight LineWeight { get; set; } = LineWeight.ByLayer;
         public bool Visible { get; set; } = true;
-        public ObjectId BlockId => ownerId;
 
         public void SetDatabaseDefaults() { }
         public void SetDatabaseDefaults(Database d) { }
@@ -181,7 +167,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
                     case "Region": return "REGION";
                     case "Solid3d": return "3DSOLID";
                     case "SweptSurface": return "SURFACE";
-                    case "DBPoint": return "POINT";
                 }
             return "ENTITY";
         }
@@ -194,7 +179,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal abstract List<Piece> Path();
         internal override IEnumerable<Piece> Pieces() => Path();
         public virtual bool Closed { get; set; }
-        public virtual bool IsPeriodic => false;
         public virtual Vector3d Normal { get; set; } = Vector3d.ZAxis;
         public virtual Point3d StartPoint { get { var p = Path(); return p.Count == 0 ? Point3d.Origin : p[0].A; } set { } }
         public virtual Point3d EndPoint { get { var p = Path(); return p.Count == 0 ? Point3d.Origin : p[p.Count - 1].B; } set { } }
@@ -233,7 +217,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return StartParam;
         }
         public Point3d GetPointAtDist(double dist) => GetPointAtParameter(GetParameterAtDistance(dist));
-        public double GetDistAtPoint(Point3d pt) => GetDistanceAtParameter(GetParameterAtPoint(pt));
         public double GetParameterAtPoint(Point3d pt)
         {
             var p = Path(); int best = 0; double bestD = double.MaxValue;
@@ -357,16 +340,11 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override bool Closed { get => closed; set { Touch(); closed = value; } }
         public double Elevation { get; set; }
         public double Thickness { get; set; }
-        public double ConstantWidth { get => v.Count > 0 ? v[0].Sw : 0; set { for (int i = 0; i < v.Count; i++) v[i] = new Vertex { P = v[i].P, Bulge = v[i].Bulge, Sw = value, Ew = value }; } }
-        public bool HasBulges => v.Any(x => x.Bulge != 0);
-        public bool IsOnlyLines => !HasBulges;
-        public bool Plinegen { get; set; }
         public void AddVertexAt(int index, Point2d pt, double bulge, double startWidth, double endWidth)
         {
             Touch();
             v.Insert(index, new Vertex { P = pt, Bulge = bulge, Sw = startWidth, Ew = endWidth });
         }
-        public void RemoveVertexAt(int index) { Touch(); v.RemoveAt(index); }
         private void Check(int i) { if (i < 0 || i >= v.Count) throw new Runtime.Exception(ErrorStatus.InvalidIndex, "eInvalidIndex"); }
         public Point2d GetPoint2dAt(int i) { Check(i); return v[i].P; }
         public Point3d GetPoint3dAt(int i) { Check(i); return new Point3d(v[i].P.X, v[i].P.Y, Elevation); }
@@ -375,8 +353,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void SetBulgeAt(int i, double b) { Check(i); Touch(); var x = v[i]; x.Bulge = b; v[i] = x; }
         public double GetStartWidthAt(int i) { Check(i); return v[i].Sw; }
         public double GetEndWidthAt(int i) { Check(i); return v[i].Ew; }
-        public void SetStartWidthAt(int i, double w) { var x = v[i]; x.Sw = w; v[i] = x; }
-        public void SetEndWidthAt(int i, double w) { var x = v[i]; x.Ew = w; v[i] = x; }
         private int Segments => closed ? v.Count : Math.Max(0, v.Count - 1);
         public SegmentType GetSegmentType(int i)
         {
@@ -387,8 +363,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (a.IsEqualTo(b)) return SegmentType.Coincident;
             return v[i].Bulge != 0 ? SegmentType.Arc : SegmentType.Line;
         }
-        public LineSegment3d GetLineSegmentAt(int i) => new LineSegment3d(GetPoint3dAt(i), GetPoint3dAt((i + 1) % v.Count));
-        public LineSegment2d GetLineSegment2dAt(int i) => new LineSegment2d(GetPoint2dAt(i), GetPoint2dAt((i + 1) % v.Count));
         public CircularArc2d GetArcSegment2dAt(int i)
         {
             if (GetSegmentType(i) != SegmentType.Arc) throw new Runtime.Exception(ErrorStatus.InvalidInput, "eInvalidInput");
@@ -512,15 +486,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         protected override void Transform(Matrix3d m) { for (int i = 0; i < fit.Count; i++) fit[i] = m.Apply(fit[i]); }
     }
 
-    public partial class DBPoint : Entity
-    {
-        public Point3d Position { get; set; }
-        public DBPoint() { }
-        public DBPoint(Point3d p) { Position = p; }
-        internal override IEnumerable<Point3d> ExtentPoints() => new[] { Position };
-        protected override void Transform(Matrix3d m) { Position = m.Apply(Position); }
-    }
-
     /// <summary>Rough text box: CJK characters a square of the height, others 0.7 of it.</summary>
     internal static partial class TextBox
     {
@@ -537,19 +502,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double WidthFactor { get; set; } = 1;
         public double Oblique { get; set; }
         public ObjectId TextStyleId { get; set; }
-        public string TextStyleName { get; set; } = "Standard";
-        public TextHorizontalMode HorizontalMode { get; set; }
-        public TextVerticalMode VerticalMode { get; set; }
-        public TextHorizontalMode Justify { get; set; }
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
-        public void AdjustAlignment(Database d) { if (HorizontalMode != TextHorizontalMode.TextLeft || VerticalMode != TextVerticalMode.TextBase) Position = AlignmentPoint - Offset(); }
-        private Vector3d Offset()
-        {
-            double w = TextBox.Width(TextString, Height) * WidthFactor;
-            double dx = HorizontalMode == TextHorizontalMode.TextCenter || HorizontalMode == TextHorizontalMode.TextMid ? w / 2 : HorizontalMode == TextHorizontalMode.TextRight ? w : 0;
-            double dy = VerticalMode == TextVerticalMode.TextVerticalMid ? Height / 2 : VerticalMode == TextVerticalMode.TextTop ? Height : 0;
-            return new Vector3d(dx, dy, 0);
-        }
         internal override IEnumerable<Point3d> ExtentPoints()
         {
             double w = TextBox.Width(TextString, Height) * WidthFactor;
@@ -571,8 +524,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Width { get; set; }
         public double Height { get; set; }
         public double Rotation { get; set; }
-        public double LineSpaceDistance { get; set; }
-        public double LineSpacingFactor { get; set; } = 1;
         public AttachmentPoint Attachment { get; set; } = AttachmentPoint.TopLeft;
         public ObjectId TextStyleId { get; set; }
         public Vector3d Direction { get => new Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0); set => Rotation = Math.Atan2(value.Y, value.X); }

@@ -22,8 +22,6 @@ namespace Autodesk.AutoCAD.Geometry
         public double GetDistanceTo(Point2d p) => Math.Sqrt((p.X - X) * (p.X - X) + (p.Y - Y) * (p.Y - Y));
         public bool IsEqualTo(Point2d p) => GetDistanceTo(p) <= Tolerance.Global.EqualPoint;
         public bool IsEqualTo(Point2d p, Tolerance t) => GetDistanceTo(p) <= t.EqualPoint;
-        public Vector2d GetVectorTo(Point2d p) => new Vector2d(p.X - X, p.Y - Y);
-        public Point3d Convert3d() => new Point3d(X, Y, 0);
         public static Vector2d operator -(Point2d a, Point2d b) => new Vector2d(a.X - b.X, a.Y - b.Y);
         public static Point2d operator +(Point2d a, Vector2d v) => new Point2d(a.X + v.X, a.Y + v.Y);
         public static Point2d operator -(Point2d a, Vector2d v) => new Point2d(a.X - v.X, a.Y - v.Y);
@@ -47,9 +45,6 @@ namespace Autodesk.AutoCAD.Geometry
         public Vector2d GetNormal() { double l = Length; return l == 0 ? this : new Vector2d(X / l, Y / l); }
         public double DotProduct(Vector2d v) => X * v.X + Y * v.Y;
         public double GetAngleTo(Vector2d v) { double c = DotProduct(v) / (Length * v.Length); return Math.Acos(Math.Max(-1, Math.Min(1, c))); }
-        public Vector2d GetPerpendicularVector() => new Vector2d(-Y, X);
-        public Vector2d Negate() => new Vector2d(-X, -Y);
-        public bool IsZeroLength() => Length <= Tolerance.Global.EqualVector;
         public static Vector2d operator *(Vector2d v, double d) => new Vector2d(v.X * d, v.Y * d);
         public static Vector2d operator *(double d, Vector2d v) => new Vector2d(v.X * d, v.Y * d);
         public static Vector2d operator /(Vector2d v, double d) => new Vector2d(v.X / d, v.Y / d);
@@ -73,8 +68,6 @@ namespace Autodesk.AutoCAD.Geometry
         public static Point3d Origin => new Point3d(0, 0, 0);
         public double this[int i] => i == 0 ? X : i == 1 ? Y : Z;
         public double DistanceTo(Point3d p) => (p - this).Length;
-        public Vector3d GetVectorTo(Point3d p) => p - this;
-        public Point2d Convert2d(Plane plane) => new Point2d(X, Y);
         public Point3d TransformBy(Matrix3d m) => m.Apply(this);
         public Point3d Add(Vector3d v) => this + v;
         public Point3d Subtract(Vector3d v) => this - v;
@@ -106,23 +99,15 @@ namespace Autodesk.AutoCAD.Geometry
         public double DotProduct(Vector3d v) => X * v.X + Y * v.Y + Z * v.Z;
         public Vector3d CrossProduct(Vector3d v) => new Vector3d(Y * v.Z - Z * v.Y, Z * v.X - X * v.Z, X * v.Y - Y * v.X);
         public Vector3d MultiplyBy(double d) => this * d;
-        public Vector3d DivideBy(double d) => this / d;
-        public Vector3d Negate() => -this;
         public Vector3d Add(Vector3d v) => this + v;
         public Vector3d Subtract(Vector3d v) => this - v;
         public Vector3d TransformBy(Matrix3d m) => m.ApplyVector(this);
-        public Vector3d GetPerpendicularVector() => Math.Abs(Z) < 0.9 ? ZAxis.CrossProduct(this).GetNormal() : XAxis.CrossProduct(this).GetNormal();
-        public bool IsZeroLength() => Length <= Tolerance.Global.EqualVector;
-        public bool IsParallelTo(Vector3d v) => CrossProduct(v).Length <= 1e-9 * Math.Max(1, Length * v.Length);
-        public bool IsPerpendicularTo(Vector3d v) => Math.Abs(DotProduct(v)) <= 1e-9 * Math.Max(1, Length * v.Length);
-        public bool IsCodirectionalTo(Vector3d v) => IsParallelTo(v) && DotProduct(v) > 0;
         public double GetAngleTo(Vector3d v) { double c = DotProduct(v) / (Length * v.Length); return Math.Acos(Math.Max(-1, Math.Min(1, c))); }
         public double GetAngleTo(Vector3d v, Vector3d reference)
         {
             double a = GetAngleTo(v);
             return CrossProduct(v).DotProduct(reference) < 0 ? 2 * Math.PI - a : a;
         }
-        public Vector2d Convert2d(Plane plane) => new Vector2d(X, Y);
         public bool IsEqualTo(Vector3d v) => (this - v).Length <= Tolerance.Global.EqualVector;
         public static Vector3d operator *(Vector3d v, double d) => new Vector3d(v.X * d, v.Y * d, v.Z * d);
         public static Vector3d operator *(double d, Vector3d v) => new Vector3d(v.X * d, v.Y * d, v.Z * d);
@@ -183,7 +168,6 @@ namespace Autodesk.AutoCAD.Geometry
             return Displacement(q - ref0.Apply(q)) * ref0;
         }
         public static Matrix3d Mirroring(Point3d p) => Scaling(-1, p);
-        public static Matrix3d Mirroring(Line3dLike line) => Rotation(Math.PI, line.Direction, line.Point);
         /// <summary>Maps world coordinates into the plane's own system (origin on the plane, Z along its normal).</summary>
         public static Matrix3d WorldToPlane(Plane p) => PlaneToWorld(p).Inverse();
         public static Matrix3d WorldToPlane(Vector3d normal) => WorldToPlane(new Plane(Point3d.Origin, normal));
@@ -196,12 +180,6 @@ namespace Autodesk.AutoCAD.Geometry
             return new Matrix3d(new double[] { x.X, y.X, z.X, o.X, x.Y, y.Y, z.Y, o.Y, x.Z, y.Z, z.Z, o.Z, 0, 0, 0, 1 });
         }
         public static Matrix3d PlaneToWorld(Vector3d normal) => PlaneToWorld(new Plane(Point3d.Origin, normal));
-        public static Matrix3d AlignCoordinateSystem(Point3d fromOrigin, Vector3d fromX, Vector3d fromY, Vector3d fromZ, Point3d toOrigin, Vector3d toX, Vector3d toY, Vector3d toZ)
-        {
-            var from = new Matrix3d(new double[] { fromX.X, fromY.X, fromZ.X, fromOrigin.X, fromX.Y, fromY.Y, fromZ.Y, fromOrigin.Y, fromX.Z, fromY.Z, fromZ.Z, fromOrigin.Z, 0, 0, 0, 1 });
-            var to = new Matrix3d(new double[] { toX.X, toY.X, toZ.X, toOrigin.X, toX.Y, toY.Y, toZ.Y, toOrigin.Y, toX.Z, toY.Z, toZ.Z, toOrigin.Z, 0, 0, 0, 1 });
-            return to * from.Inverse();
-        }
         public Point3d Apply(Point3d p)
         {
             var a = M;
@@ -215,8 +193,6 @@ namespace Autodesk.AutoCAD.Geometry
         /// <summary>Scale factor of the transform (length ratio along X).</summary>
         public double GetScale() => ApplyVector(Vector3d.XAxis).Length;
         public double Determinant3 { get { var a = M; return a[0] * (a[5] * a[10] - a[6] * a[9]) - a[1] * (a[4] * a[10] - a[6] * a[8]) + a[2] * (a[4] * a[9] - a[5] * a[8]); } }
-        public Matrix3d PostMultiplyBy(Matrix3d o) => this * o;
-        public Matrix3d PreMultiplyBy(Matrix3d o) => o * this;
         public static Matrix3d operator *(Matrix3d a, Matrix3d b)
         {
             var x = a.M; var y = b.M; var r = new double[16];
@@ -238,16 +214,11 @@ namespace Autodesk.AutoCAD.Geometry
         }
     }
 
-    /// <summary>What Matrix3d.Mirroring(Line3d) needs of a line.</summary>
-    public interface Line3dLike { Point3d Point { get; } Vector3d Direction { get; } }
-
-    public partial class LineSegment3d : Line3dLike
+    public partial class LineSegment3d
     {
         public Point3d StartPoint { get; }
         public Point3d EndPoint { get; }
         public LineSegment3d(Point3d a, Point3d b) { StartPoint = a; EndPoint = b; }
-        public Point3d Point => StartPoint;
-        public Vector3d Direction => (EndPoint - StartPoint).GetNormal();
         public double Length => StartPoint.DistanceTo(EndPoint);
         public Point3d MidPoint => StartPoint + (EndPoint - StartPoint) / 2;
         public bool IsOn(Point3d p) => IsOn(p, Tolerance.Global);
@@ -261,21 +232,6 @@ namespace Autodesk.AutoCAD.Geometry
             double t = Math.Max(0, Math.Min(1, (p - StartPoint).DotProduct(d) / l2));
             return StartPoint + d * t;
         }
-    }
-
-    public partial class Line3d : LineSegment3d
-    {
-        public Line3d(Point3d a, Point3d b) : base(a, b) { }
-    }
-
-    public partial class LineSegment2d
-    {
-        public Point2d StartPoint { get; }
-        public Point2d EndPoint { get; }
-        public LineSegment2d(Point2d a, Point2d b) { StartPoint = a; EndPoint = b; }
-        public double Length => StartPoint.GetDistanceTo(EndPoint);
-        public Point2d MidPoint => new Point2d((StartPoint.X + EndPoint.X) / 2, (StartPoint.Y + EndPoint.Y) / 2);
-        public Vector2d Direction => (EndPoint - StartPoint).GetNormal();
     }
 
     /// <summary>A circular arc in the plane; angles in radians measured counter-clockwise from +X.</summary>
@@ -337,12 +293,6 @@ namespace Autodesk.AutoCAD.Geometry
         public void Remove(Point3d p) { int i = IndexOf(p); if (i >= 0) List.RemoveAt(i); }
         public void Insert(int i, Point3d p) => List.Insert(i, p);
         public void CopyTo(Point3d[] a, int i) => List.CopyTo(a, i);
-    }
-
-    public partial class Point2dCollection : CollectionBase
-    {
-        public int Add(Point2d p) => List.Add(p);
-        public Point2d this[int i] { get => (Point2d)List[i]; set => List[i] = value; }
     }
 
     internal static partial class Fmt

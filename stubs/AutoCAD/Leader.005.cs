@@ -10,9 +10,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         private List<Point3d> vertices = new List<Point3d>();
         public double Dimasz { get; set; } = 2.5;
-        public int NumVertices => vertices.Count;
         public bool AppendVertex(Point3d pt) { Touch(); vertices.Add(pt); return true; }
-        public Point3d VertexAt(int index) => vertices[index];
         protected override void CopyData() { vertices = new List<Point3d>(vertices); }
         internal override List<Piece> Path()
         {

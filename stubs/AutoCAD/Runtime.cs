@@ -18,8 +18,6 @@ namespace Autodesk.AutoCAD.Runtime
         public CommandMethodAttribute(string groupName, string globalName, CommandFlags flags) { GroupName = groupName; GlobalName = globalName; Flags = flags; }
     }
 
-    public interface IExtensionApplication { void Initialize(); void Terminate(); }
-
     public enum ErrorStatus { OK = 0, InvalidInput = 5, NotApplicable = 3, InvalidExtents = 63, NotInDatabase = 30, WasErased = 34, KeyNotFound = 24, DuplicateKey = 64, FileNotFound = 87, InvalidIndex = 9, UserBreak = 2, NullObjectId = 36, NotOpenForWrite = 38 }
 
     public partial class Exception : System.Exception
@@ -43,20 +41,6 @@ namespace Autodesk.AutoCAD.Runtime
 
     public partial class RXObject : DisposableWrapper
     {
-        public static RXClass GetClass(Type t) => new RXClass(t);
     }
 
-    public partial class RXClass : RXObject
-    {
-        public Type Type { get; }
-        public RXClass(Type t) { Type = t; }
-        public string Name => "AcDb" + Type.Name;
-        public string DxfName => DatabaseServices.Entity.DxfNameOf(Type);
-        public static RXClass GetClass(Type t) => new RXClass(t);
-        public bool IsDerivedFrom(RXClass other) => other.Type.IsAssignableFrom(Type);
-        public static bool operator ==(RXClass a, RXClass b) => a?.Type == b?.Type;
-        public static bool operator !=(RXClass a, RXClass b) => a?.Type != b?.Type;
-        public override bool Equals(object o) => o is RXClass c && c.Type == Type;
-        public override int GetHashCode() => Type.GetHashCode();
-    }
 }
