@@ -21,12 +21,9 @@ Public Module Settings
 
     ''' <summary>Runs body with these settings and the page given as setting.xml.</summary>
     Public Sub WithSettings(page As XElement, body As Action)
-        Dim keep As Byte() = If(IO.File.Exists(File), IO.File.ReadAllBytes(File), Nothing)
-        Xml(page).Save(File)
-        Try
-            body()
-        Finally
-            If keep Is Nothing Then IO.File.Delete(File) Else IO.File.WriteAllBytes(File, keep)
-        End Try
+        KeepFile(File, Sub()
+                           Xml(page).Save(File)
+                           body()
+                       End Sub)
     End Sub
 End Module

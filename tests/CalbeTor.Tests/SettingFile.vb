@@ -6,12 +6,7 @@ Public Module SettingFile
     Public ReadOnly File As String = Path.Combine(Dir, "setting.xml")
 
     Public Sub WithSettingFile(body As Action)
-        Dim keep = IO.File.ReadAllBytes(File)
-        Try
-            body()
-        Finally
-            IO.File.WriteAllBytes(File, keep)
-        End Try
+        KeepFile(File, body)
     End Sub
 
     Public Function Value(xpath As String) As String

@@ -50,4 +50,14 @@ Public Module Drawing
         p.Closed = closed
         Return p
     End Function
+
+    ''' <summary>Runs body, then puts the file back as it was found (or removes it when there was none).</summary>
+    Public Sub KeepFile(file As String, body As Action)
+        Dim keep As Byte() = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)
+        Try
+            body()
+        Finally
+            If keep Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllBytes(file, keep)
+        End Try
+    End Sub
 End Module

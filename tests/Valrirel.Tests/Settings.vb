@@ -27,12 +27,9 @@ Public Module Settings
 
     ''' <summary>Runs body with xml as setting.xml.</summary>
     Public Sub WithSettings(xml As XElement, body As Action)
-        Dim keep As Byte() = If(IO.File.Exists(File), IO.File.ReadAllBytes(File), Nothing)
-        xml.Save(File)
-        Try
-            body()
-        Finally
-            If keep Is Nothing Then IO.File.Delete(File) Else IO.File.WriteAllBytes(File, keep)
-        End Try
+        KeepFile(File, Sub()
+                           xml.Save(File)
+                           body()
+                       End Sub)
     End Sub
 End Module
