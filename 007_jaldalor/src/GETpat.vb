@@ -481,19 +481,20 @@ Public Class GETpat
 
         Dim newExpression As String = Formula
 
+        For Each key In patDictionary.Keys
         Dim protectedRanges As New List(Of (Integer, Integer))()
         Dim i As Integer = 0
 
         ' Pairs '#' marks in order from the start: in "#a#b#c#" the ranges are a and c, b is not
         ' protected, and a final unpaired '#' is ignored.
-        While i < Formula.Length
+        While i < newExpression.Length
 
-            Dim start As Integer = Formula.IndexOf("#", i)
+            Dim start As Integer = newExpression.IndexOf("#", i)
             If start = -1 Then
                 Exit While
             End If
 
-            Dim [end] As Integer = Formula.IndexOf("#", start + 1)
+            Dim [end] As Integer = newExpression.IndexOf("#", start + 1)
             If [end] = -1 Then
                 Exit While
             End If
@@ -501,8 +502,6 @@ Public Class GETpat
             protectedRanges.Add((start, [end]))
             i = [end] + 1
         End While
-
-        For Each key In patDictionary.Keys
 
             Dim pattern As String = $"\b{Regex.Escape(key)}\b"
             Dim matches = Regex.Matches(newExpression, pattern, RegexOptions.IgnoreCase)

@@ -121,7 +121,7 @@ Public Class TemplateDrawingTests
 
     <Fact>
     Public Sub HDdrawex_places_one_drawing_per_row()
-        MakeTemplate({"L", "W"}, 10, 0, "L-100", "W", "长度", "宽度")
+        MakeTemplate({"L", "W"}, 10, 0, "L-100", "#L#=L,#W#=W", "长度", "宽度")
         WriteXlsx({"长度", "宽度"}, {"300", "7"}, {"500", "8"})
         Dim db = NewDrawing("0,0")
         Call New GETing().HDdrawexRun()
@@ -129,7 +129,7 @@ Public Class TemplateDrawingTests
         ' The second drawing starts one drawing's width plus Spacing to the right.
         Assert.Equal({-50.0, 300.0}, lines.Select(Function(l) Math.Round(l.StartPoint.X, 6)))
         Assert.Equal({300.0, 500.0}, lines.Select(Function(l) Math.Round(l.Length, 6)))
-        Assert.Equal({"7", "8"}, Texts(db))
+        Assert.Equal({"L=300,W=7", "L=500,W=8"}, Texts(db))
     End Sub
 
     <Fact>
@@ -147,11 +147,12 @@ Public Class TemplateDrawingTests
 
     <Fact>
     Public Sub A_label_keeps_the_text_between_hashes_and_whole_words_only_and_a_template_without_regions_is_drawn()
-        MakeTemplate({"L"}, 0, 0, Nothing, "#L# = L, LW")
-        SetAttr("/Base/Patname", "L", "7")
+        MakeTemplate({"W", "N"}, 0, 0, Nothing, "#W#=W,#N#=N, NW")
+        SetAttr("/Base/Patname", "W", "300")
+        SetAttr("/Base/Patname", "N", "2")
         Dim db = NewDrawing("50,10")
         Call New GETing().HDdrawRun()
-        Assert.Equal({"L = 7, LW"}, Texts(db))
+        Assert.Equal({"W=300,N=2, NW"}, Texts(db))
         Assert.Equal(New Point3d(50, 40, 0), All(Of MText)(db)(0).Location)
         Assert.Equal(2, All(Of Line)(db).Count)
     End Sub
