@@ -28,7 +28,14 @@ Public Class Buckle1
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
+        StoreBuckle(AddressOf SavePolylinesDataToFile)
+    End Sub
 
+    ''' <summary>
+    ''' The store after the key check. save writes each of the four files: SavePolylinesDataToFile,
+    ''' which checks the key again, or the write after that check (WritePolylinesData).
+    ''' </summary>
+    Public Sub StoreBuckle(save As Action(Of List(Of List(Of Tuple(Of Point2d, Double))), String))
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
         Dim pso As New PromptSelectionOptions()
@@ -72,7 +79,7 @@ Public Class Buckle1
                 trans.Commit()
 
                 Dim filePath As String = Path.Combine(dllDirectory, "Buckle\Buckle1\Buckle1.HDs")
-                SavePolylinesDataToFile(polylinesData, filePath)
+                save(polylinesData, filePath)
             End Using
 
             '镜像卡扣
@@ -108,7 +115,7 @@ Public Class Buckle1
                 Next
                 trans.Commit()
                 Dim filePathM As String = Path.Combine(dllDirectory, "Buckle\Buckle1\Buckle1_Mirrored.HDs")
-                SavePolylinesDataToFile(polylinesDataM, filePathM)
+                save(polylinesDataM, filePathM)
             End Using
             '下part
             Using trans As Transaction = doc.TransactionManager.StartTransaction()
@@ -144,7 +151,7 @@ Public Class Buckle1
                 Next
                 trans.Commit()
                 Dim filePathB As String = Path.Combine(dllDirectory, "Buckle\Buckle1\LOWER_Buckle1.HDs")
-                SavePolylinesDataToFile(polylinesDataB, filePathB)
+                save(polylinesDataB, filePathB)
             End Using
 
             Using trans As Transaction = doc.TransactionManager.StartTransaction()
@@ -187,7 +194,7 @@ Public Class Buckle1
                 trans.Commit()
 
                 Dim filePathBM As String = Path.Combine(dllDirectory, "Buckle\Buckle1\LOWER_Buckle1_Mirrored.HDs")
-                SavePolylinesDataToFile(polylinesDataBM, filePathBM)
+                save(polylinesDataBM, filePathBM)
             End Using
         End If
     End Sub

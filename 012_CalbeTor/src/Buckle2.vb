@@ -30,7 +30,14 @@ Public Class Buckle2
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
+        StoreBuckle(AddressOf SavePolylinesDataToFile)
+    End Sub
 
+    ''' <summary>
+    ''' The store after the key check. save writes each of the four files: SavePolylinesDataToFile,
+    ''' which checks the key again, or the write after that check (WritePolylinesData).
+    ''' </summary>
+    Public Sub StoreBuckle(save As Action(Of List(Of List(Of Tuple(Of Point2d, Double))), String))
         '获取当前活动的文档和编辑器
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
@@ -79,7 +86,7 @@ Public Class Buckle2
                 tr.Commit()
                 ' 储存polylinesData到指定文件
                 Dim filePath As String = System.IO.Path.Combine(dllDirectory, "Buckle\Buckle2\Buckle2.HDs")
-                SavePolylinesDataToFile(polylinesData, filePath)
+                save(polylinesData, filePath)
             End Using
 
             Using tr As Transaction = doc.TransactionManager.StartTransaction()
@@ -117,7 +124,7 @@ Public Class Buckle2
                 tr.Commit()
                 ' 储存polylinesData到指定文件
                 Dim filePath1 As String = System.IO.Path.Combine(dllDirectory, "Buckle\Buckle2\Buckle2_Mirrored.HDs")
-                SavePolylinesDataToFile(polylinesData, filePath1)
+                save(polylinesData, filePath1)
             End Using
 
             Using tr As Transaction = doc.TransactionManager.StartTransaction()
@@ -151,7 +158,7 @@ Public Class Buckle2
                 tr.Commit()
                 ' 储存polylinesData到指定文件
                 Dim filePath1 As String = System.IO.Path.Combine(dllDirectory, "Buckle\Buckle2\LOWER_Buckle2.HDs")
-                SavePolylinesDataToFile(polylinesData1, filePath1)
+                save(polylinesData1, filePath1)
             End Using
 
             Using tr As Transaction = doc.TransactionManager.StartTransaction()
@@ -190,7 +197,7 @@ Public Class Buckle2
                 tr.Commit()
                 ' 储存polylinesData到指定文件
                 Dim filePath1 As String = System.IO.Path.Combine(dllDirectory, "Buckle\Buckle2\LOWER_Buckle2_Mirrored.HDs")
-                SavePolylinesDataToFile(polylinesData, filePath1)
+                save(polylinesData, filePath1)
             End Using
         End If
     End Sub
@@ -202,7 +209,11 @@ Public Class Buckle2
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
+        WritePolylinesData(polylinesData, filePath)
+    End Sub
 
+    ''' <summary>The write after the key check: the polylines as encrypted hex text.</summary>
+    Public Sub WritePolylinesData(polylinesData As List(Of List(Of Tuple(Of Point2d, Double))), filePath As String)
         Dim sb As New System.Text.StringBuilder()
         ' 将所有数据转换为字符串格式
         For Each singlePolylineData In polylinesData

@@ -12,8 +12,9 @@ namespace Autodesk.AutoCAD.StandIn
     {
         private static Form printedBox;
 
-        /// <summary>A timer of its own: the command timer does not tick again while a command's message box waits.</summary>
-        internal static void WatchMessageBoxes()
+        /// <summary>A timer of its own: the command timer does not tick again while a command's message box waits.
+        /// Tests start it too, to answer a job's message boxes with the lines they feed.</summary>
+        public static void WatchMessageBoxes()
         {
             var timer = new Timer { Interval = 50 };
             timer.Tick += (s, e) => AnswerMessageBox();

@@ -184,6 +184,36 @@ Public Class CabinetTests
         Assert.All(pins, Sub(p) Assert.Equal(400 - 800 + 20 + 389, p.Center.Y, 6))
     End Sub
 
+    ''' <summary>
+    ''' Buckle1's and Buckle2's stores, behind their key checks (each file by the write behind the check), from a
+    ''' buckle drawn right to left with a line beside it: bk reads it from each folder as drawn, mirrored in X,
+    ''' in Y and in both, each turned to start at its left end; the line is left out.
+    ''' </summary>
+    <Fact>
+    Public Sub The_buckle_stores_give_bk_the_buckle_as_drawn_and_mirrored_in_X_in_Y_and_in_both()
+        Dim expected As New Dictionary(Of String, Double()) From {
+            {"Buckle{0}", {0, 0, 10, 0, 10, 5}}, {"Buckle{0}_Mirrored", {-10, 5, -10, 0, 0, 0}},
+            {"LOWER_Buckle{0}", {0, 0, 10, 0, 10, -5}}, {"LOWER_Buckle{0}_Mirrored", {-10, -5, -10, 0, 0, 0}}}
+        For Each n In {1, 2}
+            For Each name In expected.Keys
+                Kept($"Buckle/Buckle{n}/{String.Format(name, n)}.HDs")
+            Next
+        Next
+        Dim db = NewDrawing()
+        Dim picked = Add(db, Poly(False, 10, 5, 10, 0, 0, 0), New Line(New Point3d(0, 0, 0), New Point3d(5, 5, 0)))
+        Host.Feed(picked, "", picked, "")
+        Host.WatchMessageBoxes()
+        Dim b1 As New CalbeTor.Buckle1(), b2 As New CalbeTor.Buckle2()
+        b1.StoreBuckle(AddressOf b1.WritePolylinesData)
+        b2.StoreBuckle(AddressOf b2.WritePolylinesData)
+        For Each n In {1, 2}
+            For Each kv In expected
+                Dim c As New Cabinet With {.FilePath = Path.Combine(Dir, $"Buckle/Buckle{n}/{String.Format(kv.Key, n)}.HDs")}
+                Assert.Equal(kv.Value, c.GETBuckle().Single().SelectMany(Function(v) {v.Item1.X, v.Item1.Y}))
+            Next
+        Next
+    End Sub
+
     <Fact>
     Public Sub A_missing_buckle_file_is_reported_and_gives_no_profile()
         NewDrawing()
