@@ -28,14 +28,14 @@ Public Class Buckle1
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
-        StoreBuckle(AddressOf SavePolylinesDataToFile)
+        StoreBuckle()
     End Sub
 
     ''' <summary>
-    ''' The store after the key check. save writes each of the four files: SavePolylinesDataToFile,
-    ''' which checks the key again, or the write after that check (WritePolylinesData).
+    ''' The store after the key check: the four files are written through WritePolylinesData, the
+    ''' write behind SavePolylinesDataToFile's check, since the command has just checked the key.
     ''' </summary>
-    Public Sub StoreBuckle(save As Action(Of List(Of List(Of Tuple(Of Point2d, Double))), String))
+    Public Sub StoreBuckle()
         Dim doc As Document = Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
         Dim pso As New PromptSelectionOptions()
@@ -79,7 +79,7 @@ Public Class Buckle1
                 trans.Commit()
 
                 Dim filePath As String = Path.Combine(dllDirectory, "Buckle\Buckle1\Buckle1.HDs")
-                save(polylinesData, filePath)
+                WritePolylinesData(polylinesData, filePath)
             End Using
 
             '镜像卡扣
@@ -115,7 +115,7 @@ Public Class Buckle1
                 Next
                 trans.Commit()
                 Dim filePathM As String = Path.Combine(dllDirectory, "Buckle\Buckle1\Buckle1_Mirrored.HDs")
-                save(polylinesDataM, filePathM)
+                WritePolylinesData(polylinesDataM, filePathM)
             End Using
             '下part
             Using trans As Transaction = doc.TransactionManager.StartTransaction()
@@ -151,7 +151,7 @@ Public Class Buckle1
                 Next
                 trans.Commit()
                 Dim filePathB As String = Path.Combine(dllDirectory, "Buckle\Buckle1\LOWER_Buckle1.HDs")
-                save(polylinesDataB, filePathB)
+                WritePolylinesData(polylinesDataB, filePathB)
             End Using
 
             Using trans As Transaction = doc.TransactionManager.StartTransaction()
@@ -194,7 +194,7 @@ Public Class Buckle1
                 trans.Commit()
 
                 Dim filePathBM As String = Path.Combine(dllDirectory, "Buckle\Buckle1\LOWER_Buckle1_Mirrored.HDs")
-                save(polylinesDataBM, filePathBM)
+                WritePolylinesData(polylinesDataBM, filePathBM)
             End Using
         End If
     End Sub

@@ -30,14 +30,14 @@ Public Class Buckle2
             System.Windows.Forms.Application.Exit()
             Exit Sub
         End If
-        StoreBuckle(AddressOf SavePolylinesDataToFile)
+        StoreBuckle()
     End Sub
 
     ''' <summary>
-    ''' The store after the key check. save writes each of the four files: SavePolylinesDataToFile,
-    ''' which checks the key again, or the write after that check (WritePolylinesData).
+    ''' The store after the key check: the four files are written through WritePolylinesData, the
+    ''' write behind SavePolylinesDataToFile's check, since the command has just checked the key.
     ''' </summary>
-    Public Sub StoreBuckle(save As Action(Of List(Of List(Of Tuple(Of Point2d, Double))), String))
+    Public Sub StoreBuckle()
         '获取当前活动的文档和编辑器
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim ed As Editor = doc.Editor
@@ -86,7 +86,7 @@ Public Class Buckle2
                 tr.Commit()
                 ' 储存polylinesData到指定文件
                 Dim filePath As String = System.IO.Path.Combine(dllDirectory, "Buckle\Buckle2\Buckle2.HDs")
-                save(polylinesData, filePath)
+                WritePolylinesData(polylinesData, filePath)
             End Using
 
             Using tr As Transaction = doc.TransactionManager.StartTransaction()
@@ -124,7 +124,7 @@ Public Class Buckle2
                 tr.Commit()
                 ' 储存polylinesData到指定文件
                 Dim filePath1 As String = System.IO.Path.Combine(dllDirectory, "Buckle\Buckle2\Buckle2_Mirrored.HDs")
-                save(polylinesData, filePath1)
+                WritePolylinesData(polylinesData, filePath1)
             End Using
 
             Using tr As Transaction = doc.TransactionManager.StartTransaction()
@@ -158,7 +158,7 @@ Public Class Buckle2
                 tr.Commit()
                 ' 储存polylinesData到指定文件
                 Dim filePath1 As String = System.IO.Path.Combine(dllDirectory, "Buckle\Buckle2\LOWER_Buckle2.HDs")
-                save(polylinesData1, filePath1)
+                WritePolylinesData(polylinesData1, filePath1)
             End Using
 
             Using tr As Transaction = doc.TransactionManager.StartTransaction()
@@ -197,7 +197,7 @@ Public Class Buckle2
                 tr.Commit()
                 ' 储存polylinesData到指定文件
                 Dim filePath1 As String = System.IO.Path.Combine(dllDirectory, "Buckle\Buckle2\LOWER_Buckle2_Mirrored.HDs")
-                save(polylinesData, filePath1)
+                WritePolylinesData(polylinesData, filePath1)
             End Using
         End If
     End Sub

@@ -45,7 +45,7 @@ Public Class BuckleTests
                 Host.Feed(Add(db, byUser), "")
                 Host.WatchMessageBoxes()
                 Dim b As New Buckle2
-                b.StoreBuckle(AddressOf b.WritePolylinesData)
+                b.StoreBuckle()
                 Dim placed = NewDrawing("100,200")
                 b.Bucklepreview()
                 Dim drawn = All(Of Polyline)(placed)

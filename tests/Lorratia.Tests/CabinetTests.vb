@@ -204,8 +204,8 @@ Public Class CabinetTests
         Host.Feed(picked, "", picked, "")
         Host.WatchMessageBoxes()
         Dim b1 As New CalbeTor.Buckle1(), b2 As New CalbeTor.Buckle2()
-        b1.StoreBuckle(AddressOf b1.WritePolylinesData)
-        b2.StoreBuckle(AddressOf b2.WritePolylinesData)
+        b1.StoreBuckle()
+        b2.StoreBuckle()
         For Each n In {1, 2}
             For Each kv In expected
                 Dim c As New Cabinet With {.FilePath = Path.Combine(Dir, $"Buckle/Buckle{n}/{String.Format(kv.Key, n)}.HDs")}
