@@ -114,6 +114,51 @@ Public Class CabinetTests
         c.transverse()
     End Sub
 
+    ''' <summary>
+    ''' The cabinet of the joint tests, drawn with its buckles: board T1 across the whole width at y 400 to
+    ''' 418, board V standing on it from x 290 to 308 up to the top wall, and board T2 from the left wall to
+    ''' V's left face at y 600 to 618, with the values bk computes for them. Each board section has a round
+    ''' wire hole 6 across; V's section is 280 deep, so it sits 10 in from the walls' (Page3 T centred).
+    ''' </summary>
+    Private Shared Function Cabinet(db As Database, Optional rm As Boolean = False) As Cabinet
+        Dim c = Prepared(db)
+        c.F5Checkbox3 = rm
+        c.LOWER_Buckle1Data = c.Buckle1Data.Select(Function(l) l.Select(Function(v) Tuple.Create(New Point2d(v.Item1.X, -v.Item1.Y), v.Item2)).ToList()).ToList()
+        Save("transverse/Public/transverse.HDs", String.Join(Environment.NewLine, "X: 0, Y: 18, Z: 0", "X: 300, Y: 18, Z: 0", "X: 300, Y: 0, Z: 0", "X: 0, Y: 0, Z: 0", "shape: 0, x: 150, y: 6, w: 6, h: 6"))
+        Save("Vertical/Public/Vertical.HDs", String.Join(Environment.NewLine, "X: 18, Y: 0, Z: 0", "X: 18, Y: 280, Z: 0", "X: 0, Y: 280, Z: 0", "X: 0, Y: 0, Z: 0", "shape: 0, x: 100, y: 6, w: 6, h: 6"))
+        c.Share_Buckle1()
+        c.left_kakoukong_up.Insert(0, 598) : c.left_kakoukong_lower.Insert(0, 580)
+        c.up_kakoukong_left.Add(270) : c.up_kakoukong_right.Add(288)
+        If rm Then
+            c.leftWaiKuang_A() : c.rightWaiKuang_A() : c.lowerWaiKuang_A() : c.upperWaiKuang_A()
+        Else
+            c.leftWaiKuang() : c.rightWaiKuang() : c.lowerWaiKuang() : c.upperWaiKuang()
+        End If
+        c.transversestartPoint = New Point3d(c.maxBOX1 + 1000, 0, 0)
+        c.width = 560 : c.height = 18 : c.Lsaid = 1 : c.Rsaid = 1
+        c.T_kakoukong_UP_UP.Add(270) : c.T_kakoukong_UP_LOWER.Add(288)
+        c.transverse()
+        c.T_kakoukong_UP_UP.Clear() : c.T_kakoukong_UP_LOWER.Clear()
+        c.width = 270 : c.Rsaid = 0 : c.Tsaid_xia = 1
+        c.transverse()
+        c.VerticalstartPoint = New Point3d(c.transversestartPoint.X, 0, 0)
+        c.width = 18 : c.height = 362 : c.Usaid = 1 : c.Vsaid_xia = 1
+        c.V_kakoukong_left_UP.Add(162) : c.V_kakoukong_left_LOWER.Add(180)
+        c.Vertical()
+        c.box()
+        Return c
+    End Function
+
+    ''' <summary>Where T1, T2 and V start: after the top wall, each board 618 unfolded less 0.3 on both sides of its two bends, 1000 apart.</summary>
+    Private Shared Function Starts(c As Cabinet) As Double()
+        Return {c.BackboardPoint.X, c.BackboardPoint.X + 1616.8, c.BackboardPoint.X + 2 * 1616.8}
+    End Function
+
+    ''' <summary>The closed outlines in the hole colour (slots) whose lower edge is at y, by their left X.</summary>
+    Private Shared Function Row(db As Database, x0 As Double, x1 As Double, y As Double) As List(Of Double)
+        Return All(Of Polyline)(db).Where(Function(p) p.ColorIndex = 1 AndAlso Inside(p, x0, x1) AndAlso Math.Abs(p.GeometricExtents.MinPoint.Y - y) < 0.001).Select(Function(p) Math.Round(p.GeometricExtents.MinPoint.X - x0, 6)).OrderBy(Function(x) x).ToList()
+    End Function
+
     Private Shared Function Inside(e As Entity, x0 As Double, x1 As Double) As Boolean
         Return e.GeometricExtents.MinPoint.X >= x0 - 0.001 AndAlso e.GeometricExtents.MaxPoint.X <= x1 + 0.001
     End Function
@@ -152,7 +197,8 @@ Public Class CabinetTests
         Dim slots = polys.Where(Function(p) p.ColorIndex = 1 AndAlso Inside(p, 0, 338.8)).ToList()
         Assert.Equal(5, slots.Where(Function(s) Math.Abs(s.GeometricExtents.MinPoint.Y - (400 - 800 + 20 + 380 + 2)) < 0.001).Count)
         Assert.Equal(3, slots.Where(Function(s) Math.Abs(s.GeometricExtents.MinPoint.Y - (400 - 800 + 20 + 380 + 5)) < 0.001).Count)
-        Assert.Equal(8, slots.Count)
+        ' And at each end of it the corner slots of both buckles, for the top and bottom walls.
+        Assert.Equal(24, slots.Count)
         Dim note = All(Of MText)(db).Single(Function(t) t.Text.Contains("展开面积"))
         Assert.Contains("材质: 201#", note.Text)
         Assert.Contains("总刨槽长度: ", note.Text)
@@ -166,22 +212,70 @@ Public Class CabinetTests
         c.leftWaiKuang()
         Dim boardX = c.maxBOX1 + 1000
         Board(c)
-        Dim wall = All(Of Polyline)(db).Where(Function(p) p.ColorIndex = 1 AndAlso p.GeometricExtents.MaxPoint.X < 400).Select(Function(p) Math.Round(p.GeometricExtents.MinPoint.X - 20.7, 6)).OrderBy(Function(x) x).ToList()
+        Dim wall = Row(db, 20.7, 400, 400 - 800 + 20 + 380 + 2)
         Dim top = All(Of Polyline)(db).Where(Function(p) p.ColorIndex = 1 AndAlso p.GeometricExtents.MinPoint.X >= boardX AndAlso p.GeometricExtents.MaxPoint.Y > c.leftstartPoint.Y - 800 + 560 - 10).Select(Function(p) Math.Round(p.GeometricExtents.MinPoint.X - boardX, 6)).OrderBy(Function(x) x).ToList()
         Assert.Equal(5, wall.Count)
         Assert.Equal(wall, top)
     End Sub
 
     <Fact>
-    Public Sub The_A_walls_set_pin_holes_where_the_board_meets_them_instead_of_slots()
+    Public Sub Every_joint_has_slots_on_both_parts_and_the_lower_buckle_holds_the_bottom_ends()
         Dim db = NewDrawing()
-        Dim c = Prepared(db)
-        c.leftWaiKuang_A()
+        Dim c = Cabinet(db)
+        Dim T1 = Starts(c)(0), T2 = Starts(c)(1), V = Starts(c)(2)
+        Dim left = Row(db, 0, 338.8, 396)
+        Assert.Equal(5, left.Count)
+        ' The left wall's top and bottom ends, T1 and T2 at its height, KaWei in from each.
+        For Each y In {400 - 800 + 2, 400 - 800 + 20 + 380 + 2, 400 - 800 + 20 + 580 + 2}
+            Assert.Equal(left, Row(db, 0, 338.8, y))
+        Next
+        ' The bottom wall's two ends, its bottom the cabinet's left: its section unfolds as the left one.
+        Assert.Equal(left, Row(db, c.lowerstartPoint.X, c.upperstartPoint.X, 400 - 600 + 2))
+        Assert.Equal(left, Row(db, c.lowerstartPoint.X, c.upperstartPoint.X, 400 - 4))
+        ' The top wall's ends and V on it (its web unfolds the other way round).
+        For Each y In {400 - 600 + 2, 400 - 600 + 20 + 270 + 2, 400 - 4}
+            Assert.Equal(5, Row(db, c.upperstartPoint.X, c.BackboardPoint.X, y).Count)
+        Next
+        ' T2's end against V and V's cross slots for it; V's bottom end on T1 and T1's cross slots for it.
+        Dim t2End = Row(db, T2, T2 + 300, -270 + 2)
+        Assert.Equal(5, t2End.Count)
+        Assert.Equal(t2End, Row(db, V, V + 300, -180 + 2).Select(Function(x) x + 10))
+        Assert.Equal(Row(db, T1, T1 + 300, -288 + 2), Row(db, V, V + 300, -362 + 2).Select(Function(x) x + 10))
+        ' Bottom wall (2 rows), bottom corners of the side walls, V's bottom end and T1 under it: 6 rows of 5.
+        Dim notes = All(Of MText)(db).Select(Function(t) t.Text).ToList()
+        Assert.Equal({"数量: 70", "数量: 30"}, notes)
+    End Sub
+
+    <Fact>
+    Public Sub Boards_get_the_wire_holes_of_the_boards_meeting_them()
+        Dim db = NewDrawing()
+        Dim c = Cabinet(db)
+        Dim T1 = Starts(c)(0), V = Starts(c)(2)
+        Dim holes = All(Of Circle)(db).Where(Function(h) h.Radius = 3).Select(Function(h) h.Center).ToList()
+        ' V's hole (x 100, y 6) in T1 at 100 + 10 along the depth, 6 right of V's left face at 270.
+        Assert.Contains(New Point3d(T1 + 113, -270 - 9, 0), holes)
+        ' T2's hole (x 150, y 6) in V at 150 - 10, 6 above T2's bottom face 180 below V's top.
+        Assert.Contains(New Point3d(V + 143, -180 + 9, 0), holes)
+        ' With the walls' (T1 and T2 in the left wall, T1 in the right, V in the top).
+        Assert.Equal(6, holes.Count)
+    End Sub
+
+    <Fact>
+    Public Sub With_RM_every_joint_takes_pin_holes_and_no_buckle_is_drawn()
+        Dim db = NewDrawing()
+        Dim c = Cabinet(db, rm:=True)
         Assert.Empty(All(Of Polyline)(db).Where(Function(p) p.ColorIndex = 1))
-        Dim pins = All(Of Circle)(db)
-        Assert.Equal(c.T_Hole.Count, pins.Count)
-        Assert.All(pins, Sub(p) Assert.Equal(1.5, p.Radius, 6))
-        Assert.All(pins, Sub(p) Assert.Equal(400 - 800 + 20 + 389, p.Center.Y, 6))
+        Assert.Empty(All(Of MText)(db))
+        Dim pins = All(Of Circle)(db).Where(Function(h) h.Radius = 1.5).ToList()
+        Dim at = Function(x0 As Double, y As Double) pins.Where(Function(p) p.Center.X > x0 AndAlso p.Center.X < x0 + 340 AndAlso Math.Abs(p.Center.Y - y) < 0.001).Select(Function(p) Math.Round(p.Center.X - x0, 6)).OrderBy(Function(x) x).ToList()
+        ' On the left wall: mid T1 and T2, and mid the top and bottom walls at its ends.
+        For Each y In {400 - 800 + 20 + 389, 400 - 800 + 20 + 589, 400 - 10, 400 - 800 + 10}
+            Assert.Equal(c.T_Hole.Count, at(0, y).Count)
+        Next
+        ' V's bottom end on T1 and T1 mid V; T2's end against V and V mid T2 (where V, 280 deep, has them).
+        Dim T1 = Starts(c)(0), T2 = Starts(c)(1), V = Starts(c)(2)
+        Assert.Equal(at(T1, -279), at(V, -362 + 3).Select(Function(x) x + 10))
+        Assert.Equal(at(T2, -270 + 3).Skip(1).Take(3), at(V, -171).Select(Function(x) x + 10))
     End Sub
 
     ''' <summary>

@@ -696,9 +696,9 @@ Partial Public Class Cabinet
             If Buckle1J_direction = False Then
                 '正向
                 A2 = TBuckle1INList(i) + Buckle1WH + Buckle1_kle_reserve + AA1
-                ' The same slot is expressed in the vertical section's frame by subtracting MD1,
-                ' which equals AA1 - AA2. The net offset is therefore AA2 instead of AA1.
-                A3 = TBuckle1INList(i) + Buckle1WH + Buckle1_kle_reserve - MD1
+                ' The same slot in the vertical section's frame: plus MD1, as the wire holes and
+                ' buckle 2 (T_L) are moved.
+                A3 = TBuckle1INList(i) + Buckle1WH + Buckle1_kle_reserve + MD1
                 TBuckle1ONList.Add(A2)
                 TBuckle1ONList_V.Add(A3)
 
@@ -706,7 +706,7 @@ Partial Public Class Cabinet
             If Buckle1J_direction = True Then
                 '反向
                 A2 = TBuckle1INList(i) - Buckle1_kle_reserve + AA1
-                A3 = TBuckle1INList(i) - Buckle1_kle_reserve - MD1
+                A3 = TBuckle1INList(i) - Buckle1_kle_reserve + MD1
                 TBuckle1ONList.Add(A2)
                 TBuckle1ONList_V.Add(A3)
             End If
@@ -786,9 +786,8 @@ Partial Public Class Cabinet
             If Buckle1J_direction = False Then
                 '正向
                 A4 = VBuckle1INList(i) + Buckle1WH + Buckle1_kle_reserve + AA2
-                ' Vertical slots are moved into the transverse frame by subtracting MD2. The net
-                ' offset is AA1.
-                AA1_V = VBuckle1INList(i) + Buckle1WH + Buckle1_kle_reserve - MD2
+                ' Vertical slots are moved into the transverse frame by adding MD2.
+                AA1_V = VBuckle1INList(i) + Buckle1WH + Buckle1_kle_reserve + MD2
                 VBuckle1ONList.Add(A4)
                 VBuckle1ONList_T.Add(AA1_V)
 
@@ -796,7 +795,7 @@ Partial Public Class Cabinet
             If Buckle1J_direction = True Then
                 '反向
                 A4 = VBuckle1INList(i) - Buckle1_kle_reserve + AA2
-                AA1_V = VBuckle1INList(i) - Buckle1_kle_reserve - MD2
+                AA1_V = VBuckle1INList(i) - Buckle1_kle_reserve + MD2
                 VBuckle1ONList.Add(A4)
                 VBuckle1ONList_T.Add(AA1_V)
             End If

@@ -11,6 +11,14 @@ Partial Public Class Cabinet
 
     Private Const PanelGap As Double = 1000
 
+    ''' <summary>
+    ''' The slots cut for each buckle box() draws: Buckle1Data, LOWER_Buckle1Data, Buckle2Data,
+    ''' LOWER_Buckle2Data. The lower buckle (the stored one mirrored top to bottom) holds the bottom end
+    ''' of an upright part: on the bottom wall, at the side walls' bottom corners, at a vertical board's
+    ''' bottom end and in the horizontal board it stands on.
+    ''' </summary>
+    Private ReadOnly Cut(3) As Double
+
     '左外框
     Public Sub leftWaiKuang()
         LeftPanel(False)
@@ -41,7 +49,8 @@ Partial Public Class Cabinet
     ''' The left wall: left_points unfolded, as long as the outer height. Where a board meets the inner
     ''' outline's left side (left_kakoukong_*) it gets the buckle slots that line up with the transverse
     ''' board (T_and1_left, T_and2_left); the _A variant (Page5/@RM) sets pin holes (T_Hole) there
-    ''' instead. Being the first panel, it also starts the span GetText reads and the slot counts.
+    ''' instead. Its ends get the corner slots of the top and bottom walls (UP_and*_Left,
+    ''' Lower_and*_Left). Being the first panel, it also starts the span GetText reads and the slot counts.
     ''' </summary>
     Private Sub LeftPanel(withPins As Boolean)
         textstart_X = leftstartPoint.X
@@ -49,27 +58,39 @@ Partial Public Class Cabinet
         DvalueY = leftstartPoint.Y - height1
         maxBOX1 = leftstartPoint.X
         CACO_L = 0 : CACO_R = 0 : CACO_U = 0 : CACO_D = 0 : TCACO = 0 : VCACO = 0
+        Array.Clear(Cut, 0, Cut.Length)
         Dim edge As Double = ComputeLeftEdgeOffset()
-        Dim w As Double = WallPanel(leftstartPoint, left_points, left_DEEP, False, True, left_minY.Y, edge, height1, valueD, left_kakoukong_up, left_kakoukong_lower, T_and1_left, T_and2_left, T_Hole, left_WireHole, withPins, CACO_L)
+        Dim w As Double = WallPanel(leftstartPoint, left_points, left_DEEP, False, True, left_minY.Y, edge, height1, valueD, left_kakoukong_up, left_kakoukong_lower, T_and1_left, T_and2_left, T_Hole, left_WireHole, withPins, False, CACO_L)
+        WallEnd(leftstartPoint, left_points, False, True, left_minY.Y, edge, height1, True, valueU, UP_and1_Left, UP_and2_Left, True, withPins, CACO_L)
+        WallEnd(leftstartPoint, left_points, False, True, left_minY.Y, edge, height1, False, valueD, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_L)
         rightstartPoint = New Point3d(leftstartPoint.X + w + PanelGap, leftstartPoint.Y, 0)
     End Sub
 
     Private Sub RightPanel(withPins As Boolean)
         Dim edge As Double = right()
-        Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, True, right_minY.Y, edge, height1, valueD, right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, CACO_R)
+        Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, True, right_minY.Y, edge, height1, valueD, right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, False, CACO_R)
+        WallEnd(rightstartPoint, right_points, False, True, right_minY.Y, edge, height1, True, valueU, UP_and1_right, UP_and2_right, True, withPins, CACO_R)
+        WallEnd(rightstartPoint, right_points, False, True, right_minY.Y, edge, height1, False, valueD, Lower_and1_right, Lower_and2_right, False, withPins, CACO_R)
         lowerstartPoint = New Point3d(rightstartPoint.X + w + PanelGap, rightstartPoint.Y, 0)
     End Sub
 
-    ''' <summary>The bottom wall: lower_points unfolded, as long as the outer width, with the vertical boards standing on it.</summary>
+    ''' <summary>
+    ''' The bottom wall: lower_points unfolded, as long as the outer width (its bottom end is the cabinet's
+    ''' left), with the vertical boards standing on it and the corner slots at both ends.
+    ''' </summary>
     Private Sub LowerPanel(withPins As Boolean)
         Dim edge As Double = lower()
-        Dim w As Double = WallPanel(lowerstartPoint, lower_points, lower_DEEP, True, False, lower_minX.X, edge, width1, valueL, lower_kakoukong_right, lower_kakoukong_left, V_and1_LOWER, V_and2_LOWER, V_Hole, lower_WireHole, withPins, CACO_D)
+        Dim w As Double = WallPanel(lowerstartPoint, lower_points, lower_DEEP, True, False, lower_minX.X, edge, width1, valueL, lower_kakoukong_right, lower_kakoukong_left, V_and1_LOWER, V_and2_LOWER, V_Hole, lower_WireHole, withPins, True, CACO_D)
+        WallEnd(lowerstartPoint, lower_points, True, False, lower_minX.X, edge, width1, False, valueL, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_D)
+        WallEnd(lowerstartPoint, lower_points, True, False, lower_minX.X, edge, width1, True, valueR, Lower_and1_right, Lower_and2_right, False, withPins, CACO_D)
         upperstartPoint = New Point3d(lowerstartPoint.X + w + PanelGap, lowerstartPoint.Y, 0)
     End Sub
 
     Private Sub UpperPanel(withPins As Boolean)
         Dim edge As Double = ComputeUpperEdgeOffset()
-        Dim w As Double = WallPanel(upperstartPoint, up_points, up_DEEP, True, False, up_minX.X, edge, width1, valueL, up_kakoukong_right, up_kakoukong_left, V_and1_UP, V_and2_UP, V_Hole, up_WireHole, withPins, CACO_U)
+        Dim w As Double = WallPanel(upperstartPoint, up_points, up_DEEP, True, False, up_minX.X, edge, width1, valueL, up_kakoukong_right, up_kakoukong_left, V_and1_UP, V_and2_UP, V_Hole, up_WireHole, withPins, False, CACO_U)
+        WallEnd(upperstartPoint, up_points, True, False, up_minX.X, edge, width1, False, valueL, UP_and1_Left, UP_and2_Left, True, withPins, CACO_U)
+        WallEnd(upperstartPoint, up_points, True, False, up_minX.X, edge, width1, True, valueR, UP_and1_right, UP_and2_right, True, withPins, CACO_U)
         BackboardPoint = New Point3d(upperstartPoint.X + w + PanelGap, upperstartPoint.Y, 0)
     End Sub
 
@@ -101,9 +122,12 @@ Partial Public Class Cabinet
 
     ''' <summary>
     ''' One horizontal board (横板): T_points unfolded, as long as the board (its top end is the board's
-    ''' left end). Vertical boards crossing it (T_kakoukong_*) get the slots that line up between the two
-    ''' (V_and1_T, V_and2_T); an end against a side wall (Lsaid/Rsaid) gets that wall's slots, or pin
-    ''' holes with Page5/@RM. The next board goes to its right.
+    ''' left end). Where a vertical board stands on it or hangs under it (T_kakoukong_UP_*, _LOWER_*,
+    ''' from the vertical board's left to its right face) it gets the slots that line up between the
+    ''' two (T_and1_V, T_and2_V) and the vertical board's wire holes (T_WireHole, measured from its left
+    ''' face). An end against a side wall (Lsaid/Rsaid) gets that wall's slots, an end against another
+    ''' board (Tsaid_shang/Tsaid_xia) that board's cross slots; with Page5/@RM all of these are pin
+    ''' holes, a crossing's at the middle of the board crossing. The next board goes to its right.
     ''' </summary>
     Public Sub transverse()
         Dim o As Point3d = transversestartPoint
@@ -112,16 +136,22 @@ Partial Public Class Cabinet
             Dim btr As BlockTableRecord = ModelSpace(tr)
             Dim w As Double = DrawPanel(tr, btr, o, T_points, T_DEEP, True, width)
             For Each top As Boolean In {True, False}
-                If (top AndAlso Lsaid <> 1) OrElse (Not top AndAlso Rsaid <> 1) Then Continue For
+                Dim wall As Boolean = If(top, Lsaid, Rsaid) = 1
+                If Not wall AndAlso If(top, Tsaid_shang, Tsaid_xia) <> 1 Then Continue For
                 If F5Checkbox3 = True Then
-                    TCACO += Pins(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_Hole, shift, 0, EndY(o, width, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                    Pins(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_Hole, shift, 0, EndY(o, width, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
-                    TCACO += BoardSlots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, If(top, T_and1_left, T_and1_right), TBuckle1ONList, shift, 0, Buckle1_Width, Buckle1J_direction, EndY(o, width, top, KaWei1, Buckle1_kong), Buckle1_kong)
-                    TCACO += BoardSlots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, If(top, T_and2_left, T_and2_right), TBuckle2ONList, shift, 0, Buckle2_Width, Buckle2J_direction, EndY(o, width, top, KaWei2, Buckle2_kong), Buckle2_kong)
+                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, If(wall, If(top, T_and1_left, T_and1_right), T_and1_V), TBuckle1ONList, If(wall, If(top, T_and2_left, T_and2_right), T_and2_V), TBuckle2ONList, shift, 0, If(top, o.Y, o.Y - width), top, False)
                 End If
             Next
-            For Each yEnd As Double In T_kakoukong_UP_LOWER.Concat(T_kakoukong_LOWER_LOWER)
-                TCACO += CrossSlots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_and1_V, VBuckle1ONList_T, T_and2_V, VBuckle2ONList_T, o.Y - yEnd)
+            ' Vertical boards on top of it hold it with their bottom ends, so with the lower buckle.
+            For Each v In T_kakoukong_UP_UP.Zip(T_kakoukong_UP_LOWER, Function(a, b) Tuple.Create(a, b, True)).Concat(T_kakoukong_LOWER_UP.Zip(T_kakoukong_LOWER_LOWER, Function(a, b) Tuple.Create(a, b, False)))
+                If F5Checkbox3 = True Then
+                    Pins(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, V_Hole, shift, 0, o.Y - (v.Item1 + v.Item2) / 2)
+                Else
+                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_and1_V, VBuckle1ONList_T, T_and2_V, VBuckle2ONList_T, 0, 0, o.Y - v.Item2, False, v.Item3)
+                End If
+                WireHoles(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_WireHole, 0, o.Y - v.Item1, True)
             Next
             tr.Commit()
             transversestartPoint = New Point3d(o.X + w + PanelGap, o.Y, 0)
@@ -130,9 +160,12 @@ Partial Public Class Cabinet
 
     ''' <summary>
     ''' One vertical board (纵板): V_points unfolded, as long as the board (its top end is the board's top).
-    ''' Horizontal boards meeting it from either side (V_kakoukong_*) get the slots that line up between the
-    ''' two (T_and1_V, T_and2_V); an end against the top or bottom wall (Usaid/Dsaid) gets that wall's
-    ''' slots, or pin holes with Page5/@RM.
+    ''' Horizontal boards meeting it from either side (V_kakoukong_*, from their top to their bottom face)
+    ''' get the slots that line up between the two (T_and1_V, T_and2_V) and their wire holes
+    ''' (V_WireHole, measured from their bottom face). An end against the top or bottom wall
+    ''' (Usaid/Dsaid) gets that wall's slots, an end against another board (Vsaid_shang/Vsaid_xia) that
+    ''' board's cross slots, the bottom end with the lower buckle; with Page5/@RM all of these are pin
+    ''' holes, a crossing's at the middle of the board meeting it.
     ''' </summary>
     Public Sub Vertical()
         Dim o As Point3d = VerticalstartPoint
@@ -141,16 +174,21 @@ Partial Public Class Cabinet
             Dim btr As BlockTableRecord = ModelSpace(tr)
             Dim w As Double = DrawPanel(tr, btr, o, V_points, V_DEEP, False, height)
             For Each top As Boolean In {True, False}
-                If (top AndAlso Usaid <> 1) OrElse (Not top AndAlso Dsaid <> 1) Then Continue For
+                Dim wall As Boolean = If(top, Usaid, Dsaid) = 1
+                If Not wall AndAlso If(top, Vsaid_shang, Vsaid_xia) <> 1 Then Continue For
                 If F5Checkbox3 = True Then
-                    VCACO += Pins(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, V_Hole, shift, 0, EndY(o, height, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                    Pins(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, V_Hole, shift, 0, EndY(o, height, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
-                    VCACO += BoardSlots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, If(top, V_and1_UP, V_and1_LOWER), VBuckle1ONList, shift, 0, Buckle1_Width, Buckle1J_direction, EndY(o, height, top, KaWei1, Buckle1_kong), Buckle1_kong)
-                    VCACO += BoardSlots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, If(top, V_and2_UP, V_and2_LOWER), VBuckle2ONList, shift, 0, Buckle2_Width, Buckle2J_direction, EndY(o, height, top, KaWei2, Buckle2_kong), Buckle2_kong)
+                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, If(wall, If(top, V_and1_UP, V_and1_LOWER), T_and1_V), VBuckle1ONList, If(wall, If(top, V_and2_UP, V_and2_LOWER), T_and2_V), VBuckle2ONList, shift, 0, If(top, o.Y, o.Y - height), top, Not top)
                 End If
             Next
-            For Each yEnd As Double In V_kakoukong_left_LOWER.Concat(V_kakoukong_right_LOWER)
-                VCACO += CrossSlots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, T_and1_V, TBuckle1ONList_V, T_and2_V, TBuckle2ONList_V, o.Y - yEnd)
+            For Each t In V_kakoukong_left_UP.Zip(V_kakoukong_left_LOWER, Function(a, b) Tuple.Create(a, b)).Concat(V_kakoukong_right_UP.Zip(V_kakoukong_right_LOWER, Function(a, b) Tuple.Create(a, b)))
+                If F5Checkbox3 = True Then
+                    Pins(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, T_Hole, shift, 0, o.Y - (t.Item1 + t.Item2) / 2)
+                Else
+                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, T_and1_V, TBuckle1ONList_V, T_and2_V, TBuckle2ONList_V, 0, 0, o.Y - t.Item2, False, False)
+                End If
+                WireHoles(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, V_WireHole, 0, o.Y - t.Item2, False)
             Next
             tr.Commit()
             VerticalstartPoint = New Point3d(o.X + w + PanelGap, o.Y, 0)
@@ -158,17 +196,19 @@ Partial Public Class Cabinet
     End Sub
 
     ''' <summary>
-    ''' The buckles themselves (卡扣): each buckle profile in use, drawn once below the panels on the laser
-    ''' layer, with the number of slots cut for them.
+    ''' The buckles themselves (卡扣): each buckle profile slots were cut for (Cut), the lower ones too,
+    ''' drawn once below the panels on the laser layer, with the number of its slots. Pin holes
+    ''' (Page5/@RM) take no buckle.
     ''' </summary>
     Public Sub box()
         Dim x As Double = leftstartPoint.X
         Dim y As Double = DvalueY - PanelGap
-        Dim count As Double = CACO_L + CACO_R + CACO_U + CACO_D + TCACO + VCACO
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
-            For Each outlines In {Buckle1Data, Buckle2Data}
-                If outlines Is Nothing OrElse outlines.Count = 0 Then Continue For
+            Dim profiles = {Buckle1Data, LOWER_Buckle1Data, Buckle2Data, LOWER_Buckle2Data}
+            For k As Integer = 0 To profiles.Length - 1
+                Dim outlines = profiles(k)
+                If Cut(k) = 0 OrElse outlines Is Nothing OrElse outlines.Count = 0 Then Continue For
                 Dim all = outlines.SelectMany(Function(l) l).Select(Function(v) v.Item1).ToList()
                 Dim minX As Double = all.Min(Function(p) p.X)
                 Dim maxX As Double = all.Max(Function(p) p.X)
@@ -184,7 +224,7 @@ Partial Public Class Cabinet
                 note.SetDatabaseDefaults()
                 note.TextHeight = If(Label_TextH1 > 0, Label_TextH1, 2.5)
                 note.Location = New Point3d(x, y + note.TextHeight * 3, 0)
-                note.Contents = "数量: " & count
+                note.Contents = "数量: " & Cut(k)
                 Append(tr, btr, note, acColor_BQ, layerName4)
                 x += maxX - minX + PanelGap
                 Tbox2end = x
@@ -198,8 +238,9 @@ Partial Public Class Cabinet
     ''' section runs along the depth on (Y for the side walls, X for top and bottom), at their plain
     ''' distance along the section less the edge offset its helper sums over the bends before that face
     ''' (signed along the section's X or Y, so a flange walked towards the face gives its bends negated).
+    ''' The boards' slots take the lower buckle on the bottom wall (lower).
     ''' </summary>
-    Private Function WallPanel(o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, edge As Double, length As Double, inner As Double, hi As List(Of Double), lo As List(Of Double), and1 As List(Of Double), and2 As List(Of Double), holes As List(Of Double), wires As List(Of obmelia.PrileNor.WireHole), withPins As Boolean, ByRef count As Double) As Double
+    Private Function WallPanel(o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, edge As Double, length As Double, inner As Double, hi As List(Of Double), lo As List(Of Double), and1 As List(Of Double), and2 As List(Of Double), holes As List(Of Double), wires As List(Of obmelia.PrileNor.WireHole), withPins As Boolean, lower As Boolean, ByRef count As Double) As Double
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
             Dim w As Double = DrawPanel(tr, btr, o, pts, deep, swap, length)
@@ -207,25 +248,35 @@ Partial Public Class Cabinet
             For j As Integer = 0 To Math.Min(hi.Count, lo.Count) - 1
                 Dim y0 As Double = bottom + inner + Math.Min(hi(j), lo(j))
                 If withPins Then
-                    count += Pins(tr, btr, o, pts, Nothing, swap, alongY, depthMin, holes, 0, -edge, y0 + Math.Abs(hi(j) - lo(j)) / 2)
+                    Pins(tr, btr, o, pts, Nothing, swap, alongY, depthMin, holes, 0, -edge, y0 + Math.Abs(hi(j) - lo(j)) / 2)
                 Else
-                    count += BoardSlots(tr, btr, o, pts, Nothing, swap, alongY, depthMin, and1, If(alongY, TBuckle1ONList, VBuckle1ONList), 0, -edge, Buckle1_Width, Buckle1J_direction, y0 + KaWei1, Buckle1_kong)
-                    count += BoardSlots(tr, btr, o, pts, Nothing, swap, alongY, depthMin, and2, If(alongY, TBuckle2ONList, VBuckle2ONList), 0, -edge, Buckle2_Width, Buckle2J_direction, y0 + KaWei2, Buckle2_kong)
+                    count += Slots(tr, btr, o, pts, Nothing, swap, alongY, depthMin, and1, If(alongY, TBuckle1ONList, VBuckle1ONList), and2, If(alongY, TBuckle2ONList, VBuckle2ONList), 0, -edge, y0, False, lower)
                 End If
-                For Each wh In wires
-                    Dim x0 As Double = UAt(pts, Nothing, swap, alongY, depthMin + wh.X)
-                    If Double.IsNaN(x0) Then Continue For
-                    If wh.shape = 0 Then
-                        Append(tr, btr, New Circle(New Point3d(o.X + x0 - edge + wh.W / 2, y0 + wh.Y + wh.H / 2, 0), Vector3d.ZAxis, wh.W / 2), acColor_KKK, layerName1)
-                    Else
-                        AddRect(tr, btr, o.X + x0 - edge, y0 + wh.Y, wh.W, wh.H, acColor_KKK, layerName1)
-                    End If
-                Next
+                WireHoles(tr, btr, o, pts, Nothing, swap, alongY, depthMin, wires, -edge, y0, False)
             Next
             tr.Commit()
             Return w
         End Using
     End Function
+
+    ''' <summary>
+    ''' The corner slots at one end of a wall (top: where its length starts), where the wall across it
+    ''' (across thick) meets it: the indices that line up between the two (UP_and*/Lower_and*), at the top
+    ''' or bottom wall's slot positions (the same at an index as the side walls'), KaWei in from the end,
+    ''' with the lower buckle at the bottom wall's corners. With Page5/@RM, pin holes (T_Hole, as on the
+    ''' side walls) at the middle of the wall across.
+    ''' </summary>
+    Private Sub WallEnd(o As Point3d, pts As List(Of Point3d), swap As Boolean, alongY As Boolean, depthMin As Double, edge As Double, length As Double, top As Boolean, across As Double, and1 As List(Of Double), and2 As List(Of Double), upper As Boolean, withPins As Boolean, ByRef count As Double)
+        Using tr As Transaction = StartDrawing()
+            Dim btr As BlockTableRecord = ModelSpace(tr)
+            If withPins Then
+                Pins(tr, btr, o, pts, Nothing, swap, alongY, depthMin, T_Hole, 0, -edge, If(top, o.Y - across / 2, o.Y - length + across / 2))
+            Else
+                count += Slots(tr, btr, o, pts, Nothing, swap, alongY, depthMin, and1, If(upper, UPBuckle1ONList, LoBuckle1ONList), and2, If(upper, UPBuckle2ONList, LoBuckle2ONList), 0, -edge, If(top, o.Y, o.Y - length), top, Not upper)
+            End If
+            tr.Commit()
+        End Using
+    End Sub
 
     ''' <summary>
     ''' Where the boards sit inside the wall sections (AA1 of Share_Buckle1 for the side walls, AA2 for
@@ -271,23 +322,47 @@ Partial Public Class Cabinet
         Return n
     End Function
 
-    ''' <summary>The slots where another board crosses this one (its lower edge at yEnd), for both buckles.</summary>
-    Private Function CrossSlots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), yEnd As Double) As Double
-        Return BoardSlots(tr, btr, o, pts, deep, swap, alongY, depthMin, idx1, pos1, 0, 0, Buckle1_Width, Buckle1J_direction, yEnd + KaWei1, Buckle1_kong) +
-               BoardSlots(tr, btr, o, pts, deep, swap, alongY, depthMin, idx2, pos2, 0, 0, Buckle2_Width, Buckle2J_direction, yEnd + KaWei2, Buckle2_kong)
+    ''' <summary>
+    ''' The slots of both buckles (their own indices and positions), KaWei in from the line ref: above
+    ''' it, or below it when down. Counted for box() under the buckle (the lower one with lower); returns
+    ''' how many were cut.
+    ''' </summary>
+    Private Function Slots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), posShift As Double, xShift As Double, ref As Double, down As Boolean, lower As Boolean) As Double
+        Dim n1 As Double = BoardSlots(tr, btr, o, pts, deep, swap, alongY, depthMin, idx1, pos1, posShift, xShift, Buckle1_Width, Buckle1J_direction, If(down, ref - KaWei1 - Buckle1_kong, ref + KaWei1), Buckle1_kong)
+        Dim n2 As Double = BoardSlots(tr, btr, o, pts, deep, swap, alongY, depthMin, idx2, pos2, posShift, xShift, Buckle2_Width, Buckle2J_direction, If(down, ref - KaWei2 - Buckle2_kong, ref + KaWei2), Buckle2_kong)
+        Cut(If(lower, 1, 0)) += n1
+        Cut(If(lower, 3, 2)) += n2
+        Return n1 + n2
     End Function
 
     ''' <summary>Pin holes (销孔, diameter Page5/Hole/@D) at the hole positions, on the line y.</summary>
-    Private Function Pins(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, holes As List(Of Double), posShift As Double, xShift As Double, y As Double) As Double
-        Dim n As Double = 0
+    Private Sub Pins(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, holes As List(Of Double), posShift As Double, xShift As Double, y As Double)
         For Each h As Double In holes
             Dim x As Double = UAt(pts, deep, swap, alongY, depthMin + h + posShift)
             If Double.IsNaN(x) Then Continue For
             Append(tr, btr, New Circle(New Point3d(o.X + x + xShift, y, 0), Vector3d.ZAxis, hole_D / 2), acColor_KKK, layerName1)
-            n += 1
         Next
-        Return n
-    End Function
+    End Sub
+
+    ''' <summary>
+    ''' The wire holes (线孔) of the part meeting this one, as stored with its section: along the depth
+    ''' from depthMin, across from its face at y0 (upwards, or downwards when down); round ones (shape 0)
+    ''' as circles W across, the others as rectangles.
+    ''' </summary>
+    Private Sub WireHoles(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, wires As List(Of obmelia.PrileNor.WireHole), xShift As Double, y0 As Double, down As Boolean)
+        For Each wh In wires
+            Dim u0 As Double = UAt(pts, deep, swap, alongY, depthMin + wh.X)
+            Dim u1 As Double = UAt(pts, deep, swap, alongY, depthMin + wh.X + wh.W)
+            If Double.IsNaN(u0) OrElse Double.IsNaN(u1) Then Continue For
+            Dim x As Double = o.X + Math.Min(u0, u1) + xShift
+            Dim y As Double = If(down, y0 - wh.Y - wh.H, y0 + wh.Y)
+            If wh.shape = 0 Then
+                Append(tr, btr, New Circle(New Point3d(x + wh.W / 2, y + wh.H / 2, 0), Vector3d.ZAxis, wh.W / 2), acColor_KKK, layerName1)
+            Else
+                AddRect(tr, btr, x, y, wh.W, wh.H, acColor_KKK, layerName1)
+            End If
+        Next
+    End Sub
 
     ''' <summary>
     ''' Outline, bend grooves and dimensions of a panel whose section is pts; returns the unfolded width. A
