@@ -308,6 +308,122 @@ Public Class CabinetTests
         Next
     End Sub
 
+    Private Shared Function Outlines(db As Database) As List(Of Polyline)
+        Return All(Of Polyline)(db).Where(Function(p) p.Layer = "图层1" AndAlso p.ColorIndex = 7).ToList()
+    End Function
+
+    <Theory>
+    <InlineData(1, 560, 760)>
+    <InlineData(2, 600, 800)>
+    <InlineData(3, 580, 780)>
+    <InlineData(4, 570, 785)>
+    Public Sub The_back_is_as_big_as_its_Backsize_option_says(backsize As Integer, w As Double, h As Double)
+        Dim db = NewDrawing()
+        Dim c = Prepared(db)
+        c.F2checkbox4 = backsize = 1 : c.F2checkbox5 = backsize = 2 : c.F2checkbox8 = backsize = 3 : c.F2checkbox15 = backsize = 4
+        ' 自动: the opening the walls' back flanges leave, as long as the edge-offset helpers measured them.
+        c.leftboard = 10 : c.rightboard = 20 : c.upboard = 5 : c.lowerboard = 10
+        c.Backboard()
+        Dim back = Outlines(db).Single()
+        Assert.Equal(w, back.GeometricExtents.MaxPoint.X - back.GeometricExtents.MinPoint.X, 6)
+        Assert.Equal(h, back.GeometricExtents.MaxPoint.Y - back.GeometricExtents.MinPoint.Y, 6)
+    End Sub
+
+    <Fact>
+    Public Sub The_back_options_draw_a_flat_sheet_a_sheet_with_four_flanges_or_one_sheet_with_the_side_walls()
+        Dim db = NewDrawing()
+        Dim c = Prepared(db)
+        c.F2checkbox3 = True
+        c.Backboard()
+        Assert.Equal(4, Outlines(db).Single().NumberOfVertices)
+        Assert.Empty(All(Of Line)(db))
+
+        ' 四边扣背板: a flange of Back3size + 尺寸补正 on each side of the 560 x 760 face, bent along the face's edges.
+        db = NewDrawing()
+        c = Prepared(db)
+        c.F2checkbox2 = True : c.F2textbox3 = 5 : c.F2textbox7 = 1
+        c.Backboard()
+        Dim back = Outlines(db).Single()
+        Assert.Equal(12, back.NumberOfVertices)
+        Assert.Equal(572, back.GeometricExtents.MaxPoint.X - back.GeometricExtents.MinPoint.X, 6)
+        Assert.Equal(560 * 760 + 2 * 6 * (560 + 760), back.Area, 6)
+        Dim bends = All(Of Line)(db)
+        Assert.Equal(2 * 560 + 2 * 760, bends.Sum(Function(l) l.Length), 6)
+        Assert.All(bends, Sub(l) Assert.Equal("图层2", l.Layer))
+
+        ' 左右一体: the back 560 wide between the side walls' back ends, a concave bend (0.7 each side) at each.
+        db = NewDrawing()
+        c = Prepared(db)
+        c.F2checkbox7 = True
+        c.leftWaiKuang()
+        c.rightWaiKuang()
+        c.Backboard()
+        Dim cuts = Outlines(db)
+        Assert.DoesNotContain(cuts, Function(p) p.Closed)
+        Dim left = cuts.Where(Function(p) p.GeometricExtents.MinPoint.X = 0).Max(Function(p) p.GeometricExtents.MaxPoint.X)
+        Dim right = cuts.Where(Function(p) p.GeometricExtents.MaxPoint.X - p.GeometricExtents.MinPoint.X > 300).Max(Function(p) p.GeometricExtents.MinPoint.X)
+        Assert.Equal(560 + 4 * 0.7, right - left, 6)
+        ' One sheet: every end of a cut meets the end of another.
+        Dim ends = cuts.SelectMany(Function(p) {p.StartPoint, p.EndPoint}).ToList()
+        Assert.All(ends, Sub(e) Assert.Equal(2, ends.Where(Function(f) f.DistanceTo(e) < 0.001).Count()))
+        Dim joints = All(Of Line)(db).Where(Function(l) l.StartPoint.X > left AndAlso l.StartPoint.X < right).ToList()
+        Assert.Equal({Math.Round(left + 0.7, 6), Math.Round(right - 0.7, 6)}, joints.Select(Function(l) Math.Round(l.StartPoint.X, 6)).OrderBy(Function(x) x))
+        Assert.All(joints, Sub(l) Assert.Equal(760, l.Length, 6))
+        Assert.All(joints, Sub(l) Assert.Equal("图层3", l.Layer))
+    End Sub
+
+    <Fact>
+    Public Sub Splice_cuts_the_side_walls_ends_at_45_degrees_or_stands_them_between_top_and_bottom()
+        ' 角度拼接: the flanges (20 from the face) end 20 short of each end, the face runs the full 800.
+        Dim db = NewDrawing()
+        Dim c = Prepared(db)
+        c.F2checkbox14 = True
+        c.leftWaiKuang()
+        Dim wall = Outlines(db).Single(Function(p) p.Closed)
+        Dim tops = Enumerable.Range(0, wall.NumberOfVertices).Select(Function(i) wall.GetPoint2dAt(i)).Where(Function(v) v.Y > 0).Select(Function(v) v.Y)
+        Assert.Equal({380.0, 400, 400, 380}, tops)
+        Assert.All(All(Of Line)(db), Sub(l) Assert.Equal(800, l.Length, 6))
+
+        ' 上下直通: the side wall 760 long, between the top and bottom walls; the board's slots still 380 above the
+        ' inner bottom, now its end, and the corner slots at that end.
+        db = NewDrawing()
+        c = Prepared(db)
+        c.F2checkbox13 = True
+        c.leftWaiKuang()
+        wall = Outlines(db).Single(Function(p) p.Closed)
+        Dim bottom = wall.GeometricExtents.MinPoint.Y
+        Assert.Equal(760, wall.GeometricExtents.MaxPoint.Y - bottom, 6)
+        Dim slots = All(Of Polyline)(db).Where(Function(p) p.ColorIndex = 1).Select(Function(p) Math.Round(p.GeometricExtents.MinPoint.Y - bottom, 6)).ToList()
+        Assert.Equal(5, slots.Where(Function(y) y = 380 + 2).Count())
+        Assert.Contains(2.0, slots)
+    End Sub
+
+    <Fact>
+    Public Sub A_board_panel_takes_its_number_the_dashed_grooves_and_the_lengthened_ends_with_cut_lines()
+        Dim db = NewDrawing()
+        Dim c = Prepared(db)
+        c.GetLabel_Text = True : c.Label_Text = "A-" : c.Label_Value = 3 : c.Label_TextH = 5 : c.Label_Text_X = 10 : c.Label_Text_Y = 4 : c.Label_Color = 5
+        c.Dash = True
+        ' Both end segments (300) shorter than Value1: 加双头 lengthens both ends by Value2, 剪断线 in Color6.
+        c.Getthening = 400 : c.lengthening = 10 : c.Twothening = True : c.JD_thening = True : c.acColor_JD = 6
+        Board(c)
+        Dim o = New Point3d(1000, c.leftstartPoint.Y - 800 + 560, 0)
+        Dim cuts = All(Of Line)(db).Where(Function(l) l.ColorIndex = 6).ToList()
+        Assert.Equal(2, cuts.Count)
+        Assert.All(cuts, Sub(l) Assert.Equal(560 + 10, l.Length, 6))
+        Dim x0 = cuts.Min(Function(l) l.StartPoint.X), x1 = cuts.Max(Function(l) l.StartPoint.X)
+        Assert.Equal(o.X, x0, 6)
+        Dim panel = Outlines(db).Single(Function(p) p.Closed)
+        Assert.Equal(x0 - 10, panel.GeometricExtents.MinPoint.X, 6)
+        Assert.Equal(x1 + 10, panel.GeometricExtents.MaxPoint.X, 6)
+        Assert.All(All(Of Line)(db).Where(Function(l) l.ColorIndex <> 6), Sub(l) Assert.Equal("ACAD_ISO03W100", l.Linetype))
+        Dim number = All(Of MText)(db).Single()
+        Assert.Equal("A-3", number.Text)
+        Assert.Equal(5, number.TextHeight)
+        Assert.Equal(5, number.ColorIndex)
+        Assert.True(number.Location.DistanceTo(New Point3d((x0 + x1) / 2 - 5 + 10, o.Y - 280 + 2.5 + 4, 0)) < 0.000001)
+    End Sub
+
     <Fact>
     Public Sub A_missing_buckle_file_is_reported_and_gives_no_profile()
         NewDrawing()

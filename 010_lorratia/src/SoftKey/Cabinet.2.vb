@@ -208,6 +208,7 @@ Namespace SoftKey
             ShowMaterial = Config.GETBoolean("Page6", "Label", "Material")
             GetLabel = Config.GETBoolean("Page6", "Label", "Count")
             Getthening = Config.GETdouble("Page6", "EXlength", "Value1")
+            lengthening = Config.GETdouble("Page6", "EXlength", "Value2")
 
             Select Case Config.GETstring("Page6", "EXlength", "STEN")
                 Case 1

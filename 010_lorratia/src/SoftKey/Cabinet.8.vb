@@ -46,7 +46,7 @@ Partial Public Class Cabinet
     End Sub
 
     ''' <summary>
-    ''' The left wall: left_points unfolded, as long as the outer height. Where a board meets the inner
+    ''' The left wall: left_points unfolded, as long as SideLength. Where a board meets the inner
     ''' outline's left side (left_kakoukong_*) it gets the buckle slots that line up with the transverse
     ''' board (T_and1_left, T_and2_left); the _A variant (Page5/@RM) sets pin holes (T_Hole) there
     ''' instead. Its ends get the corner slots of the top and bottom walls (UP_and*_Left,
@@ -60,17 +60,24 @@ Partial Public Class Cabinet
         CACO_L = 0 : CACO_R = 0 : CACO_U = 0 : CACO_D = 0 : TCACO = 0 : VCACO = 0
         Array.Clear(Cut, 0, Cut.Length)
         Dim edge As Double = ComputeLeftEdgeOffset()
-        Dim w As Double = WallPanel(leftstartPoint, left_points, left_DEEP, False, True, left_minY.Y, edge, height1, valueD, left_kakoukong_up, left_kakoukong_lower, T_and1_left, T_and2_left, T_Hole, left_WireHole, withPins, False, CACO_L)
-        WallEnd(leftstartPoint, left_points, False, True, left_minY.Y, edge, height1, True, valueU, UP_and1_Left, UP_and2_Left, True, withPins, CACO_L)
-        WallEnd(leftstartPoint, left_points, False, True, left_minY.Y, edge, height1, False, valueD, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_L)
+        Dim w As Double = WallPanel(leftstartPoint, left_points, left_DEEP, False, True, left_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), left_kakoukong_up, left_kakoukong_lower, T_and1_left, T_and2_left, T_Hole, left_WireHole, withPins, False, CACO_L)
+        WallEnd(leftstartPoint, left_points, False, True, left_minY.Y, edge, SideLength(), True, valueU, UP_and1_Left, UP_and2_Left, True, withPins, CACO_L)
+        WallEnd(leftstartPoint, left_points, False, True, left_minY.Y, edge, SideLength(), False, valueD, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_L)
         rightstartPoint = New Point3d(leftstartPoint.X + w + PanelGap, leftstartPoint.Y, 0)
     End Sub
 
     Private Sub RightPanel(withPins As Boolean)
         Dim edge As Double = right()
-        Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, True, right_minY.Y, edge, height1, valueD, right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, False, CACO_R)
-        WallEnd(rightstartPoint, right_points, False, True, right_minY.Y, edge, height1, True, valueU, UP_and1_right, UP_and2_right, True, withPins, CACO_R)
-        WallEnd(rightstartPoint, right_points, False, True, right_minY.Y, edge, height1, False, valueD, Lower_and1_right, Lower_and2_right, False, withPins, CACO_R)
+        If F2checkbox7 = True Then
+            ' 左右一体: the right wall starts where the back, joined to the left wall's end, ends (JoinSides).
+            Dim bw, bh, btop As Double
+            BackSize(bw, bh, btop)
+            Dim u As List(Of Double) = Unfold(left_points, left_DEEP, False)
+            rightstartPoint = New Point3d(leftstartPoint.X + u(u.Count - 1) + bw + 4 * JointOffset(), leftstartPoint.Y, 0)
+        End If
+        Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, True, right_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, False, CACO_R)
+        WallEnd(rightstartPoint, right_points, False, True, right_minY.Y, edge, SideLength(), True, valueU, UP_and1_right, UP_and2_right, True, withPins, CACO_R)
+        WallEnd(rightstartPoint, right_points, False, True, right_minY.Y, edge, SideLength(), False, valueD, Lower_and1_right, Lower_and2_right, False, withPins, CACO_R)
         lowerstartPoint = New Point3d(rightstartPoint.X + w + PanelGap, rightstartPoint.Y, 0)
     End Sub
 
@@ -95,30 +102,104 @@ Partial Public Class Cabinet
     End Sub
 
     ''' <summary>
-    ''' The back panel (背板): the outer size with Page2/@Backsize 1, else the inner outline's size; with
-    ''' Backsize 3 it is Back3size smaller on every side.
+    ''' The back panel (背板), as big as Page2/@Backsize says (BackSize). 平背板 (Back 3) is that plain sheet;
+    ''' 四边扣背板 (Back 4) adds a flange of Back3size, corrected by 尺寸补正 (Back3sizeCT), on every side, each
+    ''' with its bend groove and the corners cut out; 左右一体 (Back 2) is drawn as one sheet with the side
+    ''' walls (JoinSides). With 无背板 (Back 1) bk does not call it.
     ''' </summary>
     Public Sub Backboard()
-        Dim w As Double = width1
-        Dim h As Double = height1
-        If F2checkbox4 = False Then
-            w = width1 - valueL - valueR
-            h = height1 - valueU - valueD
+        Dim w, h, top As Double
+        BackSize(w, h, top)
+        If F2checkbox7 = True Then
+            JoinSides(w, h, top)
+            Return
         End If
-        If F2checkbox8 = True Then
-            w -= 2 * F2textbox3
-            h -= 2 * F2textbox3
-        End If
+        Dim f As Double = If(F2checkbox2 = True, F2textbox3 + F2textbox7, 0)
+        Dim x0 As Double = BackboardPoint.X
+        Dim y0 As Double = BackboardPoint.Y
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
-            AddRect(tr, btr, BackboardPoint.X, BackboardPoint.Y - h, w, h, acColor_JG, layerName1)
-            PanelDims(tr, btr, BackboardPoint, w, h)
-            Area += w * h
-            Widen(BackboardPoint, w, h)
+            If F2checkbox2 = True Then
+                Dim a As Double = x0 + f, b As Double = x0 + f + w, c As Double = y0 - f, e As Double = y0 - f - h
+                AddPoly(tr, btr, {New Point2d(a, y0), New Point2d(b, y0), New Point2d(b, c), New Point2d(b + f, c), New Point2d(b + f, e), New Point2d(b, e), New Point2d(b, e - f), New Point2d(a, e - f), New Point2d(a, e), New Point2d(x0, e), New Point2d(x0, c), New Point2d(a, c)}, True)
+                Groove(tr, btr, New Point3d(a, c, 0), New Point3d(b, c, 0), True)
+                Groove(tr, btr, New Point3d(b, c, 0), New Point3d(b, e, 0), True)
+                Groove(tr, btr, New Point3d(b, e, 0), New Point3d(a, e, 0), True)
+                Groove(tr, btr, New Point3d(a, e, 0), New Point3d(a, c, 0), True)
+            Else
+                AddRect(tr, btr, x0, y0 - h, w, h, acColor_JG, layerName1)
+            End If
+            PanelDims(tr, btr, BackboardPoint, w + 2 * f, h + 2 * f)
+            Area += w * h + 2 * f * (w + h)
+            Widen(BackboardPoint, w + 2 * f, h + 2 * f)
             tr.Commit()
         End Using
-        If BackboardPoint.X + w > maxBOX1 Then maxBOX1 = BackboardPoint.X + w
+        If x0 + w + 2 * f > maxBOX1 Then maxBOX1 = x0 + w + 2 * f
     End Sub
+
+    ''' <summary>
+    ''' The back's width and height by Page2/@Backsize, and how far below the cabinet's top it starts: 外框内尺
+    ''' (1, and the shipped setting) the inner outline, 外框外尺 (2) the outer, 外尺退一半 (3) the outer less
+    ''' half of each wall, 自动 (4) the opening the walls' back flanges leave (leftboard, rightboard, upboard,
+    ''' lowerboard: their lengths, which the edge-offset helpers measure as the walls are drawn).
+    ''' </summary>
+    Private Sub BackSize(ByRef w As Double, ByRef h As Double, ByRef top As Double)
+        w = width1 - valueL - valueR : h = height1 - valueU - valueD : top = valueU
+        If F2checkbox5 = True Then
+            w = width1 : h = height1 : top = 0
+        End If
+        If F2checkbox8 = True Then
+            w = width1 - (valueL + valueR) / 2 : h = height1 - (valueU + valueD) / 2 : top = valueU / 2
+        End If
+        If F2checkbox15 = True Then
+            w = width1 - leftboard - rightboard : h = height1 - upboard - lowerboard : top = upboard
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' 左右一体: the back w wide and h high, its top that far below the cabinet's top, joined to the left
+    ''' section's last point and the right's first (the walls' back ends) by a concave bend each, as
+    ''' ComputeLeftEdgeOffset counts the left one; RightPanel left the room. The walls' cuts stay open there
+    ''' and close round the back here.
+    ''' </summary>
+    Private Sub JoinSides(w As Double, h As Double, top As Double)
+        Dim off As Double = JointOffset()
+        Dim u As List(Of Double) = Unfold(left_points, left_DEEP, False)
+        Dim xL As Double = leftstartPoint.X + u(u.Count - 1)
+        Dim xR As Double = rightstartPoint.X
+        Dim length As Double = SideLength()
+        Dim y0 As Double = leftstartPoint.Y + If(F2checkbox13 = True, valueU, 0) - top
+        Dim yT As Double = leftstartPoint.Y
+        Dim yB As Double = yT - length
+        Dim dL As Double = Setback(left_points, False, True).Last()
+        Dim dR As Double = Setback(right_points, False, True)(0)
+        Using tr As Transaction = StartDrawing()
+            Dim btr As BlockTableRecord = ModelSpace(tr)
+            AddPoly(tr, btr, {New Point2d(xL, yT - dL), New Point2d(xL + off, yT - dL), New Point2d(xL + off, y0), New Point2d(xR - off, y0), New Point2d(xR - off, yT - dR), New Point2d(xR, yT - dR)}, False)
+            AddPoly(tr, btr, {New Point2d(xL, yB + dL), New Point2d(xL + off, yB + dL), New Point2d(xL + off, y0 - h), New Point2d(xR - off, y0 - h), New Point2d(xR - off, yB + dR), New Point2d(xR, yB + dR)}, False)
+            Groove(tr, btr, New Point3d(xL + off, Math.Min(y0, yT - dL), 0), New Point3d(xL + off, Math.Max(y0 - h, yB + dL), 0), False)
+            Groove(tr, btr, New Point3d(xR - off, Math.Min(y0, yT - dR), 0), New Point3d(xR - off, Math.Max(y0 - h, yB + dR), 0), False)
+            PanelDims(tr, btr, New Point3d(xL + off, y0, 0), w + 2 * off, h)
+            Area += 2 * off * length + (w + 2 * off) * h
+            Widen(New Point3d(xL + off, y0, 0), w + 2 * off, h)
+            tr.Commit()
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The side walls' length: the outer height, or with 上下直通（直拼） (Page2/@Splice 2) the height between
+    ''' the top and bottom walls, which then run through; their ends, and so the inner outline, are there.
+    ''' </summary>
+    Private Function SideLength() As Double
+        If F2checkbox13 = True Then Return height1 - valueU - valueD
+        Return height1
+    End Function
+
+    ''' <summary>The bend offset at a 左右一体 joint: a side wall's concave bend, as BendOffset gives it.</summary>
+    Private Function JointOffset() As Double
+        If Material304 = True Then Return F6TextBox27
+        Return Thickness - BaseOffset
+    End Function
 
     ''' <summary>
     ''' One horizontal board (横板): T_points unfolded, as long as the board (its top end is the board's
@@ -135,6 +216,7 @@ Partial Public Class Cabinet
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
             Dim w As Double = DrawPanel(tr, btr, o, T_points, T_DEEP, True, width)
+            Number(tr, btr, o, w, width)
             For Each top As Boolean In {True, False}
                 Dim wall As Boolean = If(top, Lsaid, Rsaid) = 1
                 If Not wall AndAlso If(top, Tsaid_shang, Tsaid_xia) <> 1 Then Continue For
@@ -173,6 +255,7 @@ Partial Public Class Cabinet
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
             Dim w As Double = DrawPanel(tr, btr, o, V_points, V_DEEP, False, height)
+            Number(tr, btr, o, w, height)
             For Each top As Boolean In {True, False}
                 Dim wall As Boolean = If(top, Usaid, Dsaid) = 1
                 If Not wall AndAlso If(top, Vsaid_shang, Vsaid_xia) <> 1 Then Continue For
@@ -243,7 +326,7 @@ Partial Public Class Cabinet
     Private Function WallPanel(o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, edge As Double, length As Double, inner As Double, hi As List(Of Double), lo As List(Of Double), and1 As List(Of Double), and2 As List(Of Double), holes As List(Of Double), wires As List(Of obmelia.PrileNor.WireHole), withPins As Boolean, lower As Boolean, ByRef count As Double) As Double
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
-            Dim w As Double = DrawPanel(tr, btr, o, pts, deep, swap, length)
+            Dim w As Double = DrawPanel(tr, btr, o, pts, deep, swap, length, True)
             Dim bottom As Double = o.Y - length
             For j As Integer = 0 To Math.Min(hi.Count, lo.Count) - 1
                 Dim y0 As Double = bottom + inner + Math.Min(hi(j), lo(j))
@@ -366,23 +449,19 @@ Partial Public Class Cabinet
 
     ''' <summary>
     ''' Outline, bend grooves and dimensions of a panel whose section is pts; returns the unfolded width. A
-    ''' groove runs across the whole length at every square bend: forward on Layer2 for a convex bend,
-    ''' reverse on Layer3 for a concave one.
+    ''' groove runs across the whole length (less a wall's end cuts) at every square bend: forward for a
+    ''' convex bend, reverse for a concave one.
     ''' </summary>
-    Private Function DrawPanel(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, length As Double) As Double
+    Private Function DrawPanel(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, length As Double, Optional wall As Boolean = False) As Double
         Dim u As List(Of Double) = Unfold(pts, deep, swap)
         Dim w As Double = If(u.Count > 0, u(u.Count - 1), 0)
-        AddRect(tr, btr, o.X, o.Y - length, w, length, acColor_JG, layerName1)
+        Dim d As List(Of Double) = Setback(pts, swap, wall)
+        Dim joined As Boolean = wall AndAlso F2checkbox7 = True
+        CutOutline(tr, btr, o, pts, u, d, length, joined AndAlso pts Is right_points, joined AndAlso pts Is left_points)
         For i As Integer = 1 To pts.Count - 2
             Dim turn As Integer = Bend(pts, i)
             If turn = 0 Then Continue For
-            Dim groove As New Line(New Point3d(o.X + u(i), o.Y, 0), New Point3d(o.X + u(i), o.Y - length, 0))
-            If turn > 0 Xor swap Then
-                Append(tr, btr, groove, acColor_PC, layerName2)
-            Else
-                Append(tr, btr, groove, acColor_PC_fan, layerName3)
-            End If
-            ALLPClength += length
+            Groove(tr, btr, New Point3d(o.X + u(i), o.Y - d(i), 0), New Point3d(o.X + u(i), o.Y - length + d(i), 0), turn > 0 Xor swap)
         Next
         PanelDims(tr, btr, o, w, length)
         Area += w * length
@@ -390,6 +469,85 @@ Partial Public Class Cabinet
         If o.X + w > maxBOX1 Then maxBOX1 = o.X + w
         Return w
     End Function
+
+    ''' <summary>
+    ''' The cut outline of a panel: along the top through the unfolded section points, back along the bottom,
+    ''' each point set back from both ends by d. When the first and last section segments are both shorter
+    ''' than Page6/EXlength/@Value1, 加单头 (STEN 1) lengthens the end and 加双头 (STEN 2) both ends by
+    ''' Value2, each with its cut line (剪断线, Color6) where the panel ends when @Cut is on, as JM does. With
+    ''' 左右一体 a side wall stays open at the end the back joins (jointAtStart/jointAtEnd).
+    ''' </summary>
+    Private Sub CutOutline(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), u As List(Of Double), d As List(Of Double), length As Double, jointAtStart As Boolean, jointAtEnd As Boolean)
+        Dim n As Integer = pts.Count
+        Dim exS As Double = 0, exE As Double = 0
+        If n > 1 AndAlso pts(0).DistanceTo(pts(1)) < Getthening AndAlso pts(n - 2).DistanceTo(pts(n - 1)) < Getthening Then
+            If Onethening = True OrElse Twothening = True Then exE = lengthening
+            If Twothening = True Then exS = lengthening
+        End If
+        If jointAtStart Then exS = 0
+        If jointAtEnd Then exE = 0
+        Dim top As New List(Of Point2d)
+        Dim bottom As New List(Of Point2d)
+        Dim mitred As Boolean = d.Any(Function(v) v <> 0)
+        For i As Integer = 0 To n - 1
+            If Not mitred AndAlso i > 0 AndAlso i < n - 1 Then Continue For
+            Dim x As Double = o.X + u(i) - If(i = 0, exS, 0) + If(i = n - 1, exE, 0)
+            top.Add(New Point2d(x, o.Y - d(i)))
+            bottom.Add(New Point2d(x, o.Y - length + d(i)))
+        Next
+        bottom.Reverse()
+        AddPoly(tr, btr, If(jointAtEnd, bottom.Concat(top), top.Concat(bottom)), Not (jointAtStart OrElse jointAtEnd))
+        If JD_thening = False Then Return
+        For Each i As Integer In {0, n - 1}
+            If If(i = 0, exS, exE) = 0 Then Continue For
+            Dim cut As New Line(New Point3d(o.X + u(i), o.Y - d(i) + 5, 0), New Point3d(o.X + u(i), o.Y - length + d(i) - 5, 0))
+            cut.Linetype = "Continuous"
+            Append(tr, btr, cut, acColor_JD, layerName2)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' How far each point of a wall's section is set back from the wall's ends: with 角度拼接 (Page2/@Splice
+    ''' 1) its distance from the wall's face (the longest segment along the depth), the 45° cut where two
+    ''' walls meet; otherwise, and on the boards, 0.
+    ''' </summary>
+    Private Function Setback(pts As List(Of Point3d), swap As Boolean, wall As Boolean) As List(Of Double)
+        Dim face As Double = 0
+        Dim longest As Double = -1
+        For i As Integer = 1 To pts.Count - 1
+            If Math.Abs(If(swap, pts(i).Y - pts(i - 1).Y, pts(i).X - pts(i - 1).X)) < valueRCha AndAlso pts(i - 1).DistanceTo(pts(i)) > longest Then
+                longest = pts(i - 1).DistanceTo(pts(i))
+                face = If(swap, pts(i).Y, pts(i).X)
+            End If
+        Next
+        Return pts.Select(Function(p) If(wall AndAlso F2checkbox14 = True, Math.Abs(If(swap, p.Y, p.X) - face), 0.0)).ToList()
+    End Function
+
+    ''' <summary>A bend groove from p1 to p2: forward on Layer2, reverse on Layer3, dashed with Page6/@Dottedline (as JM).</summary>
+    Private Sub Groove(tr As Transaction, btr As BlockTableRecord, p1 As Point3d, p2 As Point3d, forward As Boolean)
+        Dim g As New Line(p1, p2)
+        g.Linetype = If(Dash = True, "ACAD_ISO03W100", "Continuous")
+        If forward Then
+            Append(tr, btr, g, acColor_PC, layerName2)
+        Else
+            Append(tr, btr, g, acColor_PC_fan, layerName3)
+        End If
+        ALLPClength += p1.DistanceTo(p2)
+    End Sub
+
+    ''' <summary>
+    ''' A board's number (Page5/NUM, with ONnum on: the prefix and the number bk gave the board) on its panel,
+    ''' Texthight high, placed as bk places it on the board it was picked from, moved by Px and Py.
+    ''' </summary>
+    Private Sub Number(tr As Transaction, btr As BlockTableRecord, o As Point3d, w As Double, length As Double)
+        If GetLabel_Text = False Then Return
+        Dim t As New MText()
+        t.SetDatabaseDefaults()
+        t.TextHeight = Label_TextH
+        t.Location = New Point3d(o.X + w / 2 - Label_TextH + Label_Text_X, o.Y - length / 2 + Label_TextH / 2 + Label_Text_Y, 0)
+        t.Contents = Label_Text & Label_Value
+        Append(tr, btr, t, Label_Color, layerName4)
+    End Sub
 
     ''' <summary>The width along the top and the length down the left side, in the current (CalbeTor) style.</summary>
     Private Sub PanelDims(tr As Transaction, btr As BlockTableRecord, o As Point3d, w As Double, length As Double)
@@ -489,6 +647,15 @@ Partial Public Class Cabinet
         If Not String.IsNullOrEmpty(layer) Then e.Layer = layer
         btr.AppendEntity(e)
         tr.AddNewlyCreatedDBObject(e, True)
+    End Sub
+
+    Private Sub AddPoly(tr As Transaction, btr As BlockTableRecord, pts As IEnumerable(Of Point2d), closed As Boolean)
+        Dim p As New Polyline()
+        For Each v As Point2d In pts
+            p.AddVertexAt(p.NumberOfVertices, v, 0, 0, 0)
+        Next
+        p.Closed = closed
+        Append(tr, btr, p, acColor_JG, layerName1)
     End Sub
 
     Private Sub AddRect(tr As Transaction, btr As BlockTableRecord, x As Double, y As Double, w As Double, h As Double, color As Integer, layer As String)
