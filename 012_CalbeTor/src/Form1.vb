@@ -266,6 +266,8 @@ Public Class Form1
                 ' 更新 Label 的位置
                 labelLocation = New Point(labelLocation.X, labelLocation.Y + 35)
             Next
+            ' A template change rebuilds the labels after Load's SetSmoothFontForControls, so they get it here.
+            Call New hdstart().SetSmoothFontForControls(Panel7)
 
         End If
     End Sub
@@ -1099,6 +1101,11 @@ Public Class Form1
     End Sub
 
     Private Sub HdButton24_Click(sender As Object, e As EventArgs) Handles HdButton24.Click
+        ' As 表格设置: the preview needs a selected template.
+        If ComboBox1.SelectedIndex < 0 Then
+            MessageBox.Show("未选择模版", "错误", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return
+        End If
         Dim dir = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
         form22Instance = New Form22 With {.TopMost = True}
         form22Instance.PictureBox1.Image = form22Instance.GetDwgImage(New HDkeyen().HDDG(Path.Combine(dir, "template\" & ComboBox1.Text & ".HDP"), Path.Combine(dir, "Buckle\Buckle2")))

@@ -23,7 +23,13 @@ Public Class hdstart
         For Each c As Control In parent.Controls
             If TypeOf c Is Label Then CType(c, Label).UseCompatibleTextRendering = True
             ' A label shorter than its font's line draws no text at all under Mono; it grows to the line.
-            If TypeOf c Is Label AndAlso c.Height < CType(c, Label).PreferredHeight Then c.Height = CType(c, Label).PreferredHeight
+            ' Its size limits go: a MaximumSize would hold it, and with limits Mono wraps an AutoSize label
+            ' at its MinimumSize width (page 1's 刨槽余量 and the two material notes above the pages).
+            If TypeOf c Is Label AndAlso c.Height < CType(c, Label).PreferredHeight Then
+                c.MinimumSize = Size.Empty
+                c.MaximumSize = Size.Empty
+                c.Height = CType(c, Label).PreferredHeight
+            End If
             If TypeOf c Is ButtonBase Then CType(c, ButtonBase).UseCompatibleTextRendering = True
             SetSmoothFontForControls(c)
         Next
