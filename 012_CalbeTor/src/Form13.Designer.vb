@@ -30,8 +30,7 @@ Partial Class Form13
         Me.TextBox4 = New System.Windows.Forms.TextBox()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.TextBox5 = New System.Windows.Forms.TextBox()
-        Me.Label6 = New System.Windows.Forms.Label()
-        Me.TextBox6 = New System.Windows.Forms.TextBox()
+        Me.CheckBox6 = New System.Windows.Forms.CheckBox()
         Me.HdButton13 = New CalbeTor.HDButton()
         Me.HdButton14 = New CalbeTor.HDButton()
         Me.SuspendLayout()
@@ -41,11 +40,11 @@ Partial Class Form13
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
         Me.Label1.AutoSize = True
-        Me.Label1.Text = "Ldmc："
+        Me.Label1.Text = "料长(1输入2选直线)："
         '
         'TextBox1
         '
-        Me.TextBox1.Location = New System.Drawing.Point(187, 15)
+        Me.TextBox1.Location = New System.Drawing.Point(200, 15)
         Me.TextBox1.Name = "TextBox1"
         Me.TextBox1.Size = New System.Drawing.Size(130, 26)
         Me.TextBox1.Tag = "/Setting/Page13/@Ldmc"
@@ -55,11 +54,11 @@ Partial Class Form13
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
         Me.Label2.AutoSize = True
-        Me.Label2.Text = "角度1："
+        Me.Label2.Text = "切角1："
         '
         'TextBox2
         '
-        Me.TextBox2.Location = New System.Drawing.Point(187, 47)
+        Me.TextBox2.Location = New System.Drawing.Point(200, 47)
         Me.TextBox2.Name = "TextBox2"
         Me.TextBox2.Size = New System.Drawing.Size(130, 26)
         Me.TextBox2.Tag = "/Setting/Page13/@angle1"
@@ -69,11 +68,11 @@ Partial Class Form13
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
         Me.Label3.AutoSize = True
-        Me.Label3.Text = "角度2："
+        Me.Label3.Text = "切角2："
         '
         'TextBox3
         '
-        Me.TextBox3.Location = New System.Drawing.Point(187, 79)
+        Me.TextBox3.Location = New System.Drawing.Point(200, 79)
         Me.TextBox3.Name = "TextBox3"
         Me.TextBox3.Size = New System.Drawing.Size(130, 26)
         Me.TextBox3.Tag = "/Setting/Page13/@angle2"
@@ -83,11 +82,11 @@ Partial Class Form13
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
         Me.Label4.AutoSize = True
-        Me.Label4.Text = "长度："
+        Me.Label4.Text = "料长："
         '
         'TextBox4
         '
-        Me.TextBox4.Location = New System.Drawing.Point(187, 111)
+        Me.TextBox4.Location = New System.Drawing.Point(200, 111)
         Me.TextBox4.Name = "TextBox4"
         Me.TextBox4.Size = New System.Drawing.Size(130, 26)
         Me.TextBox4.Tag = "/Setting/Page13/@Length"
@@ -97,28 +96,22 @@ Partial Class Form13
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
         Me.Label5.AutoSize = True
-        Me.Label5.Text = "倒角："
+        Me.Label5.Text = "切边(1上2下3左4右)："
         '
         'TextBox5
         '
-        Me.TextBox5.Location = New System.Drawing.Point(187, 143)
+        Me.TextBox5.Location = New System.Drawing.Point(200, 143)
         Me.TextBox5.Name = "TextBox5"
         Me.TextBox5.Size = New System.Drawing.Size(130, 26)
         Me.TextBox5.Tag = "/Setting/Page13/@Chamfer"
         '
-        'Label6
+        'CheckBox6
         '
-        Me.Label6.Location = New System.Drawing.Point(12, 178)
-        Me.Label6.Name = "Label6"
-        Me.Label6.AutoSize = True
-        Me.Label6.Text = "Haha："
-        '
-        'TextBox6
-        '
-        Me.TextBox6.Location = New System.Drawing.Point(187, 175)
-        Me.TextBox6.Name = "TextBox6"
-        Me.TextBox6.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox6.Tag = "/Setting/Page13/@Haha"
+        Me.CheckBox6.Location = New System.Drawing.Point(12, 176)
+        Me.CheckBox6.Name = "CheckBox6"
+        Me.CheckBox6.AutoSize = True
+        Me.CheckBox6.Text = "插入角度（单独解析）"
+        Me.CheckBox6.Tag = "/Setting/Page13/@Haha"
         '
         'HdButton13
         '
@@ -174,8 +167,7 @@ Partial Class Form13
         Me.Controls.Add(Me.TextBox4)
         Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.TextBox5)
-        Me.Controls.Add(Me.Label6)
-        Me.Controls.Add(Me.TextBox6)
+        Me.Controls.Add(Me.CheckBox6)
         Me.Controls.Add(Me.HdButton13)
         Me.Controls.Add(Me.HdButton14)
         Me.Font = New System.Drawing.Font("黑体", 12.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(134, Byte))
@@ -199,8 +191,7 @@ Partial Class Form13
     Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents TextBox5 As System.Windows.Forms.TextBox
-    Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents TextBox6 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox6 As System.Windows.Forms.CheckBox
     Friend WithEvents HdButton13 As HDButton
     Friend WithEvents HdButton14 As HDButton
 End Class

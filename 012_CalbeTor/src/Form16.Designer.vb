@@ -45,7 +45,7 @@ Partial Class Form16
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
         Me.Label1.AutoSize = True
-        Me.Label1.Text = "槽宽："
+        Me.Label1.Text = "槽口宽："
         '
         'TextBox1
         '
@@ -59,7 +59,7 @@ Partial Class Form16
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
         Me.Label2.AutoSize = True
-        Me.Label2.Text = "孔边距："
+        Me.Label2.Text = "槽口边距："
         '
         'TextBox2
         '
@@ -73,7 +73,7 @@ Partial Class Form16
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
         Me.Label3.AutoSize = True
-        Me.Label3.Text = "孔数："
+        Me.Label3.Text = "槽口数："
         '
         'TextBox3
         '
@@ -87,7 +87,7 @@ Partial Class Form16
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
         Me.Label4.AutoSize = True
-        Me.Label4.Text = "背板间距："
+        Me.Label4.Text = "背板槽口间距："
         '
         'TextBox4
         '
@@ -101,7 +101,7 @@ Partial Class Form16
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
         Me.Label5.AutoSize = True
-        Me.Label5.Text = "K_K："
+        Me.Label5.Text = "槽口加宽："
         '
         'TextBox5
         '
@@ -115,7 +115,7 @@ Partial Class Form16
         Me.Label6.Location = New System.Drawing.Point(12, 178)
         Me.Label6.Name = "Label6"
         Me.Label6.AutoSize = True
-        Me.Label6.Text = "HK："
+        Me.Label6.Text = "交叉槽加宽："
         '
         'TextBox6
         '
@@ -129,7 +129,7 @@ Partial Class Form16
         Me.Label7.Location = New System.Drawing.Point(12, 210)
         Me.Label7.Name = "Label7"
         Me.Label7.AutoSize = True
-        Me.Label7.Text = "HK_HK："
+        Me.Label7.Text = "交叉槽加长："
         '
         'TextBox7
         '
@@ -143,7 +143,7 @@ Partial Class Form16
         Me.Label8.Location = New System.Drawing.Point(12, 242)
         Me.Label8.Name = "Label8"
         Me.Label8.AutoSize = True
-        Me.Label8.Text = "J_J："
+        Me.Label8.Text = "槽口加长："
         '
         'TextBox8
         '

@@ -26,46 +26,32 @@ Partial Class Form18
         Me.TextBox2 = New System.Windows.Forms.TextBox()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.TextBox3 = New System.Windows.Forms.TextBox()
-        Me.Label4 = New System.Windows.Forms.Label()
-        Me.TextBox4 = New System.Windows.Forms.TextBox()
+        Me.CheckBox4 = New System.Windows.Forms.CheckBox()
         Me.Label5 = New System.Windows.Forms.Label()
         Me.TextBox5 = New System.Windows.Forms.TextBox()
-        Me.Label6 = New System.Windows.Forms.Label()
-        Me.TextBox6 = New System.Windows.Forms.TextBox()
+        Me.CheckBox6 = New System.Windows.Forms.CheckBox()
         Me.Label7 = New System.Windows.Forms.Label()
         Me.TextBox7 = New System.Windows.Forms.TextBox()
         Me.Label8 = New System.Windows.Forms.Label()
         Me.TextBox8 = New System.Windows.Forms.TextBox()
         Me.Label9 = New System.Windows.Forms.Label()
         Me.TextBox9 = New System.Windows.Forms.TextBox()
-        Me.Label10 = New System.Windows.Forms.Label()
-        Me.TextBox10 = New System.Windows.Forms.TextBox()
-        Me.Label11 = New System.Windows.Forms.Label()
-        Me.TextBox11 = New System.Windows.Forms.TextBox()
+        Me.CheckBox10 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox11 = New System.Windows.Forms.CheckBox()
         Me.Label12 = New System.Windows.Forms.Label()
         Me.TextBox12 = New System.Windows.Forms.TextBox()
-        Me.Label13 = New System.Windows.Forms.Label()
-        Me.TextBox13 = New System.Windows.Forms.TextBox()
+        Me.CheckBox13 = New System.Windows.Forms.CheckBox()
         Me.Label14 = New System.Windows.Forms.Label()
         Me.TextBox14 = New System.Windows.Forms.TextBox()
-        Me.Label15 = New System.Windows.Forms.Label()
-        Me.TextBox15 = New System.Windows.Forms.TextBox()
-        Me.Label16 = New System.Windows.Forms.Label()
-        Me.TextBox16 = New System.Windows.Forms.TextBox()
-        Me.Label17 = New System.Windows.Forms.Label()
-        Me.TextBox17 = New System.Windows.Forms.TextBox()
-        Me.Label18 = New System.Windows.Forms.Label()
-        Me.TextBox18 = New System.Windows.Forms.TextBox()
-        Me.Label19 = New System.Windows.Forms.Label()
-        Me.TextBox19 = New System.Windows.Forms.TextBox()
-        Me.Label20 = New System.Windows.Forms.Label()
-        Me.TextBox20 = New System.Windows.Forms.TextBox()
+        Me.CheckBox15 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox16 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox17 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox19 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox20 = New System.Windows.Forms.CheckBox()
         Me.Label21 = New System.Windows.Forms.Label()
         Me.TextBox21 = New System.Windows.Forms.TextBox()
-        Me.Label22 = New System.Windows.Forms.Label()
-        Me.TextBox22 = New System.Windows.Forms.TextBox()
-        Me.Label23 = New System.Windows.Forms.Label()
-        Me.TextBox23 = New System.Windows.Forms.TextBox()
+        Me.CheckBox22 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox23 = New System.Windows.Forms.CheckBox()
         Me.Label24 = New System.Windows.Forms.Label()
         Me.TextBox24 = New System.Windows.Forms.TextBox()
         Me.Label25 = New System.Windows.Forms.Label()
@@ -81,7 +67,7 @@ Partial Class Form18
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
         Me.Label1.AutoSize = True
-        Me.Label1.Text = "Along："
+        Me.Label1.Text = "路径边(1短2长3色线)："
         '
         'TextBox1
         '
@@ -95,7 +81,7 @@ Partial Class Form18
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
         Me.Label2.AutoSize = True
-        Me.Label2.Text = "Alcor："
+        Me.Label2.Text = "色线颜色号："
         '
         'TextBox2
         '
@@ -109,7 +95,7 @@ Partial Class Form18
         Me.Label3.Location = New System.Drawing.Point(12, 82)
         Me.Label3.Name = "Label3"
         Me.Label3.AutoSize = True
-        Me.Label3.Text = "Tal："
+        Me.Label3.Text = "转角(1内侧2外侧)："
         '
         'TextBox3
         '
@@ -118,26 +104,20 @@ Partial Class Form18
         Me.TextBox3.Size = New System.Drawing.Size(130, 26)
         Me.TextBox3.Tag = "/Setting/Page18/@Tal"
         '
-        'Label4
+        'CheckBox4
         '
-        Me.Label4.Location = New System.Drawing.Point(12, 114)
-        Me.Label4.Name = "Label4"
-        Me.Label4.AutoSize = True
-        Me.Label4.Text = "EX："
-        '
-        'TextBox4
-        '
-        Me.TextBox4.Location = New System.Drawing.Point(187, 111)
-        Me.TextBox4.Name = "TextBox4"
-        Me.TextBox4.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox4.Tag = "/Setting/Page18/@EX"
+        Me.CheckBox4.Location = New System.Drawing.Point(12, 112)
+        Me.CheckBox4.Name = "CheckBox4"
+        Me.CheckBox4.AutoSize = True
+        Me.CheckBox4.Text = "圆弧延伸（直段缩短）"
+        Me.CheckBox4.Tag = "/Setting/Page18/@EX"
         '
         'Label5
         '
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
         Me.Label5.AutoSize = True
-        Me.Label5.Text = "EXvalue："
+        Me.Label5.Text = "延伸长度："
         '
         'TextBox5
         '
@@ -146,26 +126,20 @@ Partial Class Form18
         Me.TextBox5.Size = New System.Drawing.Size(130, 26)
         Me.TextBox5.Tag = "/Setting/Page18/@EXvalue"
         '
-        'Label6
+        'CheckBox6
         '
-        Me.Label6.Location = New System.Drawing.Point(12, 178)
-        Me.Label6.Name = "Label6"
-        Me.Label6.AutoSize = True
-        Me.Label6.Text = "NUM："
-        '
-        'TextBox6
-        '
-        Me.TextBox6.Location = New System.Drawing.Point(187, 175)
-        Me.TextBox6.Name = "TextBox6"
-        Me.TextBox6.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox6.Tag = "/Setting/Page18/@NUM"
+        Me.CheckBox6.Location = New System.Drawing.Point(12, 176)
+        Me.CheckBox6.Name = "CheckBox6"
+        Me.CheckBox6.AutoSize = True
+        Me.CheckBox6.Text = "生成编号"
+        Me.CheckBox6.Tag = "/Setting/Page18/@NUM"
         '
         'Label7
         '
         Me.Label7.Location = New System.Drawing.Point(12, 210)
         Me.Label7.Name = "Label7"
         Me.Label7.AutoSize = True
-        Me.Label7.Text = "Prefix："
+        Me.Label7.Text = "编号前缀："
         '
         'TextBox7
         '
@@ -179,7 +153,7 @@ Partial Class Form18
         Me.Label8.Location = New System.Drawing.Point(12, 242)
         Me.Label8.Name = "Label8"
         Me.Label8.AutoSize = True
-        Me.Label8.Text = "Texthight："
+        Me.Label8.Text = "编号字高："
         '
         'TextBox8
         '
@@ -193,7 +167,7 @@ Partial Class Form18
         Me.Label9.Location = New System.Drawing.Point(12, 274)
         Me.Label9.Name = "Label9"
         Me.Label9.AutoSize = True
-        Me.Label9.Text = "Smtt："
+        Me.Label9.Text = "光顺分段数："
         '
         'TextBox9
         '
@@ -202,40 +176,28 @@ Partial Class Form18
         Me.TextBox9.Size = New System.Drawing.Size(130, 26)
         Me.TextBox9.Tag = "/Setting/Page18/@Smtt"
         '
-        'Label10
+        'CheckBox10
         '
-        Me.Label10.Location = New System.Drawing.Point(12, 306)
-        Me.Label10.Name = "Label10"
-        Me.Label10.AutoSize = True
-        Me.Label10.Text = "Cnt："
+        Me.CheckBox10.Location = New System.Drawing.Point(12, 304)
+        Me.CheckBox10.Name = "CheckBox10"
+        Me.CheckBox10.AutoSize = True
+        Me.CheckBox10.Text = "弧段并入直段"
+        Me.CheckBox10.Tag = "/Setting/Page18/@Cnt"
         '
-        'TextBox10
+        'CheckBox11
         '
-        Me.TextBox10.Location = New System.Drawing.Point(187, 303)
-        Me.TextBox10.Name = "TextBox10"
-        Me.TextBox10.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox10.Tag = "/Setting/Page18/@Cnt"
-        '
-        'Label11
-        '
-        Me.Label11.Location = New System.Drawing.Point(12, 338)
-        Me.Label11.Name = "Label11"
-        Me.Label11.AutoSize = True
-        Me.Label11.Text = "Hbex："
-        '
-        'TextBox11
-        '
-        Me.TextBox11.Location = New System.Drawing.Point(187, 335)
-        Me.TextBox11.Name = "TextBox11"
-        Me.TextBox11.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox11.Tag = "/Setting/Page18/@Hbex"
+        Me.CheckBox11.Location = New System.Drawing.Point(12, 336)
+        Me.CheckBox11.Name = "CheckBox11"
+        Me.CheckBox11.AutoSize = True
+        Me.CheckBox11.Text = "弯边预留"
+        Me.CheckBox11.Tag = "/Setting/Page18/@Hbex"
         '
         'Label12
         '
         Me.Label12.Location = New System.Drawing.Point(12, 370)
         Me.Label12.Name = "Label12"
         Me.Label12.AutoSize = True
-        Me.Label12.Text = "HbexValue："
+        Me.Label12.Text = "弯边预留距离："
         '
         'TextBox12
         '
@@ -244,26 +206,20 @@ Partial Class Form18
         Me.TextBox12.Size = New System.Drawing.Size(130, 26)
         Me.TextBox12.Tag = "/Setting/Page18/@HbexValue"
         '
-        'Label13
+        'CheckBox13
         '
-        Me.Label13.Location = New System.Drawing.Point(12, 402)
-        Me.Label13.Name = "Label13"
-        Me.Label13.AutoSize = True
-        Me.Label13.Text = "HbG："
-        '
-        'TextBox13
-        '
-        Me.TextBox13.Location = New System.Drawing.Point(187, 399)
-        Me.TextBox13.Name = "TextBox13"
-        Me.TextBox13.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox13.Tag = "/Setting/Page18/@HbG"
+        Me.CheckBox13.Location = New System.Drawing.Point(12, 400)
+        Me.CheckBox13.Name = "CheckBox13"
+        Me.CheckBox13.AutoSize = True
+        Me.CheckBox13.Text = "分组"
+        Me.CheckBox13.Tag = "/Setting/Page18/@HbG"
         '
         'Label14
         '
         Me.Label14.Location = New System.Drawing.Point(342, 18)
         Me.Label14.Name = "Label14"
         Me.Label14.AutoSize = True
-        Me.Label14.Text = "HbGValue："
+        Me.Label14.Text = "分组数："
         '
         'TextBox14
         '
@@ -272,170 +228,114 @@ Partial Class Form18
         Me.TextBox14.Size = New System.Drawing.Size(130, 26)
         Me.TextBox14.Tag = "/Setting/Page18/@HbGValue"
         '
-        'Label15
+        'CheckBox15
         '
-        Me.Label15.Location = New System.Drawing.Point(342, 50)
-        Me.Label15.Name = "Label15"
-        Me.Label15.AutoSize = True
-        Me.Label15.Text = "CNCN："
+        Me.CheckBox15.Location = New System.Drawing.Point(342, 48)
+        Me.CheckBox15.Name = "CheckBox15"
+        Me.CheckBox15.AutoSize = True
+        Me.CheckBox15.Text = "相邻转角连排"
+        Me.CheckBox15.Tag = "/Setting/Page18/@CNCN"
         '
-        'TextBox15
+        'CheckBox16
         '
-        Me.TextBox15.Location = New System.Drawing.Point(517, 47)
-        Me.TextBox15.Name = "TextBox15"
-        Me.TextBox15.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox15.Tag = "/Setting/Page18/@CNCN"
+        Me.CheckBox16.Location = New System.Drawing.Point(342, 80)
+        Me.CheckBox16.Name = "CheckBox16"
+        Me.CheckBox16.AutoSize = True
+        Me.CheckBox16.Text = "整体拼接"
+        Me.CheckBox16.Tag = "/Setting/Page18/@ROJoin"
         '
-        'Label16
+        'CheckBox17
         '
-        Me.Label16.Location = New System.Drawing.Point(342, 82)
-        Me.Label16.Name = "Label16"
-        Me.Label16.AutoSize = True
-        Me.Label16.Text = "ROJoin："
+        Me.CheckBox17.Location = New System.Drawing.Point(342, 112)
+        Me.CheckBox17.Name = "CheckBox17"
+        Me.CheckBox17.AutoSize = True
+        Me.CheckBox17.Text = "按设定刨槽余量"
+        Me.CheckBox17.Tag = "/Setting/Page18/@ROJoinPC"
         '
-        'TextBox16
+        'CheckBox19
         '
-        Me.TextBox16.Location = New System.Drawing.Point(517, 79)
-        Me.TextBox16.Name = "TextBox16"
-        Me.TextBox16.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox16.Tag = "/Setting/Page18/@ROJoin"
+        Me.CheckBox19.Location = New System.Drawing.Point(342, 144)
+        Me.CheckBox19.Name = "CheckBox19"
+        Me.CheckBox19.AutoSize = True
+        Me.CheckBox19.Text = "偏移半板厚"
+        Me.CheckBox19.Tag = "/Setting/Page18/@Link"
         '
-        'Label17
+        'CheckBox20
         '
-        Me.Label17.Location = New System.Drawing.Point(342, 114)
-        Me.Label17.Name = "Label17"
-        Me.Label17.AutoSize = True
-        Me.Label17.Text = "ROJoinPC："
-        '
-        'TextBox17
-        '
-        Me.TextBox17.Location = New System.Drawing.Point(517, 111)
-        Me.TextBox17.Name = "TextBox17"
-        Me.TextBox17.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox17.Tag = "/Setting/Page18/@ROJoinPC"
-        '
-        'Label18
-        '
-        Me.Label18.Location = New System.Drawing.Point(342, 146)
-        Me.Label18.Name = "Label18"
-        Me.Label18.AutoSize = True
-        Me.Label18.Text = "CirSn："
-        '
-        'TextBox18
-        '
-        Me.TextBox18.Location = New System.Drawing.Point(517, 143)
-        Me.TextBox18.Name = "TextBox18"
-        Me.TextBox18.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox18.Tag = "/Setting/Page18/@CirSn"
-        '
-        'Label19
-        '
-        Me.Label19.Location = New System.Drawing.Point(342, 178)
-        Me.Label19.Name = "Label19"
-        Me.Label19.AutoSize = True
-        Me.Label19.Text = "Link："
-        '
-        'TextBox19
-        '
-        Me.TextBox19.Location = New System.Drawing.Point(517, 175)
-        Me.TextBox19.Name = "TextBox19"
-        Me.TextBox19.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox19.Tag = "/Setting/Page18/@Link"
-        '
-        'Label20
-        '
-        Me.Label20.Location = New System.Drawing.Point(342, 210)
-        Me.Label20.Name = "Label20"
-        Me.Label20.AutoSize = True
-        Me.Label20.Text = "CIRbend："
-        '
-        'TextBox20
-        '
-        Me.TextBox20.Location = New System.Drawing.Point(517, 207)
-        Me.TextBox20.Name = "TextBox20"
-        Me.TextBox20.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox20.Tag = "/Setting/Page18/@CIRbend"
+        Me.CheckBox20.Location = New System.Drawing.Point(342, 176)
+        Me.CheckBox20.Name = "CheckBox20"
+        Me.CheckBox20.AutoSize = True
+        Me.CheckBox20.Text = "圆弧转折下料"
+        Me.CheckBox20.Tag = "/Setting/Page18/@CIRbend"
         '
         'Label21
         '
-        Me.Label21.Location = New System.Drawing.Point(342, 242)
+        Me.Label21.Location = New System.Drawing.Point(342, 210)
         Me.Label21.Name = "Label21"
         Me.Label21.AutoSize = True
-        Me.Label21.Text = "CIRbend_Section："
+        Me.Label21.Text = "转折段数："
         '
         'TextBox21
         '
-        Me.TextBox21.Location = New System.Drawing.Point(517, 239)
+        Me.TextBox21.Location = New System.Drawing.Point(517, 207)
         Me.TextBox21.Name = "TextBox21"
         Me.TextBox21.Size = New System.Drawing.Size(130, 26)
         Me.TextBox21.Tag = "/Setting/Page18/@CIRbend_Section"
         '
-        'Label22
+        'CheckBox22
         '
-        Me.Label22.Location = New System.Drawing.Point(342, 274)
-        Me.Label22.Name = "Label22"
-        Me.Label22.AutoSize = True
-        Me.Label22.Text = "Rendering："
+        Me.CheckBox22.Location = New System.Drawing.Point(342, 240)
+        Me.CheckBox22.Name = "CheckBox22"
+        Me.CheckBox22.AutoSize = True
+        Me.CheckBox22.Text = "生成扫掠面"
+        Me.CheckBox22.Tag = "/Setting/Page18/@Rendering"
         '
-        'TextBox22
+        'CheckBox23
         '
-        Me.TextBox22.Location = New System.Drawing.Point(517, 271)
-        Me.TextBox22.Name = "TextBox22"
-        Me.TextBox22.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox22.Tag = "/Setting/Page18/@Rendering"
-        '
-        'Label23
-        '
-        Me.Label23.Location = New System.Drawing.Point(342, 306)
-        Me.Label23.Name = "Label23"
-        Me.Label23.AutoSize = True
-        Me.Label23.Text = "Start："
-        '
-        'TextBox23
-        '
-        Me.TextBox23.Location = New System.Drawing.Point(517, 303)
-        Me.TextBox23.Name = "TextBox23"
-        Me.TextBox23.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox23.Tag = "/Setting/Page18/@Start"
+        Me.CheckBox23.Location = New System.Drawing.Point(342, 272)
+        Me.CheckBox23.Name = "CheckBox23"
+        Me.CheckBox23.AutoSize = True
+        Me.CheckBox23.Text = "首尾边修正"
+        Me.CheckBox23.Tag = "/Setting/Page18/@Start"
         '
         'Label24
         '
-        Me.Label24.Location = New System.Drawing.Point(342, 338)
+        Me.Label24.Location = New System.Drawing.Point(342, 306)
         Me.Label24.Name = "Label24"
         Me.Label24.AutoSize = True
-        Me.Label24.Text = "LenAndSet："
+        Me.Label24.Text = "下料(1等分2弧长)："
         '
         'TextBox24
         '
-        Me.TextBox24.Location = New System.Drawing.Point(517, 335)
+        Me.TextBox24.Location = New System.Drawing.Point(517, 303)
         Me.TextBox24.Name = "TextBox24"
         Me.TextBox24.Size = New System.Drawing.Size(130, 26)
         Me.TextBox24.Tag = "/Setting/Page18/@LenAndSet"
         '
         'Label25
         '
-        Me.Label25.Location = New System.Drawing.Point(342, 370)
+        Me.Label25.Location = New System.Drawing.Point(342, 338)
         Me.Label25.Name = "Label25"
         Me.Label25.AutoSize = True
-        Me.Label25.Text = "ArcLenght："
+        Me.Label25.Text = "下料弧长："
         '
         'TextBox25
         '
-        Me.TextBox25.Location = New System.Drawing.Point(517, 367)
+        Me.TextBox25.Location = New System.Drawing.Point(517, 335)
         Me.TextBox25.Name = "TextBox25"
         Me.TextBox25.Size = New System.Drawing.Size(130, 26)
         Me.TextBox25.Tag = "/Setting/Page18/@ArcLenght"
         '
         'Label26
         '
-        Me.Label26.Location = New System.Drawing.Point(342, 402)
+        Me.Label26.Location = New System.Drawing.Point(342, 370)
         Me.Label26.Name = "Label26"
         Me.Label26.AutoSize = True
-        Me.Label26.Text = "CIRsegmentation："
+        Me.Label26.Text = "等分份数："
         '
         'TextBox26
         '
-        Me.TextBox26.Location = New System.Drawing.Point(517, 399)
+        Me.TextBox26.Location = New System.Drawing.Point(517, 367)
         Me.TextBox26.Name = "TextBox26"
         Me.TextBox26.Size = New System.Drawing.Size(130, 26)
         Me.TextBox26.Tag = "/Setting/Page18/@CIRsegmentation"
@@ -490,46 +390,32 @@ Partial Class Form18
         Me.Controls.Add(Me.TextBox2)
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.TextBox3)
-        Me.Controls.Add(Me.Label4)
-        Me.Controls.Add(Me.TextBox4)
+        Me.Controls.Add(Me.CheckBox4)
         Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.TextBox5)
-        Me.Controls.Add(Me.Label6)
-        Me.Controls.Add(Me.TextBox6)
+        Me.Controls.Add(Me.CheckBox6)
         Me.Controls.Add(Me.Label7)
         Me.Controls.Add(Me.TextBox7)
         Me.Controls.Add(Me.Label8)
         Me.Controls.Add(Me.TextBox8)
         Me.Controls.Add(Me.Label9)
         Me.Controls.Add(Me.TextBox9)
-        Me.Controls.Add(Me.Label10)
-        Me.Controls.Add(Me.TextBox10)
-        Me.Controls.Add(Me.Label11)
-        Me.Controls.Add(Me.TextBox11)
+        Me.Controls.Add(Me.CheckBox10)
+        Me.Controls.Add(Me.CheckBox11)
         Me.Controls.Add(Me.Label12)
         Me.Controls.Add(Me.TextBox12)
-        Me.Controls.Add(Me.Label13)
-        Me.Controls.Add(Me.TextBox13)
+        Me.Controls.Add(Me.CheckBox13)
         Me.Controls.Add(Me.Label14)
         Me.Controls.Add(Me.TextBox14)
-        Me.Controls.Add(Me.Label15)
-        Me.Controls.Add(Me.TextBox15)
-        Me.Controls.Add(Me.Label16)
-        Me.Controls.Add(Me.TextBox16)
-        Me.Controls.Add(Me.Label17)
-        Me.Controls.Add(Me.TextBox17)
-        Me.Controls.Add(Me.Label18)
-        Me.Controls.Add(Me.TextBox18)
-        Me.Controls.Add(Me.Label19)
-        Me.Controls.Add(Me.TextBox19)
-        Me.Controls.Add(Me.Label20)
-        Me.Controls.Add(Me.TextBox20)
+        Me.Controls.Add(Me.CheckBox15)
+        Me.Controls.Add(Me.CheckBox16)
+        Me.Controls.Add(Me.CheckBox17)
+        Me.Controls.Add(Me.CheckBox19)
+        Me.Controls.Add(Me.CheckBox20)
         Me.Controls.Add(Me.Label21)
         Me.Controls.Add(Me.TextBox21)
-        Me.Controls.Add(Me.Label22)
-        Me.Controls.Add(Me.TextBox22)
-        Me.Controls.Add(Me.Label23)
-        Me.Controls.Add(Me.TextBox23)
+        Me.Controls.Add(Me.CheckBox22)
+        Me.Controls.Add(Me.CheckBox23)
         Me.Controls.Add(Me.Label24)
         Me.Controls.Add(Me.TextBox24)
         Me.Controls.Add(Me.Label25)
@@ -555,46 +441,32 @@ Partial Class Form18
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
-    Friend WithEvents Label4 As System.Windows.Forms.Label
-    Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox4 As System.Windows.Forms.CheckBox
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents TextBox5 As System.Windows.Forms.TextBox
-    Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents TextBox6 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox6 As System.Windows.Forms.CheckBox
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents TextBox7 As System.Windows.Forms.TextBox
     Friend WithEvents Label8 As System.Windows.Forms.Label
     Friend WithEvents TextBox8 As System.Windows.Forms.TextBox
     Friend WithEvents Label9 As System.Windows.Forms.Label
     Friend WithEvents TextBox9 As System.Windows.Forms.TextBox
-    Friend WithEvents Label10 As System.Windows.Forms.Label
-    Friend WithEvents TextBox10 As System.Windows.Forms.TextBox
-    Friend WithEvents Label11 As System.Windows.Forms.Label
-    Friend WithEvents TextBox11 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox10 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox11 As System.Windows.Forms.CheckBox
     Friend WithEvents Label12 As System.Windows.Forms.Label
     Friend WithEvents TextBox12 As System.Windows.Forms.TextBox
-    Friend WithEvents Label13 As System.Windows.Forms.Label
-    Friend WithEvents TextBox13 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox13 As System.Windows.Forms.CheckBox
     Friend WithEvents Label14 As System.Windows.Forms.Label
     Friend WithEvents TextBox14 As System.Windows.Forms.TextBox
-    Friend WithEvents Label15 As System.Windows.Forms.Label
-    Friend WithEvents TextBox15 As System.Windows.Forms.TextBox
-    Friend WithEvents Label16 As System.Windows.Forms.Label
-    Friend WithEvents TextBox16 As System.Windows.Forms.TextBox
-    Friend WithEvents Label17 As System.Windows.Forms.Label
-    Friend WithEvents TextBox17 As System.Windows.Forms.TextBox
-    Friend WithEvents Label18 As System.Windows.Forms.Label
-    Friend WithEvents TextBox18 As System.Windows.Forms.TextBox
-    Friend WithEvents Label19 As System.Windows.Forms.Label
-    Friend WithEvents TextBox19 As System.Windows.Forms.TextBox
-    Friend WithEvents Label20 As System.Windows.Forms.Label
-    Friend WithEvents TextBox20 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox15 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox16 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox17 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox19 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox20 As System.Windows.Forms.CheckBox
     Friend WithEvents Label21 As System.Windows.Forms.Label
     Friend WithEvents TextBox21 As System.Windows.Forms.TextBox
-    Friend WithEvents Label22 As System.Windows.Forms.Label
-    Friend WithEvents TextBox22 As System.Windows.Forms.TextBox
-    Friend WithEvents Label23 As System.Windows.Forms.Label
-    Friend WithEvents TextBox23 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox22 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox23 As System.Windows.Forms.CheckBox
     Friend WithEvents Label24 As System.Windows.Forms.Label
     Friend WithEvents TextBox24 As System.Windows.Forms.TextBox
     Friend WithEvents Label25 As System.Windows.Forms.Label

@@ -40,8 +40,7 @@ Partial Class Form19
         Me.TextBox9 = New System.Windows.Forms.TextBox()
         Me.Label10 = New System.Windows.Forms.Label()
         Me.TextBox10 = New System.Windows.Forms.TextBox()
-        Me.Label11 = New System.Windows.Forms.Label()
-        Me.TextBox11 = New System.Windows.Forms.TextBox()
+        Me.CheckBox11 = New System.Windows.Forms.CheckBox()
         Me.Label12 = New System.Windows.Forms.Label()
         Me.TextBox12 = New System.Windows.Forms.TextBox()
         Me.HdButtonRun = New CalbeTor.HDButton()
@@ -54,7 +53,7 @@ Partial Class Form19
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
         Me.Label1.AutoSize = True
-        Me.Label1.Text = "圆角："
+        Me.Label1.Text = "圆角R："
         '
         'TextBox1
         '
@@ -96,7 +95,7 @@ Partial Class Form19
         Me.Label4.Location = New System.Drawing.Point(12, 114)
         Me.Label4.Name = "Label4"
         Me.Label4.AutoSize = True
-        Me.Label4.Text = "Value1："
+        Me.Label4.Text = "折边深度1："
         '
         'TextBox4
         '
@@ -110,7 +109,7 @@ Partial Class Form19
         Me.Label5.Location = New System.Drawing.Point(12, 146)
         Me.Label5.Name = "Label5"
         Me.Label5.AutoSize = True
-        Me.Label5.Text = "Value2："
+        Me.Label5.Text = "折边深度2："
         '
         'TextBox5
         '
@@ -124,7 +123,7 @@ Partial Class Form19
         Me.Label6.Location = New System.Drawing.Point(12, 178)
         Me.Label6.Name = "Label6"
         Me.Label6.AutoSize = True
-        Me.Label6.Text = "Value3："
+        Me.Label6.Text = "折边深度3："
         '
         'TextBox6
         '
@@ -138,7 +137,7 @@ Partial Class Form19
         Me.Label7.Location = New System.Drawing.Point(12, 210)
         Me.Label7.Name = "Label7"
         Me.Label7.AutoSize = True
-        Me.Label7.Text = "Value4："
+        Me.Label7.Text = "折边深度4："
         '
         'TextBox7
         '
@@ -180,7 +179,7 @@ Partial Class Form19
         Me.Label10.Location = New System.Drawing.Point(12, 306)
         Me.Label10.Name = "Label10"
         Me.Label10.AutoSize = True
-        Me.Label10.Text = "CC："
+        Me.Label10.Text = "折边扣减系数："
         '
         'TextBox10
         '
@@ -189,19 +188,13 @@ Partial Class Form19
         Me.TextBox10.Size = New System.Drawing.Size(130, 26)
         Me.TextBox10.Tag = "/Setting/Page19/@CC"
         '
-        'Label11
+        'CheckBox11
         '
-        Me.Label11.Location = New System.Drawing.Point(12, 338)
-        Me.Label11.Name = "Label11"
-        Me.Label11.AutoSize = True
-        Me.Label11.Text = "接入表格："
-        '
-        'TextBox11
-        '
-        Me.TextBox11.Location = New System.Drawing.Point(187, 335)
-        Me.TextBox11.Name = "TextBox11"
-        Me.TextBox11.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox11.Tag = "/Setting/Page19/@EX"
+        Me.CheckBox11.Location = New System.Drawing.Point(12, 336)
+        Me.CheckBox11.Name = "CheckBox11"
+        Me.CheckBox11.AutoSize = True
+        Me.CheckBox11.Text = "接入表格"
+        Me.CheckBox11.Tag = "/Setting/Page19/@EX"
         '
         'Label12
         '
@@ -299,8 +292,7 @@ Partial Class Form19
         Me.Controls.Add(Me.TextBox9)
         Me.Controls.Add(Me.Label10)
         Me.Controls.Add(Me.TextBox10)
-        Me.Controls.Add(Me.Label11)
-        Me.Controls.Add(Me.TextBox11)
+        Me.Controls.Add(Me.CheckBox11)
         Me.Controls.Add(Me.Label12)
         Me.Controls.Add(Me.TextBox12)
         Me.Controls.Add(Me.HdButtonRun)
@@ -337,8 +329,7 @@ Partial Class Form19
     Friend WithEvents TextBox9 As System.Windows.Forms.TextBox
     Friend WithEvents Label10 As System.Windows.Forms.Label
     Friend WithEvents TextBox10 As System.Windows.Forms.TextBox
-    Friend WithEvents Label11 As System.Windows.Forms.Label
-    Friend WithEvents TextBox11 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox11 As System.Windows.Forms.CheckBox
     Friend WithEvents Label12 As System.Windows.Forms.Label
     Friend WithEvents TextBox12 As System.Windows.Forms.TextBox
     Friend WithEvents HdButtonRun As HDButton

@@ -24,16 +24,11 @@ Partial Class Form26
         Me.TextBox1 = New System.Windows.Forms.TextBox()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.TextBox2 = New System.Windows.Forms.TextBox()
-        Me.Label3 = New System.Windows.Forms.Label()
-        Me.TextBox3 = New System.Windows.Forms.TextBox()
-        Me.Label4 = New System.Windows.Forms.Label()
-        Me.TextBox4 = New System.Windows.Forms.TextBox()
-        Me.Label5 = New System.Windows.Forms.Label()
-        Me.TextBox5 = New System.Windows.Forms.TextBox()
-        Me.Label6 = New System.Windows.Forms.Label()
-        Me.TextBox6 = New System.Windows.Forms.TextBox()
-        Me.Label7 = New System.Windows.Forms.Label()
-        Me.TextBox7 = New System.Windows.Forms.TextBox()
+        Me.CheckBox3 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox4 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox5 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox6 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox7 = New System.Windows.Forms.CheckBox()
         Me.HdButtonRun = New CalbeTor.HDButton()
         Me.HdButton13 = New CalbeTor.HDButton()
         Me.HdButton14 = New CalbeTor.HDButton()
@@ -44,11 +39,11 @@ Partial Class Form26
         Me.Label1.Location = New System.Drawing.Point(12, 18)
         Me.Label1.Name = "Label1"
         Me.Label1.AutoSize = True
-        Me.Label1.Text = "Slot："
+        Me.Label1.Text = "切口(0无1方2圆3至板)："
         '
         'TextBox1
         '
-        Me.TextBox1.Location = New System.Drawing.Point(187, 15)
+        Me.TextBox1.Location = New System.Drawing.Point(200, 15)
         Me.TextBox1.Name = "TextBox1"
         Me.TextBox1.Size = New System.Drawing.Size(130, 26)
         Me.TextBox1.Tag = "/Setting/Page26/@Slot"
@@ -58,84 +53,54 @@ Partial Class Form26
         Me.Label2.Location = New System.Drawing.Point(12, 50)
         Me.Label2.Name = "Label2"
         Me.Label2.AutoSize = True
-        Me.Label2.Text = "Slotvalue："
+        Me.Label2.Text = "切口尺寸："
         '
         'TextBox2
         '
-        Me.TextBox2.Location = New System.Drawing.Point(187, 47)
+        Me.TextBox2.Location = New System.Drawing.Point(200, 47)
         Me.TextBox2.Name = "TextBox2"
         Me.TextBox2.Size = New System.Drawing.Size(130, 26)
         Me.TextBox2.Tag = "/Setting/Page26/@Slotvalue"
         '
-        'Label3
+        'CheckBox3
         '
-        Me.Label3.Location = New System.Drawing.Point(12, 82)
-        Me.Label3.Name = "Label3"
-        Me.Label3.AutoSize = True
-        Me.Label3.Text = "JTSlot："
+        Me.CheckBox3.Location = New System.Drawing.Point(12, 80)
+        Me.CheckBox3.Name = "CheckBox3"
+        Me.CheckBox3.AutoSize = True
+        Me.CheckBox3.Text = "接缝圆弧"
+        Me.CheckBox3.Tag = "/Setting/Page26/@JTSlot"
         '
-        'TextBox3
+        'CheckBox4
         '
-        Me.TextBox3.Location = New System.Drawing.Point(187, 79)
-        Me.TextBox3.Name = "TextBox3"
-        Me.TextBox3.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox3.Tag = "/Setting/Page26/@JTSlot"
+        Me.CheckBox4.Location = New System.Drawing.Point(12, 112)
+        Me.CheckBox4.Name = "CheckBox4"
+        Me.CheckBox4.AutoSize = True
+        Me.CheckBox4.Text = "横向折弯线辅助"
+        Me.CheckBox4.Tag = "/Setting/Page26/@Aid_H"
         '
-        'Label4
+        'CheckBox5
         '
-        Me.Label4.Location = New System.Drawing.Point(12, 114)
-        Me.Label4.Name = "Label4"
-        Me.Label4.AutoSize = True
-        Me.Label4.Text = "Aid_H："
+        Me.CheckBox5.Location = New System.Drawing.Point(12, 144)
+        Me.CheckBox5.Name = "CheckBox5"
+        Me.CheckBox5.AutoSize = True
+        Me.CheckBox5.Text = "竖向折弯线辅助"
+        Me.CheckBox5.Tag = "/Setting/Page26/@Aid_V"
         '
-        'TextBox4
+        'CheckBox6
         '
-        Me.TextBox4.Location = New System.Drawing.Point(187, 111)
-        Me.TextBox4.Name = "TextBox4"
-        Me.TextBox4.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox4.Tag = "/Setting/Page26/@Aid_H"
+        Me.CheckBox6.Location = New System.Drawing.Point(12, 176)
+        Me.CheckBox6.Name = "CheckBox6"
+        Me.CheckBox6.AutoSize = True
+        Me.CheckBox6.Text = "错误提示"
+        Me.CheckBox6.Tag = "/Setting/Page26/@ErrMG"
         '
-        'Label5
+        'CheckBox7
         '
-        Me.Label5.Location = New System.Drawing.Point(12, 146)
-        Me.Label5.Name = "Label5"
-        Me.Label5.AutoSize = True
-        Me.Label5.Text = "Aid_V："
-        '
-        'TextBox5
-        '
-        Me.TextBox5.Location = New System.Drawing.Point(187, 143)
-        Me.TextBox5.Name = "TextBox5"
-        Me.TextBox5.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox5.Tag = "/Setting/Page26/@Aid_V"
-        '
-        'Label6
-        '
-        Me.Label6.Location = New System.Drawing.Point(12, 178)
-        Me.Label6.Name = "Label6"
-        Me.Label6.AutoSize = True
-        Me.Label6.Text = "ErrMG："
-        '
-        'TextBox6
-        '
-        Me.TextBox6.Location = New System.Drawing.Point(187, 175)
-        Me.TextBox6.Name = "TextBox6"
-        Me.TextBox6.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox6.Tag = "/Setting/Page26/@ErrMG"
-        '
-        'Label7
-        '
-        Me.Label7.Location = New System.Drawing.Point(12, 210)
-        Me.Label7.Name = "Label7"
-        Me.Label7.AutoSize = True
-        Me.Label7.Text = "PCLP："
-        '
-        'TextBox7
-        '
-        Me.TextBox7.Location = New System.Drawing.Point(187, 207)
-        Me.TextBox7.Name = "TextBox7"
-        Me.TextBox7.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox7.Tag = "/Setting/Page26/@PCLP"
+        Me.CheckBox7.Location = New System.Drawing.Point(12, 208)
+        Me.CheckBox7.Name = "CheckBox7"
+        Me.CheckBox7.AutoSize = True
+        Me.CheckBox7.Text = "刨槽折弯线（不切口）"
+        Me.CheckBox7.Tag = "/Setting/Page26/@PCLP"
         '
         'HdButtonRun
         '
@@ -203,16 +168,11 @@ Partial Class Form26
         Me.Controls.Add(Me.TextBox1)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.TextBox2)
-        Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.TextBox3)
-        Me.Controls.Add(Me.Label4)
-        Me.Controls.Add(Me.TextBox4)
-        Me.Controls.Add(Me.Label5)
-        Me.Controls.Add(Me.TextBox5)
-        Me.Controls.Add(Me.Label6)
-        Me.Controls.Add(Me.TextBox6)
-        Me.Controls.Add(Me.Label7)
-        Me.Controls.Add(Me.TextBox7)
+        Me.Controls.Add(Me.CheckBox3)
+        Me.Controls.Add(Me.CheckBox4)
+        Me.Controls.Add(Me.CheckBox5)
+        Me.Controls.Add(Me.CheckBox6)
+        Me.Controls.Add(Me.CheckBox7)
         Me.Controls.Add(Me.HdButtonRun)
         Me.Controls.Add(Me.HdButton13)
         Me.Controls.Add(Me.HdButton14)
@@ -231,16 +191,11 @@ Partial Class Form26
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
-    Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
-    Friend WithEvents Label4 As System.Windows.Forms.Label
-    Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
-    Friend WithEvents Label5 As System.Windows.Forms.Label
-    Friend WithEvents TextBox5 As System.Windows.Forms.TextBox
-    Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents TextBox6 As System.Windows.Forms.TextBox
-    Friend WithEvents Label7 As System.Windows.Forms.Label
-    Friend WithEvents TextBox7 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox3 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox4 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox5 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox6 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox7 As System.Windows.Forms.CheckBox
     Friend WithEvents HdButtonRun As HDButton
     Friend WithEvents HdButton13 As HDButton
     Friend WithEvents HdButton14 As HDButton

@@ -24,8 +24,7 @@ Partial Class Form4
         Me.TextBox1 = New System.Windows.Forms.TextBox()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.TextBox2 = New System.Windows.Forms.TextBox()
-        Me.Label3 = New System.Windows.Forms.Label()
-        Me.TextBox3 = New System.Windows.Forms.TextBox()
+        Me.CheckBox3 = New System.Windows.Forms.CheckBox()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.TextBox4 = New System.Windows.Forms.TextBox()
         Me.Label5 = New System.Windows.Forms.Label()
@@ -36,12 +35,10 @@ Partial Class Form4
         Me.TextBox7 = New System.Windows.Forms.TextBox()
         Me.Label8 = New System.Windows.Forms.Label()
         Me.TextBox8 = New System.Windows.Forms.TextBox()
-        Me.Label9 = New System.Windows.Forms.Label()
-        Me.TextBox9 = New System.Windows.Forms.TextBox()
+        Me.CheckBox9 = New System.Windows.Forms.CheckBox()
         Me.Label10 = New System.Windows.Forms.Label()
         Me.TextBox10 = New System.Windows.Forms.TextBox()
-        Me.Label11 = New System.Windows.Forms.Label()
-        Me.TextBox11 = New System.Windows.Forms.TextBox()
+        Me.CheckBox11 = New System.Windows.Forms.CheckBox()
         Me.Label12 = New System.Windows.Forms.Label()
         Me.TextBox12 = New System.Windows.Forms.TextBox()
         Me.Label13 = New System.Windows.Forms.Label()
@@ -52,8 +49,7 @@ Partial Class Form4
         Me.TextBox15 = New System.Windows.Forms.TextBox()
         Me.Label16 = New System.Windows.Forms.Label()
         Me.TextBox16 = New System.Windows.Forms.TextBox()
-        Me.Label17 = New System.Windows.Forms.Label()
-        Me.TextBox17 = New System.Windows.Forms.TextBox()
+        Me.CheckBox17 = New System.Windows.Forms.CheckBox()
         Me.HdButtonB1 = New CalbeTor.HDButton()
         Me.HdButtonP1 = New CalbeTor.HDButton()
         Me.HdButtonB2 = New CalbeTor.HDButton()
@@ -90,19 +86,13 @@ Partial Class Form4
         Me.TextBox2.Size = New System.Drawing.Size(130, 26)
         Me.TextBox2.Tag = "/Setting/Page4/Buckle1/@V1"
         '
-        'Label3
+        'CheckBox3
         '
-        Me.Label3.Location = New System.Drawing.Point(12, 82)
-        Me.Label3.Name = "Label3"
-        Me.Label3.AutoSize = True
-        Me.Label3.Text = "卡扣1按料厚："
-        '
-        'TextBox3
-        '
-        Me.TextBox3.Location = New System.Drawing.Point(187, 79)
-        Me.TextBox3.Name = "TextBox3"
-        Me.TextBox3.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox3.Tag = "/Setting/Page4/Buckle1/@V1TH"
+        Me.CheckBox3.Location = New System.Drawing.Point(12, 80)
+        Me.CheckBox3.Name = "CheckBox3"
+        Me.CheckBox3.AutoSize = True
+        Me.CheckBox3.Text = "卡扣1按料厚"
+        Me.CheckBox3.Tag = "/Setting/Page4/Buckle1/@V1TH"
         '
         'Label4
         '
@@ -174,19 +164,13 @@ Partial Class Form4
         Me.TextBox8.Size = New System.Drawing.Size(130, 26)
         Me.TextBox8.Tag = "/Setting/Page4/Buckle1/@Vreserve"
         '
-        'Label9
+        'CheckBox9
         '
-        Me.Label9.Location = New System.Drawing.Point(12, 274)
-        Me.Label9.Name = "Label9"
-        Me.Label9.AutoSize = True
-        Me.Label9.Text = "卡扣1方向："
-        '
-        'TextBox9
-        '
-        Me.TextBox9.Location = New System.Drawing.Point(187, 271)
-        Me.TextBox9.Name = "TextBox9"
-        Me.TextBox9.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox9.Tag = "/Setting/Page4/Buckle1/@Direction"
+        Me.CheckBox9.Location = New System.Drawing.Point(12, 272)
+        Me.CheckBox9.Name = "CheckBox9"
+        Me.CheckBox9.AutoSize = True
+        Me.CheckBox9.Text = "卡扣1反向"
+        Me.CheckBox9.Tag = "/Setting/Page4/Buckle1/@Direction"
         '
         'Label10
         '
@@ -202,19 +186,13 @@ Partial Class Form4
         Me.TextBox10.Size = New System.Drawing.Size(130, 26)
         Me.TextBox10.Tag = "/Setting/Page4/Buckle2/@V1"
         '
-        'Label11
+        'CheckBox11
         '
-        Me.Label11.Location = New System.Drawing.Point(342, 50)
-        Me.Label11.Name = "Label11"
-        Me.Label11.AutoSize = True
-        Me.Label11.Text = "卡扣2按料厚："
-        '
-        'TextBox11
-        '
-        Me.TextBox11.Location = New System.Drawing.Point(517, 47)
-        Me.TextBox11.Name = "TextBox11"
-        Me.TextBox11.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox11.Tag = "/Setting/Page4/Buckle2/@V1TH"
+        Me.CheckBox11.Location = New System.Drawing.Point(342, 48)
+        Me.CheckBox11.Name = "CheckBox11"
+        Me.CheckBox11.AutoSize = True
+        Me.CheckBox11.Text = "卡扣2按料厚"
+        Me.CheckBox11.Tag = "/Setting/Page4/Buckle2/@V1TH"
         '
         'Label12
         '
@@ -286,19 +264,13 @@ Partial Class Form4
         Me.TextBox16.Size = New System.Drawing.Size(130, 26)
         Me.TextBox16.Tag = "/Setting/Page4/Buckle2/@Vreserve"
         '
-        'Label17
+        'CheckBox17
         '
-        Me.Label17.Location = New System.Drawing.Point(342, 242)
-        Me.Label17.Name = "Label17"
-        Me.Label17.AutoSize = True
-        Me.Label17.Text = "卡扣2方向："
-        '
-        'TextBox17
-        '
-        Me.TextBox17.Location = New System.Drawing.Point(517, 239)
-        Me.TextBox17.Name = "TextBox17"
-        Me.TextBox17.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox17.Tag = "/Setting/Page4/Buckle2/@Direction"
+        Me.CheckBox17.Location = New System.Drawing.Point(342, 240)
+        Me.CheckBox17.Name = "CheckBox17"
+        Me.CheckBox17.AutoSize = True
+        Me.CheckBox17.Text = "卡扣2反向"
+        Me.CheckBox17.Tag = "/Setting/Page4/Buckle2/@Direction"
         '
         'HdButtonB1
         '
@@ -420,8 +392,7 @@ Partial Class Form4
         Me.Controls.Add(Me.TextBox1)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.TextBox2)
-        Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.TextBox3)
+        Me.Controls.Add(Me.CheckBox3)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.TextBox4)
         Me.Controls.Add(Me.Label5)
@@ -432,12 +403,10 @@ Partial Class Form4
         Me.Controls.Add(Me.TextBox7)
         Me.Controls.Add(Me.Label8)
         Me.Controls.Add(Me.TextBox8)
-        Me.Controls.Add(Me.Label9)
-        Me.Controls.Add(Me.TextBox9)
+        Me.Controls.Add(Me.CheckBox9)
         Me.Controls.Add(Me.Label10)
         Me.Controls.Add(Me.TextBox10)
-        Me.Controls.Add(Me.Label11)
-        Me.Controls.Add(Me.TextBox11)
+        Me.Controls.Add(Me.CheckBox11)
         Me.Controls.Add(Me.Label12)
         Me.Controls.Add(Me.TextBox12)
         Me.Controls.Add(Me.Label13)
@@ -448,8 +417,7 @@ Partial Class Form4
         Me.Controls.Add(Me.TextBox15)
         Me.Controls.Add(Me.Label16)
         Me.Controls.Add(Me.TextBox16)
-        Me.Controls.Add(Me.Label17)
-        Me.Controls.Add(Me.TextBox17)
+        Me.Controls.Add(Me.CheckBox17)
         Me.Controls.Add(Me.HdButtonB1)
         Me.Controls.Add(Me.HdButtonP1)
         Me.Controls.Add(Me.HdButtonB2)
@@ -471,8 +439,7 @@ Partial Class Form4
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
-    Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox3 As System.Windows.Forms.CheckBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
     Friend WithEvents Label5 As System.Windows.Forms.Label
@@ -483,12 +450,10 @@ Partial Class Form4
     Friend WithEvents TextBox7 As System.Windows.Forms.TextBox
     Friend WithEvents Label8 As System.Windows.Forms.Label
     Friend WithEvents TextBox8 As System.Windows.Forms.TextBox
-    Friend WithEvents Label9 As System.Windows.Forms.Label
-    Friend WithEvents TextBox9 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox9 As System.Windows.Forms.CheckBox
     Friend WithEvents Label10 As System.Windows.Forms.Label
     Friend WithEvents TextBox10 As System.Windows.Forms.TextBox
-    Friend WithEvents Label11 As System.Windows.Forms.Label
-    Friend WithEvents TextBox11 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox11 As System.Windows.Forms.CheckBox
     Friend WithEvents Label12 As System.Windows.Forms.Label
     Friend WithEvents TextBox12 As System.Windows.Forms.TextBox
     Friend WithEvents Label13 As System.Windows.Forms.Label
@@ -499,8 +464,7 @@ Partial Class Form4
     Friend WithEvents TextBox15 As System.Windows.Forms.TextBox
     Friend WithEvents Label16 As System.Windows.Forms.Label
     Friend WithEvents TextBox16 As System.Windows.Forms.TextBox
-    Friend WithEvents Label17 As System.Windows.Forms.Label
-    Friend WithEvents TextBox17 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox17 As System.Windows.Forms.CheckBox
     Friend WithEvents HdButtonB1 As HDButton
     Friend WithEvents HdButtonP1 As HDButton
     Friend WithEvents HdButtonB2 As HDButton

@@ -20,12 +20,9 @@ Partial Class Form5
     '注意: 以下过程是 Windows 窗体设计器所必需的
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.Label1 = New System.Windows.Forms.Label()
-        Me.TextBox1 = New System.Windows.Forms.TextBox()
-        Me.Label2 = New System.Windows.Forms.Label()
-        Me.TextBox2 = New System.Windows.Forms.TextBox()
-        Me.Label3 = New System.Windows.Forms.Label()
-        Me.TextBox3 = New System.Windows.Forms.TextBox()
+        Me.CheckBox1 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox2 = New System.Windows.Forms.CheckBox()
+        Me.CheckBox3 = New System.Windows.Forms.CheckBox()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.TextBox4 = New System.Windows.Forms.TextBox()
         Me.Label5 = New System.Windows.Forms.Label()
@@ -48,47 +45,29 @@ Partial Class Form5
         Me.HdButton14 = New CalbeTor.HDButton()
         Me.SuspendLayout()
         '
-        'Label1
+        'CheckBox1
         '
-        Me.Label1.Location = New System.Drawing.Point(12, 18)
-        Me.Label1.Name = "Label1"
-        Me.Label1.AutoSize = True
-        Me.Label1.Text = "刨槽："
+        Me.CheckBox1.Location = New System.Drawing.Point(12, 16)
+        Me.CheckBox1.Name = "CheckBox1"
+        Me.CheckBox1.AutoSize = True
+        Me.CheckBox1.Text = "打销孔（代替卡扣槽）"
+        Me.CheckBox1.Tag = "/Setting/Page5/@RM"
         '
-        'TextBox1
+        'CheckBox2
         '
-        Me.TextBox1.Location = New System.Drawing.Point(187, 15)
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox1.Tag = "/Setting/Page5/@RM"
+        Me.CheckBox2.Location = New System.Drawing.Point(12, 48)
+        Me.CheckBox2.Name = "CheckBox2"
+        Me.CheckBox2.AutoSize = True
+        Me.CheckBox2.Text = "生成编号"
+        Me.CheckBox2.Tag = "/Setting/Page5/NUM/@ONnum"
         '
-        'Label2
+        'CheckBox3
         '
-        Me.Label2.Location = New System.Drawing.Point(12, 50)
-        Me.Label2.Name = "Label2"
-        Me.Label2.AutoSize = True
-        Me.Label2.Text = "生成编号："
-        '
-        'TextBox2
-        '
-        Me.TextBox2.Location = New System.Drawing.Point(187, 47)
-        Me.TextBox2.Name = "TextBox2"
-        Me.TextBox2.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox2.Tag = "/Setting/Page5/NUM/@ONnum"
-        '
-        'Label3
-        '
-        Me.Label3.Location = New System.Drawing.Point(12, 82)
-        Me.Label3.Name = "Label3"
-        Me.Label3.AutoSize = True
-        Me.Label3.Text = "编号文字："
-        '
-        'TextBox3
-        '
-        Me.TextBox3.Location = New System.Drawing.Point(187, 79)
-        Me.TextBox3.Name = "TextBox3"
-        Me.TextBox3.Size = New System.Drawing.Size(130, 26)
-        Me.TextBox3.Tag = "/Setting/Page5/NUM/@ONnumT"
+        Me.CheckBox3.Location = New System.Drawing.Point(12, 80)
+        Me.CheckBox3.Name = "CheckBox3"
+        Me.CheckBox3.AutoSize = True
+        Me.CheckBox3.Text = "原板上也写编号"
+        Me.CheckBox3.Tag = "/Setting/Page5/NUM/@ONnumT"
         '
         'Label4
         '
@@ -179,7 +158,7 @@ Partial Class Form5
         Me.Label10.Location = New System.Drawing.Point(12, 306)
         Me.Label10.Name = "Label10"
         Me.Label10.AutoSize = True
-        Me.Label10.Text = "线孔直径："
+        Me.Label10.Text = "销孔直径："
         '
         'TextBox10
         '
@@ -193,7 +172,7 @@ Partial Class Form5
         Me.Label11.Location = New System.Drawing.Point(12, 338)
         Me.Label11.Name = "Label11"
         Me.Label11.AutoSize = True
-        Me.Label11.Text = "线孔间距："
+        Me.Label11.Text = "销孔间距："
         '
         'TextBox11
         '
@@ -207,7 +186,7 @@ Partial Class Form5
         Me.Label12.Location = New System.Drawing.Point(12, 370)
         Me.Label12.Name = "Label12"
         Me.Label12.AutoSize = True
-        Me.Label12.Text = "线孔边距："
+        Me.Label12.Text = "销孔边距："
         '
         'TextBox12
         '
@@ -260,12 +239,9 @@ Partial Class Form5
         Me.CancelButton = Me.HdButton14
         Me.BackColor = System.Drawing.SystemColors.Info
         Me.ClientSize = New System.Drawing.Size(342, 464)
-        Me.Controls.Add(Me.Label1)
-        Me.Controls.Add(Me.TextBox1)
-        Me.Controls.Add(Me.Label2)
-        Me.Controls.Add(Me.TextBox2)
-        Me.Controls.Add(Me.Label3)
-        Me.Controls.Add(Me.TextBox3)
+        Me.Controls.Add(Me.CheckBox1)
+        Me.Controls.Add(Me.CheckBox2)
+        Me.Controls.Add(Me.CheckBox3)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.TextBox4)
         Me.Controls.Add(Me.Label5)
@@ -297,12 +273,9 @@ Partial Class Form5
 
     End Sub
 
-    Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
-    Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
-    Friend WithEvents Label3 As System.Windows.Forms.Label
-    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
+    Friend WithEvents CheckBox1 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
+    Friend WithEvents CheckBox3 As System.Windows.Forms.CheckBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
     Friend WithEvents Label5 As System.Windows.Forms.Label
