@@ -29,7 +29,7 @@ Partial Public Class route_open
         Num = ValueReader.GETBoolean("Page18", "", "NUM")
         Numst = ValueReader.GETstring("Page18", "", "Prefix")
         CTcolor = ValueReader.GETdouble("Page18", "", "Alcor")
-        InHoleBend = ValueReader.GETdouble("Page18", "", "Cnt") <> 0
+        InHoleBend = ValueReader.GETBoolean("Page18", "", "Cnt")
 
         Link = ValueReader.GETBoolean("Page18", "", "Link")
         Rendering = ValueReader.GETBoolean("Page18", "", "Rendering")
