@@ -44,6 +44,48 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub Form18_check_box_saves_1_or_0_and_jmk_takes_only_1_as_on()
+        WithSettingFile(Sub()
+                            Call New Setting().save("/Setting/Page18/@Cnt", "5")
+                            Dim f As New Form18
+                            f.Show()
+                            Dim cnt = f.Controls.OfType(Of CheckBox)().Single(Function(b) CStr(b.Tag) = "/Setting/Page18/@Cnt")
+                            Assert.False(cnt.Checked)
+                            NewDrawing()
+                            Dim r As New HdRouting.route_open
+                            r.getpolyortext()       ' reads Page18, then the selection is cancelled
+                            Assert.False(r.InHoleBend)
+                            cnt.Checked = True
+                            Ctl(Of Button)(f, "HdButton13").PerformClick()
+                            Application.OpenForms("Form1")?.Close()
+                            Assert.Equal("1", Value("/Setting/Page18/@Cnt"))
+                            r.getpolyortext()
+                            Assert.True(r.InHoleBend)
+                        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Form1_template_preview_with_no_template_selected_says_so()
+        WithSettingFile(Sub()
+                            Dim f As New Form1
+                            f.Show()
+                            Ctl(Of ComboBox)(f, "ComboBox1").Items.Clear()
+                            NewDrawing("")          ' Enter closes the message box
+                            Host.WatchMessageBoxes()
+                            Dim said As New IO.StringWriter, was = Host.Output
+                            Host.Output = said
+                            Try
+                                Ctl(Of Button)(f, "HdButton24").PerformClick()
+                            Finally
+                                Host.Output = was
+                                f.Close()
+                            End Try
+                            Assert.Contains("[错误] 未选择模版", said.ToString())
+                            Assert.Null(Application.OpenForms("Form22"))
+                        End Sub)
+    End Sub
+
+    <Fact>
     Public Sub HDXX_cuts_a_gap_at_the_middle_of_each_side_of_a_closed_polyline()
         Dim db = NewDrawing()
         Host.Feed(Add(db, Poly(True, 0, 0, 100, 0, 100, 50, 0, 50)), "4")
