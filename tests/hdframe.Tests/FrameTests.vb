@@ -5,7 +5,7 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.StandIn
 Imports hdframe
 
-''' <summary>HDFM and CreateBlockFromSelection, run through the host; both write Frame.dwg beside the DLL.</summary>
+''' <summary>HDFM and CreateBlockFromSelection, run through the host; both write Frame.dwg beside the DLL, which the tests put back.</summary>
 Public Class FrameTests
     Private ReadOnly dir As String = Path.GetDirectoryName(GetType(Frame).Assembly.Location)
 
@@ -28,6 +28,11 @@ Public Class FrameTests
         Return db
     End Function
 
+    ''' <summary>Runs body, then puts back the Frame.dwg and Frame.xml found beside the DLL (JM with Useframe=1 reads them).</summary>
+    Private Sub KeepFrame(body As Action)
+        KeepFile(Path.Combine(dir, "Frame.dwg"), Sub() KeepFile(Path.Combine(dir, "Frame.xml"), body))
+    End Sub
+
     Private Shared Function HasFrameBlock(db As Database) As Boolean
         Using tr = db.TransactionManager.StartTransaction()
             Return CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable).Has("Frame")
@@ -36,19 +41,21 @@ Public Class FrameTests
 
     <Fact>
     Public Sub HDFM_saves_the_frame_and_its_label_boxes()
-        Dim db = FrameDrawing({"#展开图#", "#图号 A#"})
-        Host.Execute("HDFM")
-        Assert.True(HasFrameBlock(db))
-        Dim saved As New Database(False, True)
-        saved.ReadDwgFile(Path.Combine(dir, "Frame.dwg"), FileShare.Read, True, "")
-        Assert.Equal(2, All(Of Entity)(saved).Count)
-        Assert.Equal(New Point3d(210, 148.5, 0), saved.Insbase)
-        Dim xml = XDocument.Load(Path.Combine(dir, "Frame.xml")).Root
-        Assert.Equal("420", xml.@W)
-        Dim open = xml.Element("Open")
-        Assert.Equal("-150", open.@pX)
-        Assert.Equal("-123.5", open.@pY)
-        Assert.Equal(2, xml.Elements().Count())   ' the unknown label does not break the file
+        KeepFrame(Sub()
+                      Dim db = FrameDrawing({"#展开图#", "#图号 A#"})
+                      Host.Execute("HDFM")
+                      Assert.True(HasFrameBlock(db))
+                      Dim saved As New Database(False, True)
+                      saved.ReadDwgFile(Path.Combine(dir, "Frame.dwg"), FileShare.Read, True, "")
+                      Assert.Equal(2, All(Of Entity)(saved).Count)
+                      Assert.Equal(New Point3d(210, 148.5, 0), saved.Insbase)
+                      Dim xml = XDocument.Load(Path.Combine(dir, "Frame.xml")).Root
+                      Assert.Equal("420", xml.@W)
+                      Dim open = xml.Element("Open")
+                      Assert.Equal("-150", open.@pX)
+                      Assert.Equal("-123.5", open.@pY)
+                      Assert.Equal(2, xml.Elements().Count())   ' the unknown label does not break the file
+                  End Sub)
     End Sub
 
     <Fact>
@@ -60,15 +67,17 @@ Public Class FrameTests
 
     <Fact>
     Public Sub CreateBlockFromSelection_makes_the_block_around_the_view_window()
-        Dim db = NewDrawing()
-        Dim window = Poly(True, 10, 60, 300, 60, 300, 280, 10, 280)
-        window.ColorIndex = 5
-        Add(db, Poly(True, 0, 0, 420, 0, 420, 297, 0, 297), window)
-        Host.Feed("ALL")
-        Host.Execute("CreateBlockFromSelection")
-        Assert.True(HasFrameBlock(db))
-        Dim saved As New Database(False, True)
-        saved.ReadDwgFile(Path.Combine(dir, "Frame.dwg"), FileShare.Read, True, "")
-        Assert.Equal(New Point3d(155, 170, 0), saved.Insbase)
+        KeepFrame(Sub()
+                      Dim db = NewDrawing()
+                      Dim window = Poly(True, 10, 60, 300, 60, 300, 280, 10, 280)
+                      window.ColorIndex = 5
+                      Add(db, Poly(True, 0, 0, 420, 0, 420, 297, 0, 297), window)
+                      Host.Feed("ALL")
+                      Host.Execute("CreateBlockFromSelection")
+                      Assert.True(HasFrameBlock(db))
+                      Dim saved As New Database(False, True)
+                      saved.ReadDwgFile(Path.Combine(dir, "Frame.dwg"), FileShare.Read, True, "")
+                      Assert.Equal(New Point3d(155, 170, 0), saved.Insbase)
+                  End Sub)
     End Sub
 End Class
