@@ -1,10 +1,11 @@
 // Stand-in for AutoCAD's drawing files: a plain text format of its own, one entity a line
 // ("handle TYPE layer colour geometry..."), used by SaveAs, ReadDwgFile, Insert and the host's LIST.
-//   LAYER name colour            BLOCK name x,y,z ... ENDBLOCK
+//   LAYER name colour      INSBASE x,y,z      BLOCK name x,y,z ... ENDBLOCK
 //   1A LINE 0 7 x,y,z x,y,z      1B LWPOLYLINE 0 1 closed elevation x,y[,bulge[,sw,ew]];...
 //   CIRCLE c r | ARC c r startDeg endDeg | MTEXT p height attachment rotationDeg "text" | TEXT p height rotationDeg "text"
 //   DIMROT x1 x2 dimline rotationDeg textpos "text" | DIMALI x1 x2 dimline textpos "text" | INSERT "block" p scale rotationDeg
-//   SPLINE p;p;... | POINT p | LEADER p;p;... | TABLE p rows cols "cell" ...   (colour: ACI number, 256 = BYLAYER)
+//   SPLINE p;p;... | LEADER p;p;... | ACAD_TABLE p rows cols "cell" ...   (colour: ACI number, 256 = BYLAYER)
+// These are the types the reader takes; a line of any other type is skipped without a message.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
