@@ -1,6 +1,7 @@
 // Part of the AutoCAD stand-in's host program: a message box that a plug-in shows is printed to the output, then
 // answered like a prompt: the next input line presses the button of that name (an empty line presses the default
-// one), and when input has ended the default button closes it.
+// one), and when input has ended the default button closes it. While a box is open the command loop takes no line, so
+// the answer to a box that a form's button shows (no command running then) reaches the box.
 using System;
 using System.Linq;
 using System.Reflection;
@@ -21,9 +22,12 @@ namespace Autodesk.AutoCAD.StandIn
             timer.Start();
         }
 
+        /// <summary>The message box shown now, or null.</summary>
+        private static Form OpenMessageBox() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm" && f.Visible);
+
         private static bool AnswerMessageBox()
         {
-            var box = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm" && f.Visible);
+            var box = OpenMessageBox();
             if (box == null) return false;
             var flags = BindingFlags.Instance | BindingFlags.NonPublic;
             if (box != printedBox)
