@@ -2,7 +2,6 @@
 ''' 模块三 设置 (Page16), read by SDC.
 ''' </summary>
 Public Class Form16
-    Private reopen As Boolean = True
     Private Sub Form16_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LoadFields(Me)
     End Sub
@@ -17,9 +16,7 @@ Public Class Form16
     End Sub
 
     Private Sub Form_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        If reopen Then
-            Dim st As New hdstart
-            st.ShowCustomForm1()
-        End If
+        Dim st As New hdstart
+        st.ShowCustomForm1()
     End Sub
 End Class

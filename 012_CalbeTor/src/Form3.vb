@@ -2,7 +2,6 @@
 ''' 层板参数设置 (Page3): the horizontal (SQT) and vertical (SQV) board profiles, their named saves and libraries.
 ''' </summary>
 Public Class Form3
-    Private reopen As Boolean = True
     Private Sub Form3_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LoadFields(Me)
     End Sub
@@ -17,10 +16,8 @@ Public Class Form3
     End Sub
 
     Private Sub Form_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        If reopen Then
-            Dim st As New hdstart
-            st.ShowCustomForm1()
-        End If
+        Dim st As New hdstart
+        st.ShowCustomForm1()
     End Sub
 
     Private Sub HdButtonSQT_Click(sender As Object, e As EventArgs) Handles HdButtonSQT.Click

@@ -2,7 +2,6 @@
 ''' 模块一 设置 (Page5): board numbers and wire holes, read by bk.
 ''' </summary>
 Public Class Form5
-    Private reopen As Boolean = True
     Private Sub Form5_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LoadFields(Me)
     End Sub
@@ -17,9 +16,7 @@ Public Class Form5
     End Sub
 
     Private Sub Form_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        If reopen Then
-            Dim st As New hdstart
-            st.ShowCustomForm1()
-        End If
+        Dim st As New hdstart
+        st.ShowCustomForm1()
     End Sub
 End Class
