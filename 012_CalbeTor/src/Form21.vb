@@ -251,7 +251,6 @@ Public Class Form21
     End Function
     ''' <summary>
     ''' Index 0 and 1 are tested in HdButton1_Click to choose lineEA or LabelEA, so keep this order.
-    ''' Items are appended without clearing.
     ''' </summary>
     Private Sub getCb(ByVal CB As ComboBox) '更新combox下拉选项
         If CB.Items.Count > 0 Then Return
