@@ -565,7 +565,7 @@ Partial Public Class route_open
         Catch ex As Exception
         End Try
         '载入变量D8
-        Dim LOADVAR = New UsageCounter
+        Dim LOADVAR = New valrirel.one
         ' This is reached only when the Try block finishes or throws. The Exit Sub and Return
         ' paths above leave before it.
         LOADVAR.Calculate(KeyPath, _softKey)
