@@ -25,7 +25,7 @@ namespace Autodesk.AutoCAD.Colors
         }
         public static Color FromRgb(byte r, byte g, byte b) => new Color(ColorMethod.ByColor, Aci.Nearest(r, g, b), r, g, b);
         public System.Drawing.Color ColorValue => System.Drawing.Color.FromArgb(Red, Green, Blue);
-        public string ColorNameForDisplay => ColorMethod == ColorMethod.ByColor ? $"{Red},{Green},{Blue}" : ToString();
+        public string ColorNameForDisplay => ToString();
         public override string ToString()
         {
             if (ColorMethod == ColorMethod.ByLayer) return "BYLAYER";
