@@ -64,7 +64,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         static readonly CultureInfo Inv = CultureInfo.InvariantCulture;
         static string N(double d) => d.ToString("0.########", Inv);
-        static string P(Point3d p) => $"{N(p.X)},{N(p.Y)},{N(p.Z)}";
+        internal static string P(Point3d p) => $"{N(p.X)},{N(p.Y)},{N(p.Z)}";
         static string Q(string s) => "\"" + (s ?? "").Replace("\\", "\\\\").Replace("\"", "\\\"").Replace("\r", "\\r").Replace("\n", "\\n") + "\"";
         static string Name(string s) => s.Any(char.IsWhiteSpace) || s.Length == 0 || s.Contains("\"") ? Q(s) : s;
         static string Deg(double r) => N(r * 180 / Math.PI);

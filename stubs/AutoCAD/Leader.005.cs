@@ -1,7 +1,6 @@
 // Part of the AutoCAD stand-in (stubs/AutoCAD): the leader (a polyline of vertices with an arrowhead of size
 // Dimasz at the first vertex) that 005's bend schematic draws; it moves and scales with its vertices.
 using System.Collections.Generic;
-using System.Globalization;
 using Autodesk.AutoCAD.Geometry;
 
 namespace Autodesk.AutoCAD.DatabaseServices
@@ -19,7 +18,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return list;
         }
         /// <summary>The drawing-file form: the vertices, x,y,z;x,y,z...</summary>
-        internal override string Describe() => string.Join(";", vertices.ConvertAll(p => $"{p.X.ToString("0.########", CultureInfo.InvariantCulture)},{p.Y.ToString("0.########", CultureInfo.InvariantCulture)},{p.Z.ToString("0.########", CultureInfo.InvariantCulture)}"));
+        internal override string Describe() => string.Join(";", vertices.ConvertAll(DwgFile.P));
         protected override void Transform(Matrix3d m)
         {
             for (int i = 0; i < vertices.Count; i++) vertices[i] = m.Apply(vertices[i]);
