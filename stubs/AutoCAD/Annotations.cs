@@ -168,7 +168,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         {
             var parts = new DBObjectCollection(); Explode(parts);
             var pts = new List<Point3d>();
-            foreach (Entity e in parts) { try { var x = e.GeometricExtents; pts.Add(x.MinPoint); pts.Add(x.MaxPoint); } catch (Runtime.Exception) { } }
+            foreach (Entity e in parts) if (e.Bounds is Extents3d x) { pts.Add(x.MinPoint); pts.Add(x.MaxPoint); }
             return pts.Count > 0 ? pts : new List<Point3d> { Position };
         }
         protected override void Transform(Matrix3d m)

@@ -163,7 +163,7 @@ namespace Autodesk.AutoCAD.EditorInput
             var v = new ViewTableRecord();
             try
             {
-                var ext = Extents3d.Of(doc.Database.ModelSpaceRecord.Live.SelectMany(e => { try { var x = e.GeometricExtents; return new[] { x.MinPoint, x.MaxPoint }; } catch (Runtime.Exception) { return new Point3d[0]; } }));
+                var ext = Extents3d.Of(doc.Database.ModelSpaceRecord.Live.SelectMany(e => e.Bounds is Extents3d x ? new[] { x.MinPoint, x.MaxPoint } : new Point3d[0]));
                 v.Width = Math.Max(1, ext.MaxPoint.X - ext.MinPoint.X); v.Height = Math.Max(1, ext.MaxPoint.Y - ext.MinPoint.Y);
                 v.CenterPoint = new Point2d((ext.MinPoint.X + ext.MaxPoint.X) / 2, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2);
             }
@@ -280,7 +280,7 @@ namespace Autodesk.AutoCAD.EditorInput
             var res = new List<ObjectId>();
             foreach (var e in Live(f))
             {
-                Extents3d x; try { x = e.GeometricExtents; } catch (Runtime.Exception) { continue; }
+                if (!(e.Bounds is Extents3d x)) continue;
                 bool inside = x.MinPoint.X >= x0 && x.MaxPoint.X <= x1 && x.MinPoint.Y >= y0 && x.MaxPoint.Y <= y1;
                 bool touches = x.MaxPoint.X >= x0 && x.MinPoint.X <= x1 && x.MaxPoint.Y >= y0 && x.MinPoint.Y <= y1;
                 if (crossing ? touches : inside) res.Add(e.ObjectId);

@@ -171,7 +171,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return "ENTITY";
         }
         public string DxfName => DxfNameOf(GetType());
-        internal virtual string Describe() { try { var x = GeometricExtents; return $"extents {x.MinPoint} {x.MaxPoint}"; } catch (Runtime.Exception) { return ""; } }
+        internal virtual string Describe() => Bounds is Extents3d x ? $"extents {x.MinPoint} {x.MaxPoint}" : "";
     }
 
     public abstract partial class Curve : Entity
