@@ -428,7 +428,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             {
                 Piece before = (i > 0 || closed) ? pieces[(i - 1 + segs) % segs] : null;
                 Piece after = i < segs ? pieces[i] : null;
-                if (i == segs && !closed) after = null;
                 Point3d p;
                 if (before == null) p = after.A;
                 else if (after == null) p = before.B;
