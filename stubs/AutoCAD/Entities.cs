@@ -315,7 +315,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal override List<Piece> Path() => new List<Piece> { Piece.Arc(c, r, a0, TotalAngle) };
         protected override void Transform(Matrix3d m)
         {
-            var s = m.Apply(Path()[0].A); var e = m.Apply(Path()[0].B);
+            var p = Path()[0]; var s = m.Apply(p.A); var e = m.Apply(p.B);
             c = m.Apply(c); r *= m.GetScale();
             bool mirrored = m.Determinant3 < 0;
             double sa = Math.Atan2(s.Y - c.Y, s.X - c.X), ea = Math.Atan2(e.Y - c.Y, e.X - c.X);
