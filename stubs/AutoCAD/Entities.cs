@@ -136,12 +136,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
 
         public void IntersectWith(Entity other, Intersect type, Point3dCollection points, IntPtr thisGsMarker, IntPtr otherGsMarker)
         {
-            bool extThis = type == Intersect.ExtendThis || type == Intersect.ExtendBoth;
-            bool extOther = type == Intersect.ExtendArgument || type == Intersect.ExtendBoth;
             var mine = Pieces().ToList(); var theirs = other.Pieces().ToList();
+            bool extThis = (type == Intersect.ExtendThis || type == Intersect.ExtendBoth) && this is Curve c && !c.Closed && mine.Count == 1;
+            bool extOther = (type == Intersect.ExtendArgument || type == Intersect.ExtendBoth) && other is Curve o && !o.Closed && theirs.Count == 1;
             foreach (var a in mine)
                 foreach (var b in theirs)
-                    foreach (var p in Geo.Intersections(a, extThis && this is Curve && !((Curve)this).Closed && mine.Count == 1, b, extOther && other is Curve && !((Curve)other).Closed && theirs.Count == 1))
+                    foreach (var p in Geo.Intersections(a, extThis, b, extOther))
                         if (!points.Contains(p)) points.Add(p);
         }
         public void IntersectWith(Entity other, Intersect type, Plane plane, Point3dCollection points, IntPtr a, IntPtr b) => IntersectWith(other, type, points, a, b);
