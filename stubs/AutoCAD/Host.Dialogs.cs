@@ -38,7 +38,7 @@ namespace Autodesk.AutoCAD.StandIn
             var buttons = (box.GetType().GetField("buttons", flags)?.GetValue(box) as Button[] ?? new Button[0]).Where(b => b != null).ToArray();
             if (buttons.Length == 0) return true;
             var byDefault = box.AcceptButton as Button ?? buttons[0];
-            bool closed; lock (gate) closed = inputClosed;
+            bool closed = InputClosed;
             if (TryTake(out var line))
             {
                 Out(line);
