@@ -25,10 +25,10 @@ namespace Autodesk.AutoCAD.StandIn
         /// <summary>The message box shown now, or null.</summary>
         private static Form OpenMessageBox() => Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == "MessageBoxForm" && f.Visible);
 
-        private static bool AnswerMessageBox()
+        private static void AnswerMessageBox()
         {
             var box = OpenMessageBox();
-            if (box == null) return false;
+            if (box == null) return;
             var flags = BindingFlags.Instance | BindingFlags.NonPublic;
             if (box != printedBox)
             {
@@ -36,7 +36,7 @@ namespace Autodesk.AutoCAD.StandIn
                 Out($"[{box.Text}] {box.GetType().GetField("msgbox_text", flags)?.GetValue(box) ?? ""}");
             }
             var buttons = (box.GetType().GetField("buttons", flags)?.GetValue(box) as Button[] ?? new Button[0]).Where(b => b != null).ToArray();
-            if (buttons.Length == 0) return true;
+            if (buttons.Length == 0) return;
             var byDefault = box.AcceptButton as Button ?? buttons[0];
             bool closed = InputClosed;
             if (TryTake(out var line))
@@ -45,7 +45,6 @@ namespace Autodesk.AutoCAD.StandIn
                 (buttons.FirstOrDefault(b => b.Text.Replace("&", "").Equals(line.Trim(), StringComparison.OrdinalIgnoreCase)) ?? byDefault).PerformClick();
             }
             else if (closed) byDefault.PerformClick();
-            return true;
         }
     }
 }
