@@ -130,7 +130,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         }
         public IEnumerator GetEnumerator() => records.Where(r => !r.IsErased).Select(r => r.ObjectId).ToList().GetEnumerator();
         public SymbolTable IncludingErased => this;
-        protected override void CopyData() { }
     }
 
     public partial class BlockTable : SymbolTable { }
