@@ -1,11 +1,9 @@
 // Stand-in for AutoCAD's application layer (Autodesk.AutoCAD.ApplicationServices.Core.Application, documents,
 // document windows), jigs and the world-draw interface; the drawing shown is the stand-in's database.
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.EditorInput;
-using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.StandIn;
 
 namespace Autodesk.AutoCAD.ApplicationServices
@@ -25,22 +23,9 @@ namespace Autodesk.AutoCAD.ApplicationServices
         internal void Replace(Database db) { Database = db; }
     }
 
-    public partial class DocumentCollection : IEnumerable
+    public partial class DocumentCollection
     {
-        internal readonly List<Document> docs = new List<Document>();
         public Document MdiActiveDocument { get; set; }
-        public int Count => docs.Count;
-        public Document Open(string path) => Open(path, false);
-        public Document Open(string path, bool forReadOnly)
-        {
-            var db = new Database(false, true);
-            db.ReadDwgFile(path, System.IO.FileShare.Read, true, "");
-            var d = new Document(db) { Name = path };
-            docs.Add(d); MdiActiveDocument = d;
-            return d;
-        }
-        public Document Add(string template) { var d = new Document(new Database()); docs.Add(d); MdiActiveDocument = d; return d; }
-        public IEnumerator GetEnumerator() => docs.GetEnumerator();
     }
 }
 
@@ -48,18 +33,9 @@ namespace Autodesk.AutoCAD.ApplicationServices.Core
 {
     public static partial class Application
     {
-        public static DocumentCollection DocumentManager { get; } = NewManager();
-        private static DocumentCollection NewManager()
-        {
-            var m = new DocumentCollection();
-            var d = new Document(new Database()); m.docs.Add(d); m.MdiActiveDocument = d;
-            return m;
-        }
-        public static System.Windows.Forms.DialogResult ShowModalDialog(System.Windows.Forms.Form f) => f.ShowDialog();
-        public static System.Windows.Forms.DialogResult ShowModalDialog(System.Windows.Forms.IWin32Window owner, System.Windows.Forms.Form f) => f.ShowDialog();
+        public static DocumentCollection DocumentManager { get; } = new DocumentCollection { MdiActiveDocument = new Document(new Database()) };
         /// <summary>Quits the host program.</summary>
         public static void Quit() => Host.Quit();
-        public static string Version => "stand-in";
     }
 }
 
@@ -68,7 +44,6 @@ namespace Autodesk.AutoCAD.Windows
     public partial class Window
     {
         public void Focus() { }
-        public string Text { get; set; } = "AutoCAD stand-in";
     }
 }
 
@@ -89,29 +64,15 @@ namespace Autodesk.AutoCAD.GraphicsInterface
 namespace Autodesk.AutoCAD.EditorInput
 {
     public enum SamplerStatus { OK = 0, NoChange = 1, Cancel = 2 }
-    public enum UserInputControls { Accept3dCoordinates = 0x80, NullResponseAccepted = 8, AcceptOtherInputString = 0x800, NoZeroResponseAccepted = 0x10, NoNegativeResponseAccepted = 0x20, GovernedByOrthoMode = 1 }
-    public partial class JigPromptOptions : PromptOptions
-    {
-        public JigPromptOptions(string message) : base(message) { }
-        public UserInputControls UserInputControls { get; set; }
-    }
-    public partial class JigPromptPointOptions : JigPromptOptions
-    {
-        public JigPromptPointOptions(string message) : base(message) { }
-        public JigPromptPointOptions() : base("") { }
-        public Point3d BasePoint { get; set; }
-        public bool UseBasePoint { get; set; }
-    }
     /// <summary>The stand-in's jig takes the next point from the prompt, then samples once.</summary>
     public partial class JigPrompts
     {
         private readonly Editor ed;
         internal JigPrompts(Editor e) { ed = e; }
         internal PromptResult Last;
-        public PromptPointResult AcquirePoint(string message) => AcquirePoint(new JigPromptPointOptions(message));
-        public PromptPointResult AcquirePoint(JigPromptPointOptions o)
+        public PromptPointResult AcquirePoint(string message)
         {
-            var r = ed.GetPoint(new PromptPointOptions(o.Message) { AllowNone = (o.UserInputControls & UserInputControls.NullResponseAccepted) != 0 });
+            var r = ed.GetPoint(new PromptPointOptions(message));
             Last = r; return r;
         }
     }
@@ -123,7 +84,7 @@ namespace Autodesk.AutoCAD.EditorInput
         {
             var p = new JigPrompts(ed);
             var s = Sampler(p);
-            if (s == SamplerStatus.Cancel || p.Last == null || p.Last.Status != PromptStatus.OK) return new PromptResult(p.Last?.Status ?? PromptStatus.Cancel) { StringResult = p.Last?.StringResult ?? "" };
+            if (s == SamplerStatus.Cancel || p.Last == null || p.Last.Status != PromptStatus.OK) return new PromptResult(p.Last?.Status ?? PromptStatus.Cancel);
             DoUpdate();
             return new PromptResult(PromptStatus.OK);
         }
@@ -132,13 +93,6 @@ namespace Autodesk.AutoCAD.EditorInput
     {
         protected abstract bool WorldDraw(GraphicsInterface.WorldDraw draw);
         internal override bool DoUpdate() => WorldDraw(new GraphicsInterface.WorldDraw());
-    }
-    public abstract partial class EntityJig : Jig
-    {
-        protected EntityJig(Entity e) { Entity = e; }
-        public Entity Entity { get; }
-        protected abstract bool Update();
-        internal override bool DoUpdate() => Update();
     }
 }
 

@@ -1,5 +1,5 @@
 // Stand-in for AutoCAD's Autodesk.AutoCAD.EditorInput: prompts are answered by the host's next input line
-// (a point x,y[,z]; a number; a string; a keyword; a selection ALL, W x,y x,y, C x,y x,y or handles; an empty line is Enter).
+// (a point x,y[,z]; a number; a string; a selection ALL, W x,y x,y, C x,y x,y or handles; an empty line is Enter).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -13,37 +13,19 @@ namespace Autodesk.AutoCAD.EditorInput
 {
     public enum PromptStatus { None = 5000, Modeless = 5027, Other = 5028, OK = 5100, Keyword = -5005, Cancel = -5002, Error = -5001 }
 
-    public partial class Keyword { public string GlobalName { get; set; } public string LocalName { get; set; } public string DisplayName { get; set; } }
-    public partial class KeywordCollection : List<Keyword>
-    {
-        public void Add(string globalName) => Add(globalName, globalName, globalName);
-        public void Add(string globalName, string localName) => Add(globalName, localName, localName);
-        public void Add(string globalName, string localName, string displayName) => Add(new Keyword { GlobalName = globalName, LocalName = localName, DisplayName = displayName });
-        internal string Match(string s) => this.FirstOrDefault(k => string.Equals(k.LocalName, s, StringComparison.OrdinalIgnoreCase) || string.Equals(k.GlobalName, s, StringComparison.OrdinalIgnoreCase))?.GlobalName
-            ?? this.FirstOrDefault(k => s.Length > 0 && k.LocalName.StartsWith(s, StringComparison.OrdinalIgnoreCase))?.GlobalName;
-    }
-
     public abstract partial class PromptOptions
     {
         public string Message { get; set; }
-        public KeywordCollection Keywords { get; } = new KeywordCollection();
         public bool AppendKeywordsToMessage { get; set; } = true;
         protected PromptOptions(string message) { Message = message; }
-        public void SetMessageAndKeywords(string message, string keywords)
-        {
-            Message = message;
-            foreach (var k in keywords.Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries)) Keywords.Add(k);
-        }
     }
 
     public partial class PromptPointOptions : PromptOptions
     {
         public PromptPointOptions(string message) : base(message) { }
-        public PromptPointOptions(string message, string keywords) : base(message) { SetMessageAndKeywords(message, keywords); }
         public bool AllowNone { get; set; }
         public bool UseBasePoint { get; set; }
         public Point3d BasePoint { get; set; }
-        public bool AllowArbitraryInput { get; set; }
     }
     public partial class PromptCornerOptions : PromptPointOptions
     {
@@ -54,31 +36,24 @@ namespace Autodesk.AutoCAD.EditorInput
         public PromptDoubleOptions(string message) : base(message) { }
         public bool AllowNegative { get; set; } = true;
         public bool AllowZero { get; set; } = true;
-        public bool AllowNone { get; set; }
         public double DefaultValue { get; set; }
-        public bool UseDefaultValue { get; set; }
     }
     public partial class PromptStringOptions : PromptOptions
     {
         public PromptStringOptions(string message) : base(message) { }
         public bool AllowSpaces { get; set; } = true;
-        public string DefaultValue { get; set; } = "";
-        public bool UseDefaultValue { get; set; }
     }
     public partial class PromptEntityOptions : PromptOptions
     {
         internal readonly List<Type> allowed = new List<Type>();
         public PromptEntityOptions(string message) : base(message) { }
         public string RejectMessage { get; private set; }
-        public bool AllowNone { get; set; }
         public void SetRejectMessage(string m) => RejectMessage = m;
         public void AddAllowedClass(Type t, bool exactMatch) => allowed.Add(t);
     }
     public partial class PromptSelectionOptions
     {
         public string MessageForAdding { get; set; } = "Select objects";
-        public bool SingleOnly { get; set; }
-        public KeywordCollection Keywords { get; } = new KeywordCollection();
     }
 
     public partial class PromptResult
@@ -92,9 +67,8 @@ namespace Autodesk.AutoCAD.EditorInput
     public partial class PromptDoubleResult : PromptResult { internal PromptDoubleResult(PromptStatus s, double v) : base(s) { Value = v; } public double Value { get; } }
     public partial class PromptEntityResult : PromptResult
     {
-        internal PromptEntityResult(PromptStatus s, ObjectId id, Point3d p) : base(s) { ObjectId = id; PickedPoint = p; }
+        internal PromptEntityResult(PromptStatus s, ObjectId id) : base(s) { ObjectId = id; }
         public ObjectId ObjectId { get; }
-        public Point3d PickedPoint { get; }
     }
     public partial class PromptSelectionResult
     {
@@ -183,21 +157,15 @@ namespace Autodesk.AutoCAD.EditorInput
             return true;
         }
 
-        /// <summary>Asks until the answer is valid; null for Enter, "*cancel*" for end of input.</summary>
-        private string Ask(string message, PromptOptions o) => Host.Ask(message + (o != null && o.Keywords.Count > 0 && o.AppendKeywordsToMessage ? " [" + string.Join("/", o.Keywords.Select(k => k.DisplayName)) + "]" : ""));
-
         public PromptPointResult GetPoint(string message) => GetPoint(new PromptPointOptions(message));
         public PromptPointResult GetPoint(PromptPointOptions o)
         {
             while (true)
             {
-                var s = Ask(o.Message, o);
+                var s = Host.Ask(o.Message);
                 if (s == null) return new PromptPointResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel, Point3d.Origin);
                 if (s == Host.CancelToken) return new PromptPointResult(PromptStatus.Cancel, Point3d.Origin);
                 if (TryPoint(s, out var p)) return new PromptPointResult(PromptStatus.OK, p);
-                var k = o.Keywords.Match(s);
-                if (k != null) return new PromptPointResult(PromptStatus.Keyword, Point3d.Origin) { StringResult = k };
-                if (o.AllowArbitraryInput) return new PromptPointResult(PromptStatus.Other, Point3d.Origin) { StringResult = s };
                 Host.Out("Invalid point.");
             }
         }
@@ -209,31 +177,23 @@ namespace Autodesk.AutoCAD.EditorInput
         {
             while (true)
             {
-                var s = Ask(o.Message, o);
-                if (s == null)
-                {
-                    if (o.UseDefaultValue) return new PromptDoubleResult(PromptStatus.OK, o.DefaultValue);
-                    return new PromptDoubleResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel, 0);
-                }
-                if (s == Host.CancelToken) return new PromptDoubleResult(PromptStatus.Cancel, 0);
+                var s = Host.Ask(o.Message);
+                if (s == null || s == Host.CancelToken) return new PromptDoubleResult(PromptStatus.Cancel, 0);
                 if (double.TryParse(s, NumberStyles.Float, Inv, out var v))
                 {
                     if (v < 0 && !o.AllowNegative) { Host.Out("Value must be positive."); continue; }
                     if (v == 0 && !o.AllowZero) { Host.Out("Value must be nonzero."); continue; }
                     return new PromptDoubleResult(PromptStatus.OK, v);
                 }
-                var k = o.Keywords.Match(s);
-                if (k != null) return new PromptDoubleResult(PromptStatus.Keyword, 0) { StringResult = k };
                 Host.Out("Requires numeric value.");
             }
         }
         public PromptResult GetString(string message) => GetString(new PromptStringOptions(message));
         public PromptResult GetString(PromptStringOptions o)
         {
-            var s = Ask(o.Message, o);
+            var s = Host.Ask(o.Message);
             if (s == Host.CancelToken) return new PromptResult(PromptStatus.Cancel);
-            if (s == null) return new PromptResult(PromptStatus.OK) { StringResult = o.UseDefaultValue ? o.DefaultValue : "" };
-            return new PromptResult(PromptStatus.OK) { StringResult = s };
+            return new PromptResult(PromptStatus.OK) { StringResult = s ?? "" };
         }
 
         public PromptEntityResult GetEntity(string message) => GetEntity(new PromptEntityOptions(message));
@@ -241,18 +201,13 @@ namespace Autodesk.AutoCAD.EditorInput
         {
             while (true)
             {
-                var s = Ask(o.Message, o);
-                if (s == null) return new PromptEntityResult(o.AllowNone ? PromptStatus.None : PromptStatus.Cancel, ObjectId.Null, Point3d.Origin);
-                if (s == Host.CancelToken) return new PromptEntityResult(PromptStatus.Cancel, ObjectId.Null, Point3d.Origin);
-                var k = o.Keywords.Match(s);
-                if (k != null) return new PromptEntityResult(PromptStatus.Keyword, ObjectId.Null, Point3d.Origin) { StringResult = k };
+                var s = Host.Ask(o.Message);
+                if (s == null || s == Host.CancelToken) return new PromptEntityResult(PromptStatus.Cancel, ObjectId.Null);
                 var ids = Pick(s, null);
                 if (ids == null || ids.Count == 0) { Host.Out("Nothing selected."); continue; }
                 var e = (Entity)ids[0].Obj;
                 if (o.allowed.Count > 0 && !o.allowed.Any(t => t.IsInstanceOfType(e))) { Host.Out(o.RejectMessage ?? "Object rejected."); continue; }
-                Point3d picked;
-                try { var x = e.GeometricExtents; picked = e is Curve c ? c.StartPoint : x.MinPoint; } catch (Runtime.Exception) { picked = Point3d.Origin; }
-                return new PromptEntityResult(PromptStatus.OK, ids[0], picked);
+                return new PromptEntityResult(PromptStatus.OK, ids[0]);
             }
         }
 
@@ -263,13 +218,13 @@ namespace Autodesk.AutoCAD.EditorInput
         {
             while (true)
             {
-                var s = Ask(o.MessageForAdding, null);
+                var s = Host.Ask(o.MessageForAdding);
                 if (s == null || s == Host.CancelToken) return new PromptSelectionResult(s == null ? PromptStatus.Error : PromptStatus.Cancel, null);
                 var ids = Pick(s, f);
                 if (ids == null) { Host.Out("*Invalid selection*"); continue; }
                 if (ids.Count == 0) return new PromptSelectionResult(PromptStatus.Error, null);
                 Host.Out($"Found {ids.Count}");
-                return new PromptSelectionResult(PromptStatus.OK, new SelectionSet(o.SingleOnly ? ids.Take(1) : ids));
+                return new PromptSelectionResult(PromptStatus.OK, new SelectionSet(ids));
             }
         }
 
