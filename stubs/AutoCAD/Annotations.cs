@@ -98,7 +98,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         /// <summary>Where the dimension line passes; never set, it follows the text (Dimtmove 0 moves the line with the text).</summary>
         public Point3d DimLinePoint { get => dimLine ?? (Dimtmove == 0 ? TextPosition : Point3d.Origin); set => dimLine = value; }
         public double Rotation { get; set; }
-        public double Oblique { get; set; }
         public RotatedDimension() { }
         public RotatedDimension(double rotation, Point3d line1, Point3d line2, Point3d dimLine, string text, ObjectId style)
         { Rotation = rotation; XLine1Point = line1; XLine2Point = line2; DimLinePoint = dimLine; DimensionText = text; DimensionStyle = style; }
@@ -119,7 +118,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Point3d XLine1Point { get; set; }
         public Point3d XLine2Point { get; set; }
         public Point3d DimLinePoint { get; set; }
-        public double Oblique { get; set; }
         public AlignedDimension() { }
         public AlignedDimension(Point3d line1, Point3d line2, Point3d dimLine, string text, ObjectId style)
         { XLine1Point = line1; XLine2Point = line2; DimLinePoint = dimLine; DimensionText = text; DimensionStyle = style; }
@@ -243,8 +241,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void SetRowHeight(double h) { for (int i = 0; i < rows; i++) heights[i] = h; }
         public void SetRowHeight(int r, double h) => heights[r] = h;
         public void SetTextString(int r, int c, string s) => CellAt(r, c).TextString = s;
-        public void SetTextHeight(int r, int c, double h) => CellAt(r, c).TextHeight = h;
-        public void SetTextHeight(double h) { foreach (var row in cells) foreach (var c in row) c.TextHeight = h; }
         public void SetAlignment(CellAlignment a) { foreach (var row in cells) foreach (var c in row) c.Alignment = a; }
         public void SetAlignment(int r, int c, CellAlignment a) => CellAt(r, c).Alignment = a;
         public double Width => widths.Take(cols).Sum();

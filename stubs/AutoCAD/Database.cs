@@ -12,7 +12,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     public enum OpenMode { ForRead = 0, ForWrite = 1, ForNotify = 2 }
     public enum DwgVersion { Current = 0, AC1015 = 23, AC1021 = 27, AC1024 = 29, AC1027 = 31, AC1032 = 33, Newest = 33 }
-    public enum FileOpenMode { OpenForReadAndReadShare = 1, OpenForReadAndWriteNoShare = 2, OpenForReadAndAllShare = 3, OpenTryForReadShare = 4 }
 
     public partial struct Handle
     {
@@ -66,7 +65,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal ObjectId ownerId;
         internal bool erased;
         public ObjectId ObjectId => db == null ? ObjectId.Null : new ObjectId(this);
-        public ObjectId OwnerId => ownerId;
         public Database Database => db;
         public Handle Handle => new Handle(handle);
         public bool IsErased => erased;
@@ -129,7 +127,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return rec.ObjectId;
         }
         public IEnumerator GetEnumerator() => records.Where(r => !r.IsErased).Select(r => r.ObjectId).ToList().GetEnumerator();
-        public SymbolTable IncludingErased => this;
     }
 
     public partial class BlockTable : SymbolTable { }
@@ -155,34 +152,25 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return e.ObjectId;
         }
         public IEnumerator GetEnumerator() => entities.Where(e => !e.IsErased).Select(e => e.ObjectId).ToList().GetEnumerator();
-        public BlockTableRecord IncludingErased => this;
         internal IEnumerable<Entity> Live => entities.Where(e => !e.IsErased);
     }
 
     public partial class LayerTableRecord : SymbolTableRecord
     {
         public Colors.Color Color { get; set; } = Colors.Color.FromColorIndex(Colors.ColorMethod.ByAci, 7);
-        public ObjectId LinetypeObjectId { get; set; }
         public LineWeight LineWeight { get; set; } = LineWeight.ByLineWeightDefault;
-        public string Description { get; set; } = "";
     }
 
     public partial class LinetypeTableRecord : SymbolTableRecord
     {
     }
 
-    public partial class TextStyleTableRecord : SymbolTableRecord
-    {
-        public string FileName { get; set; } = "txt";
-        public double TextSize { get; set; }
-    }
+    public partial class TextStyleTableRecord : SymbolTableRecord { }
 
     public partial class ViewTableRecord : SymbolTableRecord
     {
         public double Width { get; set; } = 1000;
         public double Height { get; set; } = 600;
-        public Point2d CenterPoint { get; set; }
-        public Point3d Target { get; set; }
     }
 
     public partial class RegAppTableRecord : SymbolTableRecord { }
@@ -289,7 +277,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             Celtype = lt.Add(new LinetypeTableRecord { Name = "ByLayer" });
             lt.Add(new LinetypeTableRecord { Name = "ByBlock" });
             lt.Add(new LinetypeTableRecord { Name = "Continuous" });
-            ((LayerTableRecord)Clayer.Obj).LinetypeObjectId = lt["Continuous"];
             Textstyle = ((TextStyleTable)TextStyleTableId.Obj).Add(new TextStyleTableRecord { Name = "Standard" });
             Dimstyle = ((DimStyleTable)DimStyleTableId.Obj).Add(new DimStyleTableRecord { Name = "Standard" });
         }

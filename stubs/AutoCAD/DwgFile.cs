@@ -23,14 +23,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void SaveAs(string fileName, DwgVersion version) { File.WriteAllLines(fileName, DwgFile.Lines(this, true), new UTF8Encoding(false)); Filename = fileName; LastSavedAsVersion = version; }
         public void SaveAs(string fileName, bool bBakAndRename, DwgVersion version, object security) => SaveAs(fileName, version);
         public void ReadDwgFile(string fileName, FileShare share, bool allowCPConversion, string password) => ReadDwgFile(fileName);
-        public void ReadDwgFile(string fileName, FileOpenMode mode, bool allowCPConversion, string password) => ReadDwgFile(fileName);
         private void ReadDwgFile(string fileName)
         {
             if (!File.Exists(fileName)) throw new Runtime.Exception(ErrorStatus.FileNotFound, "eFileNotFound");
             DwgFile.Read(this, File.ReadAllLines(fileName));
             Filename = fileName;
         }
-        public void CloseInput(bool close) { }
         /// <summary>Copies the source drawing's model space into a new block of this drawing.</summary>
         public ObjectId Insert(string blockName, Database source, bool preserveSourceDatabase)
         {
@@ -51,7 +49,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             foreach (ObjectId id in ids) if (id.Obj is Entity e) db.ModelSpaceRecord.AppendEntity((Entity)e.Clone());
             return db;
         }
-        public Database Wblock() { var ids = new ObjectIdCollection(); foreach (var e in ModelSpaceRecord.Live) ids.Add(e.ObjectId); return Wblock(ids, Insbase); }
         private void CopyTables(Database source)
         {
             var layers = (LayerTable)LayerTableId.Obj;

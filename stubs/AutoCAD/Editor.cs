@@ -139,7 +139,6 @@ namespace Autodesk.AutoCAD.EditorInput
             {
                 var ext = Extents3d.Of(doc.Database.ModelSpaceRecord.Live.SelectMany(e => e.Bounds is Extents3d x ? new[] { x.MinPoint, x.MaxPoint } : new Point3d[0]));
                 v.Width = Math.Max(1, ext.MaxPoint.X - ext.MinPoint.X); v.Height = Math.Max(1, ext.MaxPoint.Y - ext.MinPoint.Y);
-                v.CenterPoint = new Point2d((ext.MinPoint.X + ext.MaxPoint.X) / 2, (ext.MinPoint.Y + ext.MaxPoint.Y) / 2);
             }
             catch (Runtime.Exception) { }
             return v;

@@ -217,13 +217,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return StartParam;
         }
         public Point3d GetPointAtDist(double dist) => GetPointAtParameter(GetParameterAtDistance(dist));
-        public double GetParameterAtPoint(Point3d pt)
-        {
-            var p = Path(); int best = 0; double bestD = double.MaxValue;
-            for (int k = 0; k < p.Count; k++) { double d = p[k].Closest(pt, false).DistanceTo(pt); if (d < bestD - 1e-12) { bestD = d; best = k; } }
-            if (p.Count == 0) return StartParam;
-            return ParamOf(best, Math.Max(0, Math.Min(1, p[best].ParamOf(pt))));
-        }
         public Point3d GetClosestPointTo(Point3d pt, bool extend)
         {
             var p = Path();
@@ -231,14 +224,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             return p.Select(q => q.Closest(pt, false)).OrderBy(q => q.DistanceTo(pt)).FirstOrDefault();
         }
         public Point3d GetClosestPointTo(Point3d pt, Vector3d dir, bool extend) => GetClosestPointTo(pt, extend);
-        public Vector3d GetFirstDerivative(double param)
-        {
-            var (i, t) = Locate(param); var q = Path()[i];
-            if (!q.IsArc) return q.B - q.A;
-            double ang = q.A0 + q.Sweep * t;
-            return new Vector3d(-Math.Sin(ang), Math.Cos(ang), 0) * (q.R * q.Sweep);
-        }
-        public Vector3d GetFirstDerivative(Point3d pt) => GetFirstDerivative(GetParameterAtPoint(pt));
         public virtual double Area => Math.Abs(Geo.SignedArea(Path()));
         public virtual DBObjectCollection GetOffsetCurves(double offsetDist) => throw new Runtime.Exception(ErrorStatus.NotApplicable, "eNotApplicable");
         public virtual void ReverseCurve() { }
@@ -494,24 +479,21 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public partial class DBText : Entity
     {
         public Point3d Position { get; set; }
-        public Point3d AlignmentPoint { get; set; }
         public string TextString { get; set; } = "";
         public double Height { get; set; } = 2.5;
         public double Rotation { get; set; }
-        public double WidthFactor { get; set; } = 1;
-        public double Oblique { get; set; }
         public ObjectId TextStyleId { get; set; }
         public Vector3d Normal { get; set; } = Vector3d.ZAxis;
         internal override IEnumerable<Point3d> ExtentPoints()
         {
-            double w = TextBox.Width(TextString, Height) * WidthFactor;
+            double w = TextBox.Width(TextString, Height);
             var m = Matrix3d.Rotation(Rotation, Vector3d.ZAxis, Position);
             return new[] { Position, Position + new Vector3d(w, 0, 0), Position + new Vector3d(w, Height, 0), Position + new Vector3d(0, Height, 0) }.Select(m.Apply);
         }
         protected override void Transform(Matrix3d m)
         {
             var dir = m.ApplyVector(new Vector3d(Math.Cos(Rotation), Math.Sin(Rotation), 0));
-            Position = m.Apply(Position); AlignmentPoint = m.Apply(AlignmentPoint); Height *= m.GetScale(); Rotation = Math.Atan2(dir.Y, dir.X);
+            Position = m.Apply(Position); Height *= m.GetScale(); Rotation = Math.Atan2(dir.Y, dir.X);
         }
     }
 

@@ -44,7 +44,6 @@ namespace Autodesk.AutoCAD.Geometry
         public double Angle { get { double a = Math.Atan2(Y, X); return a < 0 ? a + 2 * Math.PI : a; } }
         public Vector2d GetNormal() { double l = Length; return l == 0 ? this : new Vector2d(X / l, Y / l); }
         public double DotProduct(Vector2d v) => X * v.X + Y * v.Y;
-        public double GetAngleTo(Vector2d v) { double c = DotProduct(v) / (Length * v.Length); return Math.Acos(Math.Max(-1, Math.Min(1, c))); }
         public static Vector2d operator *(Vector2d v, double d) => new Vector2d(v.X * d, v.Y * d);
         public static Vector2d operator *(double d, Vector2d v) => new Vector2d(v.X * d, v.Y * d);
         public static Vector2d operator /(Vector2d v, double d) => new Vector2d(v.X / d, v.Y / d);
@@ -102,12 +101,6 @@ namespace Autodesk.AutoCAD.Geometry
         public Vector3d Add(Vector3d v) => this + v;
         public Vector3d Subtract(Vector3d v) => this - v;
         public Vector3d TransformBy(Matrix3d m) => m.ApplyVector(this);
-        public double GetAngleTo(Vector3d v) { double c = DotProduct(v) / (Length * v.Length); return Math.Acos(Math.Max(-1, Math.Min(1, c))); }
-        public double GetAngleTo(Vector3d v, Vector3d reference)
-        {
-            double a = GetAngleTo(v);
-            return CrossProduct(v).DotProduct(reference) < 0 ? 2 * Math.PI - a : a;
-        }
         public bool IsEqualTo(Vector3d v) => (this - v).Length <= Tolerance.Global.EqualVector;
         public static Vector3d operator *(Vector3d v, double d) => new Vector3d(v.X * d, v.Y * d, v.Z * d);
         public static Vector3d operator *(double d, Vector3d v) => new Vector3d(v.X * d, v.Y * d, v.Z * d);
@@ -179,7 +172,6 @@ namespace Autodesk.AutoCAD.Geometry
             var o = p.PointOnPlane;
             return new Matrix3d(new double[] { x.X, y.X, z.X, o.X, x.Y, y.Y, z.Y, o.Y, x.Z, y.Z, z.Z, o.Z, 0, 0, 0, 1 });
         }
-        public static Matrix3d PlaneToWorld(Vector3d normal) => PlaneToWorld(new Plane(Point3d.Origin, normal));
         public Point3d Apply(Point3d p)
         {
             var a = M;
@@ -221,8 +213,6 @@ namespace Autodesk.AutoCAD.Geometry
         public LineSegment3d(Point3d a, Point3d b) { StartPoint = a; EndPoint = b; }
         public double Length => StartPoint.DistanceTo(EndPoint);
         public Point3d MidPoint => StartPoint + (EndPoint - StartPoint) / 2;
-        public bool IsOn(Point3d p) => IsOn(p, Tolerance.Global);
-        public bool IsOn(Point3d p, Tolerance t) => DistanceTo(p) <= t.EqualPoint;
         public bool IsOn(Point3d p, double tol) => DistanceTo(p) <= tol;
         public double DistanceTo(Point3d p) => p.DistanceTo(GetClosestPointTo(p));
         public Point3d GetClosestPointTo(Point3d p)

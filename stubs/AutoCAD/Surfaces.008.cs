@@ -36,8 +36,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         private Entity profile, path;
         private Matrix3d moved = Matrix3d.Identity;
         public SweepOptions Options { get; private set; }
-        public Entity SweepEntity => profile;
-        public Entity PathEntity => path;
         public SweptSurface() { }
 
         public void CreateSweptSurface(Entity sweepEntity, Entity pathEntity, SweepOptions options)
