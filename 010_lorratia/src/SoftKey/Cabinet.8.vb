@@ -60,9 +60,9 @@ Partial Public Class Cabinet
         CACO_L = 0 : CACO_R = 0 : CACO_U = 0 : CACO_D = 0 : TCACO = 0 : VCACO = 0
         Array.Clear(Cut, 0, Cut.Length)
         Dim edge As Double = ComputeLeftEdgeOffset()
-        Dim w As Double = WallPanel(leftstartPoint, left_points, left_DEEP, False, True, left_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), left_kakoukong_up, left_kakoukong_lower, T_and1_left, T_and2_left, T_Hole, left_WireHole, withPins, False, CACO_L)
-        WallEnd(leftstartPoint, left_points, False, True, left_minY.Y, edge, SideLength(), True, valueU, UP_and1_Left, UP_and2_Left, True, withPins, CACO_L)
-        WallEnd(leftstartPoint, left_points, False, True, left_minY.Y, edge, SideLength(), False, valueD, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_L)
+        Dim w As Double = WallPanel(leftstartPoint, left_points, left_DEEP, False, left_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), left_kakoukong_up, left_kakoukong_lower, T_and1_left, T_and2_left, T_Hole, left_WireHole, withPins, False, CACO_L)
+        WallEnd(leftstartPoint, left_points, False, left_minY.Y, edge, SideLength(), True, valueU, UP_and1_Left, UP_and2_Left, True, withPins, CACO_L)
+        WallEnd(leftstartPoint, left_points, False, left_minY.Y, edge, SideLength(), False, valueD, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_L)
         rightstartPoint = New Point3d(leftstartPoint.X + w + PanelGap, leftstartPoint.Y, 0)
     End Sub
 
@@ -75,9 +75,9 @@ Partial Public Class Cabinet
             Dim u As List(Of Double) = Unfold(left_points, left_DEEP, False)
             rightstartPoint = New Point3d(leftstartPoint.X + u(u.Count - 1) + bw + 4 * JointOffset(), leftstartPoint.Y, 0)
         End If
-        Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, True, right_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, False, CACO_R)
-        WallEnd(rightstartPoint, right_points, False, True, right_minY.Y, edge, SideLength(), True, valueU, UP_and1_right, UP_and2_right, True, withPins, CACO_R)
-        WallEnd(rightstartPoint, right_points, False, True, right_minY.Y, edge, SideLength(), False, valueD, Lower_and1_right, Lower_and2_right, False, withPins, CACO_R)
+        Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, right_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, False, CACO_R)
+        WallEnd(rightstartPoint, right_points, False, right_minY.Y, edge, SideLength(), True, valueU, UP_and1_right, UP_and2_right, True, withPins, CACO_R)
+        WallEnd(rightstartPoint, right_points, False, right_minY.Y, edge, SideLength(), False, valueD, Lower_and1_right, Lower_and2_right, False, withPins, CACO_R)
         lowerstartPoint = New Point3d(rightstartPoint.X + w + PanelGap, rightstartPoint.Y, 0)
     End Sub
 
@@ -87,17 +87,17 @@ Partial Public Class Cabinet
     ''' </summary>
     Private Sub LowerPanel(withPins As Boolean)
         Dim edge As Double = lower()
-        Dim w As Double = WallPanel(lowerstartPoint, lower_points, lower_DEEP, True, False, lower_minX.X, edge, width1, valueL, lower_kakoukong_right, lower_kakoukong_left, V_and1_LOWER, V_and2_LOWER, V_Hole, lower_WireHole, withPins, True, CACO_D)
-        WallEnd(lowerstartPoint, lower_points, True, False, lower_minX.X, edge, width1, False, valueL, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_D)
-        WallEnd(lowerstartPoint, lower_points, True, False, lower_minX.X, edge, width1, True, valueR, Lower_and1_right, Lower_and2_right, False, withPins, CACO_D)
+        Dim w As Double = WallPanel(lowerstartPoint, lower_points, lower_DEEP, True, lower_minX.X, edge, width1, valueL, lower_kakoukong_right, lower_kakoukong_left, V_and1_LOWER, V_and2_LOWER, V_Hole, lower_WireHole, withPins, True, CACO_D)
+        WallEnd(lowerstartPoint, lower_points, True, lower_minX.X, edge, width1, False, valueL, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_D)
+        WallEnd(lowerstartPoint, lower_points, True, lower_minX.X, edge, width1, True, valueR, Lower_and1_right, Lower_and2_right, False, withPins, CACO_D)
         upperstartPoint = New Point3d(lowerstartPoint.X + w + PanelGap, lowerstartPoint.Y, 0)
     End Sub
 
     Private Sub UpperPanel(withPins As Boolean)
         Dim edge As Double = ComputeUpperEdgeOffset()
-        Dim w As Double = WallPanel(upperstartPoint, up_points, up_DEEP, True, False, up_minX.X, edge, width1, valueL, up_kakoukong_right, up_kakoukong_left, V_and1_UP, V_and2_UP, V_Hole, up_WireHole, withPins, False, CACO_U)
-        WallEnd(upperstartPoint, up_points, True, False, up_minX.X, edge, width1, False, valueL, UP_and1_Left, UP_and2_Left, True, withPins, CACO_U)
-        WallEnd(upperstartPoint, up_points, True, False, up_minX.X, edge, width1, True, valueR, UP_and1_right, UP_and2_right, True, withPins, CACO_U)
+        Dim w As Double = WallPanel(upperstartPoint, up_points, up_DEEP, True, up_minX.X, edge, width1, valueL, up_kakoukong_right, up_kakoukong_left, V_and1_UP, V_and2_UP, V_Hole, up_WireHole, withPins, False, CACO_U)
+        WallEnd(upperstartPoint, up_points, True, up_minX.X, edge, width1, False, valueL, UP_and1_Left, UP_and2_Left, True, withPins, CACO_U)
+        WallEnd(upperstartPoint, up_points, True, up_minX.X, edge, width1, True, valueR, UP_and1_right, UP_and2_right, True, withPins, CACO_U)
         BackboardPoint = New Point3d(upperstartPoint.X + w + PanelGap, upperstartPoint.Y, 0)
     End Sub
 
@@ -221,19 +221,19 @@ Partial Public Class Cabinet
                 Dim wall As Boolean = If(top, Lsaid, Rsaid) = 1
                 If Not wall AndAlso If(top, Tsaid_shang, Tsaid_xia) <> 1 Then Continue For
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_Hole, shift, 0, EndY(o, width, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_Hole, shift, 0, EndY(o, width, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
-                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, If(wall, If(top, T_and1_left, T_and1_right), T_and1_V), TBuckle1ONList, If(wall, If(top, T_and2_left, T_and2_right), T_and2_V), TBuckle2ONList, shift, 0, If(top, o.Y, o.Y - width), top, False)
+                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, If(wall, If(top, T_and1_left, T_and1_right), T_and1_V), TBuckle1ONList, If(wall, If(top, T_and2_left, T_and2_right), T_and2_V), TBuckle2ONList, shift, 0, If(top, o.Y, o.Y - width), top, False)
                 End If
             Next
             ' Vertical boards on top of it hold it with their bottom ends, so with the lower buckle.
             For Each v In T_kakoukong_UP_UP.Zip(T_kakoukong_UP_LOWER, Function(a, b) Tuple.Create(a, b, True)).Concat(T_kakoukong_LOWER_UP.Zip(T_kakoukong_LOWER_LOWER, Function(a, b) Tuple.Create(a, b, False)))
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, V_Hole, shift, 0, o.Y - (v.Item1 + v.Item2) / 2)
+                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, V_Hole, shift, 0, o.Y - (v.Item1 + v.Item2) / 2)
                 Else
-                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_and1_V, VBuckle1ONList_T, T_and2_V, VBuckle2ONList_T, 0, 0, o.Y - v.Item2, False, v.Item3)
+                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_and1_V, VBuckle1ONList_T, T_and2_V, VBuckle2ONList_T, 0, 0, o.Y - v.Item2, False, v.Item3)
                 End If
-                WireHoles(tr, btr, o, T_points, T_DEEP, True, False, T_minX.X, T_WireHole, 0, o.Y - v.Item1, True)
+                WireHoles(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_WireHole, 0, o.Y - v.Item1, True)
             Next
             tr.Commit()
             transversestartPoint = New Point3d(o.X + w + PanelGap, o.Y, 0)
@@ -260,18 +260,18 @@ Partial Public Class Cabinet
                 Dim wall As Boolean = If(top, Usaid, Dsaid) = 1
                 If Not wall AndAlso If(top, Vsaid_shang, Vsaid_xia) <> 1 Then Continue For
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, V_Hole, shift, 0, EndY(o, height, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                    Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, V_Hole, shift, 0, EndY(o, height, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
-                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, If(wall, If(top, V_and1_UP, V_and1_LOWER), T_and1_V), VBuckle1ONList, If(wall, If(top, V_and2_UP, V_and2_LOWER), T_and2_V), VBuckle2ONList, shift, 0, If(top, o.Y, o.Y - height), top, Not top)
+                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, If(wall, If(top, V_and1_UP, V_and1_LOWER), T_and1_V), VBuckle1ONList, If(wall, If(top, V_and2_UP, V_and2_LOWER), T_and2_V), VBuckle2ONList, shift, 0, If(top, o.Y, o.Y - height), top, Not top)
                 End If
             Next
             For Each t In V_kakoukong_left_UP.Zip(V_kakoukong_left_LOWER, Function(a, b) Tuple.Create(a, b)).Concat(V_kakoukong_right_UP.Zip(V_kakoukong_right_LOWER, Function(a, b) Tuple.Create(a, b)))
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, T_Hole, shift, 0, o.Y - (t.Item1 + t.Item2) / 2)
+                    Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, T_Hole, shift, 0, o.Y - (t.Item1 + t.Item2) / 2)
                 Else
-                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, T_and1_V, TBuckle1ONList_V, T_and2_V, TBuckle2ONList_V, 0, 0, o.Y - t.Item2, False, False)
+                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, T_and1_V, TBuckle1ONList_V, T_and2_V, TBuckle2ONList_V, 0, 0, o.Y - t.Item2, False, False)
                 End If
-                WireHoles(tr, btr, o, V_points, V_DEEP, False, True, V_minY.Y, V_WireHole, 0, o.Y - t.Item2, False)
+                WireHoles(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, V_WireHole, 0, o.Y - t.Item2, False)
             Next
             tr.Commit()
             VerticalstartPoint = New Point3d(o.X + w + PanelGap, o.Y, 0)
@@ -323,7 +323,7 @@ Partial Public Class Cabinet
     ''' (signed along the section's X or Y, so a flange walked towards the face gives its bends negated).
     ''' The boards' slots take the lower buckle on the bottom wall (lower).
     ''' </summary>
-    Private Function WallPanel(o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, edge As Double, length As Double, inner As Double, hi As List(Of Double), lo As List(Of Double), and1 As List(Of Double), and2 As List(Of Double), holes As List(Of Double), wires As List(Of obmelia.PrileNor.WireHole), withPins As Boolean, lower As Boolean, ByRef count As Double) As Double
+    Private Function WallPanel(o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, edge As Double, length As Double, inner As Double, hi As List(Of Double), lo As List(Of Double), and1 As List(Of Double), and2 As List(Of Double), holes As List(Of Double), wires As List(Of obmelia.PrileNor.WireHole), withPins As Boolean, lower As Boolean, ByRef count As Double) As Double
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
             Dim w As Double = DrawPanel(tr, btr, o, pts, deep, swap, length, True)
@@ -331,11 +331,11 @@ Partial Public Class Cabinet
             For j As Integer = 0 To Math.Min(hi.Count, lo.Count) - 1
                 Dim y0 As Double = bottom + inner + Math.Min(hi(j), lo(j))
                 If withPins Then
-                    Pins(tr, btr, o, pts, Nothing, swap, alongY, depthMin, holes, 0, -edge, y0 + Math.Abs(hi(j) - lo(j)) / 2)
+                    Pins(tr, btr, o, pts, Nothing, swap, depthMin, holes, 0, -edge, y0 + Math.Abs(hi(j) - lo(j)) / 2)
                 Else
-                    count += Slots(tr, btr, o, pts, Nothing, swap, alongY, depthMin, and1, If(alongY, TBuckle1ONList, VBuckle1ONList), and2, If(alongY, TBuckle2ONList, VBuckle2ONList), 0, -edge, y0, False, lower)
+                    count += Slots(tr, btr, o, pts, Nothing, swap, depthMin, and1, If(swap, VBuckle1ONList, TBuckle1ONList), and2, If(swap, VBuckle2ONList, TBuckle2ONList), 0, -edge, y0, False, lower)
                 End If
-                WireHoles(tr, btr, o, pts, Nothing, swap, alongY, depthMin, wires, -edge, y0, False)
+                WireHoles(tr, btr, o, pts, Nothing, swap, depthMin, wires, -edge, y0, False)
             Next
             tr.Commit()
             Return w
@@ -349,13 +349,13 @@ Partial Public Class Cabinet
     ''' with the lower buckle at the bottom wall's corners. With Page5/@RM, pin holes (T_Hole, as on the
     ''' side walls) at the middle of the wall across.
     ''' </summary>
-    Private Sub WallEnd(o As Point3d, pts As List(Of Point3d), swap As Boolean, alongY As Boolean, depthMin As Double, edge As Double, length As Double, top As Boolean, across As Double, and1 As List(Of Double), and2 As List(Of Double), upper As Boolean, withPins As Boolean, ByRef count As Double)
+    Private Sub WallEnd(o As Point3d, pts As List(Of Point3d), swap As Boolean, depthMin As Double, edge As Double, length As Double, top As Boolean, across As Double, and1 As List(Of Double), and2 As List(Of Double), upper As Boolean, withPins As Boolean, ByRef count As Double)
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
             If withPins Then
-                Pins(tr, btr, o, pts, Nothing, swap, alongY, depthMin, T_Hole, 0, -edge, If(top, o.Y - across / 2, o.Y - length + across / 2))
+                Pins(tr, btr, o, pts, Nothing, swap, depthMin, T_Hole, 0, -edge, If(top, o.Y - across / 2, o.Y - length + across / 2))
             Else
-                count += Slots(tr, btr, o, pts, Nothing, swap, alongY, depthMin, and1, If(upper, UPBuckle1ONList, LoBuckle1ONList), and2, If(upper, UPBuckle2ONList, LoBuckle2ONList), 0, -edge, If(top, o.Y, o.Y - length), top, Not upper)
+                count += Slots(tr, btr, o, pts, Nothing, swap, depthMin, and1, If(upper, UPBuckle1ONList, LoBuckle1ONList), and2, If(upper, UPBuckle2ONList, LoBuckle2ONList), 0, -edge, If(top, o.Y, o.Y - length), top, Not upper)
             End If
             tr.Commit()
         End Using
@@ -389,15 +389,15 @@ Partial Public Class Cabinet
     ''' this panel's frame), each Width long along the depth (ending at the position, or starting there
     ''' when the buckle is turned) and high across the panel from y0. Returns how many were cut.
     ''' </summary>
-    Private Function BoardSlots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, idx As List(Of Double), pos As List(Of Double), posShift As Double, xShift As Double, slotW As Double, turned As String, y0 As Double, high As Double) As Double
+    Private Function BoardSlots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, idx As List(Of Double), pos As List(Of Double), posShift As Double, xShift As Double, slotW As Double, turned As String, y0 As Double, high As Double) As Double
         Dim n As Double = 0
         If idx Is Nothing Then Return 0
         For Each k As Double In idx
             If k < 0 OrElse k >= pos.Count Then Continue For
             Dim p As Double = depthMin + pos(CInt(k)) + posShift
             Dim a As Double = If(CBool(turned), p, p - slotW)
-            Dim u0 As Double = UAt(pts, deep, swap, alongY, a)
-            Dim u1 As Double = UAt(pts, deep, swap, alongY, a + slotW)
+            Dim u0 As Double = UAt(pts, deep, swap, a)
+            Dim u1 As Double = UAt(pts, deep, swap, a + slotW)
             If Double.IsNaN(u0) OrElse Double.IsNaN(u1) Then Continue For
             AddRect(tr, btr, o.X + Math.Min(u0, u1) + xShift, y0, Math.Abs(u1 - u0), high, acColor_KKK, layerName1)
             n += 1
@@ -410,18 +410,18 @@ Partial Public Class Cabinet
     ''' it, or below it when down. Counted for box() under the buckle (the lower one with lower); returns
     ''' how many were cut.
     ''' </summary>
-    Private Function Slots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), posShift As Double, xShift As Double, ref As Double, down As Boolean, lower As Boolean) As Double
-        Dim n1 As Double = BoardSlots(tr, btr, o, pts, deep, swap, alongY, depthMin, idx1, pos1, posShift, xShift, Buckle1_Width, Buckle1J_direction, If(down, ref - KaWei1 - Buckle1_kong, ref + KaWei1), Buckle1_kong)
-        Dim n2 As Double = BoardSlots(tr, btr, o, pts, deep, swap, alongY, depthMin, idx2, pos2, posShift, xShift, Buckle2_Width, Buckle2J_direction, If(down, ref - KaWei2 - Buckle2_kong, ref + KaWei2), Buckle2_kong)
+    Private Function Slots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), posShift As Double, xShift As Double, ref As Double, down As Boolean, lower As Boolean) As Double
+        Dim n1 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx1, pos1, posShift, xShift, Buckle1_Width, Buckle1J_direction, If(down, ref - KaWei1 - Buckle1_kong, ref + KaWei1), Buckle1_kong)
+        Dim n2 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx2, pos2, posShift, xShift, Buckle2_Width, Buckle2J_direction, If(down, ref - KaWei2 - Buckle2_kong, ref + KaWei2), Buckle2_kong)
         Cut(If(lower, 1, 0)) += n1
         Cut(If(lower, 3, 2)) += n2
         Return n1 + n2
     End Function
 
     ''' <summary>Pin holes (销孔, diameter Page5/Hole/@D) at the hole positions, on the line y.</summary>
-    Private Sub Pins(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, holes As List(Of Double), posShift As Double, xShift As Double, y As Double)
+    Private Sub Pins(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, holes As List(Of Double), posShift As Double, xShift As Double, y As Double)
         For Each h As Double In holes
-            Dim x As Double = UAt(pts, deep, swap, alongY, depthMin + h + posShift)
+            Dim x As Double = UAt(pts, deep, swap, depthMin + h + posShift)
             If Double.IsNaN(x) Then Continue For
             Append(tr, btr, New Circle(New Point3d(o.X + x + xShift, y, 0), Vector3d.ZAxis, hole_D / 2), acColor_KKK, layerName1)
         Next
@@ -432,10 +432,10 @@ Partial Public Class Cabinet
     ''' from depthMin, across from its face at y0 (upwards, or downwards when down); round ones (shape 0)
     ''' as circles W across, the others as rectangles.
     ''' </summary>
-    Private Sub WireHoles(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, depthMin As Double, wires As List(Of obmelia.PrileNor.WireHole), xShift As Double, y0 As Double, down As Boolean)
+    Private Sub WireHoles(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, wires As List(Of obmelia.PrileNor.WireHole), xShift As Double, y0 As Double, down As Boolean)
         For Each wh In wires
-            Dim u0 As Double = UAt(pts, deep, swap, alongY, depthMin + wh.X)
-            Dim u1 As Double = UAt(pts, deep, swap, alongY, depthMin + wh.X + wh.W)
+            Dim u0 As Double = UAt(pts, deep, swap, depthMin + wh.X)
+            Dim u1 As Double = UAt(pts, deep, swap, depthMin + wh.X + wh.W)
             If Double.IsNaN(u0) OrElse Double.IsNaN(u1) Then Continue For
             Dim x As Double = o.X + Math.Min(u0, u1) + xShift
             Dim y As Double = If(down, y0 - wh.Y - wh.H, y0 + wh.Y)
@@ -614,15 +614,15 @@ Partial Public Class Cabinet
 
     ''' <summary>
     ''' The unfolded position of the depth coordinate p on the first section segment running along the depth
-    ''' (Y or X) that holds it, or NaN. With deep it counts the bend offsets as Unfold does; without, the
+    ''' (Y, or X for the swapped sections) that holds it, or NaN. With deep it counts the bend offsets as Unfold does; without, the
     ''' plain length along the section.
     ''' </summary>
-    Private Function UAt(pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, alongY As Boolean, p As Double) As Double
+    Private Function UAt(pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, p As Double) As Double
         Dim run As Double = 0
         For i As Integer = 1 To pts.Count - 1
-            Dim a As Double = If(alongY, pts(i - 1).Y, pts(i - 1).X)
-            Dim b As Double = If(alongY, pts(i).Y, pts(i).X)
-            Dim across As Double = If(alongY, pts(i).X - pts(i - 1).X, pts(i).Y - pts(i - 1).Y)
+            Dim a As Double = If(swap, pts(i - 1).X, pts(i - 1).Y)
+            Dim b As Double = If(swap, pts(i).X, pts(i).Y)
+            Dim across As Double = If(swap, pts(i).Y - pts(i - 1).Y, pts(i).X - pts(i - 1).X)
             Dim start As Double = run
             If deep IsNot Nothing Then start += BendOffset(pts, deep, swap, i - 1)
             If Math.Abs(across) < valueRCha AndAlso p >= Math.Min(a, b) AndAlso p <= Math.Max(a, b) Then Return start + Math.Abs(p - a)
