@@ -73,7 +73,7 @@ Partial Public Class Cabinet
             Dim bw, bh, btop As Double
             BackSize(bw, bh, btop)
             Dim u As List(Of Double) = Unfold(left_points, left_DEEP, False)
-            rightstartPoint = New Point3d(leftstartPoint.X + u(u.Count - 1) + bw + 4 * JointOffset(), leftstartPoint.Y, 0)
+            rightstartPoint = New Point3d(leftstartPoint.X + u(u.Count - 1) + bw + 4 * ConcaveOffset(BaseOffset), leftstartPoint.Y, 0)
         End If
         Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, right_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, False, CACO_R)
         WallEnd(rightstartPoint, right_points, False, right_minY.Y, edge, SideLength(), True, valueU, UP_and1_right, UP_and2_right, True, withPins, CACO_R)
@@ -163,7 +163,7 @@ Partial Public Class Cabinet
     ''' and close round the back here.
     ''' </summary>
     Private Sub JoinSides(w As Double, h As Double, top As Double)
-        Dim off As Double = JointOffset()
+        Dim off As Double = ConcaveOffset(BaseOffset)
         Dim u As List(Of Double) = Unfold(left_points, left_DEEP, False)
         Dim xL As Double = leftstartPoint.X + u(u.Count - 1)
         Dim xR As Double = rightstartPoint.X
@@ -195,10 +195,10 @@ Partial Public Class Cabinet
         Return height1
     End Function
 
-    ''' <summary>The bend offset at a 左右一体 joint: a side wall's concave bend, as BendOffset gives it.</summary>
-    Private Function JointOffset() As Double
+    ''' <summary>The groove offset of a concave square bend h deep (BendOffset's; at a 左右一体 joint h is BaseOffset).</summary>
+    Private Function ConcaveOffset(h As Double) As Double
         If Material304 = True Then Return F6TextBox27
-        Return Thickness - BaseOffset
+        Return Thickness - h
     End Function
 
     ''' <summary>
@@ -597,8 +597,7 @@ Partial Public Class Cabinet
             If i = d.position Then h = BaseOffset + d.value
         Next
         If turn > 0 Xor swap Then Return -h
-        If Material304 = True Then Return F6TextBox27
-        Return Thickness - h
+        Return ConcaveOffset(h)
     End Function
 
     ''' <summary>+1 for a square counter-clockwise bend at point i, -1 for a clockwise one, 0 otherwise.</summary>
