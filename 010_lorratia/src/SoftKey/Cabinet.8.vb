@@ -220,10 +220,11 @@ Partial Public Class Cabinet
             For Each top As Boolean In {True, False}
                 Dim wall As Boolean = If(top, Lsaid, Rsaid) = 1
                 If Not wall AndAlso If(top, Tsaid_shang, Tsaid_xia) <> 1 Then Continue For
+                Dim ref As Double = If(top, o.Y, o.Y - width)
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_Hole, shift, 0, EndY(o, width, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_Hole, shift, 0, SlotY(ref, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
-                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, If(wall, If(top, T_and1_left, T_and1_right), T_and1_V), TBuckle1ONList, If(wall, If(top, T_and2_left, T_and2_right), T_and2_V), TBuckle2ONList, shift, 0, If(top, o.Y, o.Y - width), top, False)
+                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, If(wall, If(top, T_and1_left, T_and1_right), T_and1_V), TBuckle1ONList, If(wall, If(top, T_and2_left, T_and2_right), T_and2_V), TBuckle2ONList, shift, 0, ref, top, False)
                 End If
             Next
             ' Vertical boards on top of it hold it with their bottom ends, so with the lower buckle.
@@ -259,10 +260,11 @@ Partial Public Class Cabinet
             For Each top As Boolean In {True, False}
                 Dim wall As Boolean = If(top, Usaid, Dsaid) = 1
                 If Not wall AndAlso If(top, Vsaid_shang, Vsaid_xia) <> 1 Then Continue For
+                Dim ref As Double = If(top, o.Y, o.Y - height)
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, V_Hole, shift, 0, EndY(o, height, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                    Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, V_Hole, shift, 0, SlotY(ref, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
-                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, If(wall, If(top, V_and1_UP, V_and1_LOWER), T_and1_V), VBuckle1ONList, If(wall, If(top, V_and2_UP, V_and2_LOWER), T_and2_V), VBuckle2ONList, shift, 0, If(top, o.Y, o.Y - height), top, Not top)
+                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, If(wall, If(top, V_and1_UP, V_and1_LOWER), T_and1_V), VBuckle1ONList, If(wall, If(top, V_and2_UP, V_and2_LOWER), T_and2_V), VBuckle2ONList, shift, 0, ref, top, Not top)
                 End If
             Next
             For Each t In V_kakoukong_left_UP.Zip(V_kakoukong_left_LOWER, Function(a, b) Tuple.Create(a, b)).Concat(V_kakoukong_right_UP.Zip(V_kakoukong_right_LOWER, Function(a, b) Tuple.Create(a, b)))
@@ -379,9 +381,9 @@ Partial Public Class Cabinet
         Return a
     End Function
 
-    ''' <summary>The lower edge of a slot KaWei in from the top or the bottom end of a panel.</summary>
-    Private Function EndY(o As Point3d, length As Double, top As Boolean, kaWei As Double, high As Double) As Double
-        Return If(top, o.Y - kaWei - high, o.Y - length + kaWei)
+    ''' <summary>The lower edge of a slot high across and kaWei in from the line ref: above it, or below it when down.</summary>
+    Private Function SlotY(ref As Double, down As Boolean, kaWei As Double, high As Double) As Double
+        Return If(down, ref - kaWei - high, ref + kaWei)
     End Function
 
     ''' <summary>
@@ -411,8 +413,8 @@ Partial Public Class Cabinet
     ''' how many were cut.
     ''' </summary>
     Private Function Slots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), posShift As Double, xShift As Double, ref As Double, down As Boolean, lower As Boolean) As Double
-        Dim n1 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx1, pos1, posShift, xShift, Buckle1_Width, Buckle1J_direction, If(down, ref - KaWei1 - Buckle1_kong, ref + KaWei1), Buckle1_kong)
-        Dim n2 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx2, pos2, posShift, xShift, Buckle2_Width, Buckle2J_direction, If(down, ref - KaWei2 - Buckle2_kong, ref + KaWei2), Buckle2_kong)
+        Dim n1 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx1, pos1, posShift, xShift, Buckle1_Width, Buckle1J_direction, SlotY(ref, down, KaWei1, Buckle1_kong), Buckle1_kong)
+        Dim n2 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx2, pos2, posShift, xShift, Buckle2_Width, Buckle2J_direction, SlotY(ref, down, KaWei2, Buckle2_kong), Buckle2_kong)
         Cut(If(lower, 1, 0)) += n1
         Cut(If(lower, 3, 2)) += n2
         Return n1 + n2
