@@ -57,12 +57,11 @@ Partial Public Class Cabinet
         textstart_Y = leftstartPoint.Y
         DvalueY = leftstartPoint.Y - height1
         maxBOX1 = leftstartPoint.X
-        CACO_L = 0 : CACO_R = 0 : CACO_U = 0 : CACO_D = 0 : TCACO = 0 : VCACO = 0
         Array.Clear(Cut, 0, Cut.Length)
         Dim edge As Double = ComputeLeftEdgeOffset()
-        Dim w As Double = WallPanel(leftstartPoint, left_points, left_DEEP, False, left_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), left_kakoukong_up, left_kakoukong_lower, T_and1_left, T_and2_left, T_Hole, left_WireHole, withPins, False, CACO_L)
-        WallEnd(leftstartPoint, left_points, False, left_minY.Y, edge, SideLength(), True, valueU, UP_and1_Left, UP_and2_Left, True, withPins, CACO_L)
-        WallEnd(leftstartPoint, left_points, False, left_minY.Y, edge, SideLength(), False, valueD, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_L)
+        Dim w As Double = WallPanel(leftstartPoint, left_points, left_DEEP, False, left_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), left_kakoukong_up, left_kakoukong_lower, T_and1_left, T_and2_left, T_Hole, left_WireHole, withPins, False)
+        WallEnd(leftstartPoint, left_points, False, left_minY.Y, edge, SideLength(), True, valueU, UP_and1_Left, UP_and2_Left, True, withPins)
+        WallEnd(leftstartPoint, left_points, False, left_minY.Y, edge, SideLength(), False, valueD, Lower_and1_Left, Lower_and2_Left, False, withPins)
         rightstartPoint = New Point3d(leftstartPoint.X + w + PanelGap, leftstartPoint.Y, 0)
     End Sub
 
@@ -75,9 +74,9 @@ Partial Public Class Cabinet
             Dim u As List(Of Double) = Unfold(left_points, left_DEEP, False)
             rightstartPoint = New Point3d(leftstartPoint.X + u(u.Count - 1) + bw + 4 * ConcaveOffset(BaseOffset), leftstartPoint.Y, 0)
         End If
-        Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, right_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, False, CACO_R)
-        WallEnd(rightstartPoint, right_points, False, right_minY.Y, edge, SideLength(), True, valueU, UP_and1_right, UP_and2_right, True, withPins, CACO_R)
-        WallEnd(rightstartPoint, right_points, False, right_minY.Y, edge, SideLength(), False, valueD, Lower_and1_right, Lower_and2_right, False, withPins, CACO_R)
+        Dim w As Double = WallPanel(rightstartPoint, right_points, right_DEEP, False, right_minY.Y, edge, SideLength(), If(F2checkbox13 = True, 0.0, valueD), right_kakoukong_up, right_kakoukong_lower, T_and1_right, T_and2_right, T_Hole, right_WireHole, withPins, False)
+        WallEnd(rightstartPoint, right_points, False, right_minY.Y, edge, SideLength(), True, valueU, UP_and1_right, UP_and2_right, True, withPins)
+        WallEnd(rightstartPoint, right_points, False, right_minY.Y, edge, SideLength(), False, valueD, Lower_and1_right, Lower_and2_right, False, withPins)
         lowerstartPoint = New Point3d(rightstartPoint.X + w + PanelGap, rightstartPoint.Y, 0)
     End Sub
 
@@ -87,17 +86,17 @@ Partial Public Class Cabinet
     ''' </summary>
     Private Sub LowerPanel(withPins As Boolean)
         Dim edge As Double = lower()
-        Dim w As Double = WallPanel(lowerstartPoint, lower_points, lower_DEEP, True, lower_minX.X, edge, width1, valueL, lower_kakoukong_right, lower_kakoukong_left, V_and1_LOWER, V_and2_LOWER, V_Hole, lower_WireHole, withPins, True, CACO_D)
-        WallEnd(lowerstartPoint, lower_points, True, lower_minX.X, edge, width1, False, valueL, Lower_and1_Left, Lower_and2_Left, False, withPins, CACO_D)
-        WallEnd(lowerstartPoint, lower_points, True, lower_minX.X, edge, width1, True, valueR, Lower_and1_right, Lower_and2_right, False, withPins, CACO_D)
+        Dim w As Double = WallPanel(lowerstartPoint, lower_points, lower_DEEP, True, lower_minX.X, edge, width1, valueL, lower_kakoukong_right, lower_kakoukong_left, V_and1_LOWER, V_and2_LOWER, V_Hole, lower_WireHole, withPins, True)
+        WallEnd(lowerstartPoint, lower_points, True, lower_minX.X, edge, width1, False, valueL, Lower_and1_Left, Lower_and2_Left, False, withPins)
+        WallEnd(lowerstartPoint, lower_points, True, lower_minX.X, edge, width1, True, valueR, Lower_and1_right, Lower_and2_right, False, withPins)
         upperstartPoint = New Point3d(lowerstartPoint.X + w + PanelGap, lowerstartPoint.Y, 0)
     End Sub
 
     Private Sub UpperPanel(withPins As Boolean)
         Dim edge As Double = ComputeUpperEdgeOffset()
-        Dim w As Double = WallPanel(upperstartPoint, up_points, up_DEEP, True, up_minX.X, edge, width1, valueL, up_kakoukong_right, up_kakoukong_left, V_and1_UP, V_and2_UP, V_Hole, up_WireHole, withPins, False, CACO_U)
-        WallEnd(upperstartPoint, up_points, True, up_minX.X, edge, width1, False, valueL, UP_and1_Left, UP_and2_Left, True, withPins, CACO_U)
-        WallEnd(upperstartPoint, up_points, True, up_minX.X, edge, width1, True, valueR, UP_and1_right, UP_and2_right, True, withPins, CACO_U)
+        Dim w As Double = WallPanel(upperstartPoint, up_points, up_DEEP, True, up_minX.X, edge, width1, valueL, up_kakoukong_right, up_kakoukong_left, V_and1_UP, V_and2_UP, V_Hole, up_WireHole, withPins, False)
+        WallEnd(upperstartPoint, up_points, True, up_minX.X, edge, width1, False, valueL, UP_and1_Left, UP_and2_Left, True, withPins)
+        WallEnd(upperstartPoint, up_points, True, up_minX.X, edge, width1, True, valueR, UP_and1_right, UP_and2_right, True, withPins)
         BackboardPoint = New Point3d(upperstartPoint.X + w + PanelGap, upperstartPoint.Y, 0)
     End Sub
 
@@ -224,7 +223,7 @@ Partial Public Class Cabinet
                 If F5Checkbox3 = True Then
                     Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_Hole, shift, 0, SlotY(ref, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
-                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, If(wall, If(top, T_and1_left, T_and1_right), T_and1_V), TBuckle1ONList, If(wall, If(top, T_and2_left, T_and2_right), T_and2_V), TBuckle2ONList, shift, 0, ref, top, False)
+                    Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, If(wall, If(top, T_and1_left, T_and1_right), T_and1_V), TBuckle1ONList, If(wall, If(top, T_and2_left, T_and2_right), T_and2_V), TBuckle2ONList, shift, 0, ref, top, False)
                 End If
             Next
             ' Vertical boards on top of it hold it with their bottom ends, so with the lower buckle.
@@ -232,7 +231,7 @@ Partial Public Class Cabinet
                 If F5Checkbox3 = True Then
                     Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, V_Hole, shift, 0, o.Y - (v.Item1 + v.Item2) / 2)
                 Else
-                    TCACO += Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_and1_V, VBuckle1ONList_T, T_and2_V, VBuckle2ONList_T, 0, 0, o.Y - v.Item2, False, v.Item3)
+                    Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_and1_V, VBuckle1ONList_T, T_and2_V, VBuckle2ONList_T, 0, 0, o.Y - v.Item2, False, v.Item3)
                 End If
                 WireHoles(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_WireHole, 0, o.Y - v.Item1, True)
             Next
@@ -264,14 +263,14 @@ Partial Public Class Cabinet
                 If F5Checkbox3 = True Then
                     Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, V_Hole, shift, 0, SlotY(ref, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
-                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, If(wall, If(top, V_and1_UP, V_and1_LOWER), T_and1_V), VBuckle1ONList, If(wall, If(top, V_and2_UP, V_and2_LOWER), T_and2_V), VBuckle2ONList, shift, 0, ref, top, Not top)
+                    Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, If(wall, If(top, V_and1_UP, V_and1_LOWER), T_and1_V), VBuckle1ONList, If(wall, If(top, V_and2_UP, V_and2_LOWER), T_and2_V), VBuckle2ONList, shift, 0, ref, top, Not top)
                 End If
             Next
             For Each t In V_kakoukong_left_UP.Zip(V_kakoukong_left_LOWER, Function(a, b) Tuple.Create(a, b)).Concat(V_kakoukong_right_UP.Zip(V_kakoukong_right_LOWER, Function(a, b) Tuple.Create(a, b)))
                 If F5Checkbox3 = True Then
                     Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, T_Hole, shift, 0, o.Y - (t.Item1 + t.Item2) / 2)
                 Else
-                    VCACO += Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, T_and1_V, TBuckle1ONList_V, T_and2_V, TBuckle2ONList_V, 0, 0, o.Y - t.Item2, False, False)
+                    Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, T_and1_V, TBuckle1ONList_V, T_and2_V, TBuckle2ONList_V, 0, 0, o.Y - t.Item2, False, False)
                 End If
                 WireHoles(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, V_WireHole, 0, o.Y - t.Item2, False)
             Next
@@ -312,7 +311,6 @@ Partial Public Class Cabinet
                 note.Contents = "数量: " & Cut(k)
                 Append(tr, btr, note, acColor_BQ, layerName4)
                 x += maxX - minX + PanelGap
-                Tbox2end = x
             Next
             tr.Commit()
         End Using
@@ -325,7 +323,7 @@ Partial Public Class Cabinet
     ''' (signed along the section's X or Y, so a flange walked towards the face gives its bends negated).
     ''' The boards' slots take the lower buckle on the bottom wall (lower).
     ''' </summary>
-    Private Function WallPanel(o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, edge As Double, length As Double, inner As Double, hi As List(Of Double), lo As List(Of Double), and1 As List(Of Double), and2 As List(Of Double), holes As List(Of Double), wires As List(Of obmelia.PrileNor.WireHole), withPins As Boolean, lower As Boolean, ByRef count As Double) As Double
+    Private Function WallPanel(o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, edge As Double, length As Double, inner As Double, hi As List(Of Double), lo As List(Of Double), and1 As List(Of Double), and2 As List(Of Double), holes As List(Of Double), wires As List(Of obmelia.PrileNor.WireHole), withPins As Boolean, lower As Boolean) As Double
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
             Dim w As Double = DrawPanel(tr, btr, o, pts, deep, swap, length, True)
@@ -335,7 +333,7 @@ Partial Public Class Cabinet
                 If withPins Then
                     Pins(tr, btr, o, pts, Nothing, swap, depthMin, holes, 0, -edge, y0 + Math.Abs(hi(j) - lo(j)) / 2)
                 Else
-                    count += Slots(tr, btr, o, pts, Nothing, swap, depthMin, and1, If(swap, VBuckle1ONList, TBuckle1ONList), and2, If(swap, VBuckle2ONList, TBuckle2ONList), 0, -edge, y0, False, lower)
+                    Slots(tr, btr, o, pts, Nothing, swap, depthMin, and1, If(swap, VBuckle1ONList, TBuckle1ONList), and2, If(swap, VBuckle2ONList, TBuckle2ONList), 0, -edge, y0, False, lower)
                 End If
                 WireHoles(tr, btr, o, pts, Nothing, swap, depthMin, wires, -edge, y0, False)
             Next
@@ -351,13 +349,13 @@ Partial Public Class Cabinet
     ''' with the lower buckle at the bottom wall's corners. With Page5/@RM, pin holes (T_Hole, as on the
     ''' side walls) at the middle of the wall across.
     ''' </summary>
-    Private Sub WallEnd(o As Point3d, pts As List(Of Point3d), swap As Boolean, depthMin As Double, edge As Double, length As Double, top As Boolean, across As Double, and1 As List(Of Double), and2 As List(Of Double), upper As Boolean, withPins As Boolean, ByRef count As Double)
+    Private Sub WallEnd(o As Point3d, pts As List(Of Point3d), swap As Boolean, depthMin As Double, edge As Double, length As Double, top As Boolean, across As Double, and1 As List(Of Double), and2 As List(Of Double), upper As Boolean, withPins As Boolean)
         Using tr As Transaction = StartDrawing()
             Dim btr As BlockTableRecord = ModelSpace(tr)
             If withPins Then
                 Pins(tr, btr, o, pts, Nothing, swap, depthMin, T_Hole, 0, -edge, If(top, o.Y - across / 2, o.Y - length + across / 2))
             Else
-                count += Slots(tr, btr, o, pts, Nothing, swap, depthMin, and1, If(upper, UPBuckle1ONList, LoBuckle1ONList), and2, If(upper, UPBuckle2ONList, LoBuckle2ONList), 0, -edge, If(top, o.Y, o.Y - length), top, Not upper)
+                Slots(tr, btr, o, pts, Nothing, swap, depthMin, and1, If(upper, UPBuckle1ONList, LoBuckle1ONList), and2, If(upper, UPBuckle2ONList, LoBuckle2ONList), 0, -edge, If(top, o.Y, o.Y - length), top, Not upper)
             End If
             tr.Commit()
         End Using
@@ -409,16 +407,14 @@ Partial Public Class Cabinet
 
     ''' <summary>
     ''' The slots of both buckles (their own indices and positions), KaWei in from the line ref: above
-    ''' it, or below it when down. Counted for box() under the buckle (the lower one with lower); returns
-    ''' how many were cut.
+    ''' it, or below it when down. Counted for box() under the buckle (the lower one with lower).
     ''' </summary>
-    Private Function Slots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), posShift As Double, xShift As Double, ref As Double, down As Boolean, lower As Boolean) As Double
+    Private Sub Slots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), posShift As Double, xShift As Double, ref As Double, down As Boolean, lower As Boolean)
         Dim n1 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx1, pos1, posShift, xShift, Buckle1_Width, Buckle1J_direction, SlotY(ref, down, KaWei1, Buckle1_kong), Buckle1_kong)
         Dim n2 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx2, pos2, posShift, xShift, Buckle2_Width, Buckle2J_direction, SlotY(ref, down, KaWei2, Buckle2_kong), Buckle2_kong)
         Cut(If(lower, 1, 0)) += n1
         Cut(If(lower, 3, 2)) += n2
-        Return n1 + n2
-    End Function
+    End Sub
 
     ''' <summary>Pin holes (销孔, diameter Page5/Hole/@D) at the hole positions, on the line y.</summary>
     Private Sub Pins(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, holes As List(Of Double), posShift As Double, xShift As Double, y As Double)
