@@ -6,8 +6,7 @@ Public Class UsageCounter
         End If
     End Sub
     Private Function writenum(num As Double, KeyPath As String, mD8 As SoftKey.CabinetDefaults) As Boolean
-        Dim data As Byte() = Enumerable.Repeat(CByte(&HFF), 14).ToArray()
-        System.Text.Encoding.Unicode.GetBytes(CStr(num)).CopyTo(data, 0)
+        Dim data As Byte() = System.Text.Encoding.Unicode.GetBytes(CStr(num))
         mD8.WriteEprom(data, 0UI, CUInt(data.Length), "FFFFFFFF", "FFFFFFFF", KeyPath)
     End Function
     Private Function readnum(KeyPath As String, mD8 As SoftKey.CabinetDefaults) As Double
