@@ -8,8 +8,8 @@ Public Class BoxTests
     ''' <summary>Draws Page19's tray (300 x 200, CC 1, the corner radius and fold depths given) at 0,0 and returns the box.</summary>
     Private Shared Function Tray(db As Database, r As String, ParamArray depths As String()) As Box
         Dim box As New Box
-        WithSettings(<Page19 EX="0" R=<%= r %> Length="300" Width="200" Value1=<%= depths(0) %> Value2=<%= depths(1) %>
-                         Value3=<%= depths(2) %> Value4=<%= depths(3) %> Type="0" Thickness="1" CC="1"/>, AddressOf box.startRun)
+        WithSettings(Defaults(<Page19 EX="0" R=<%= r %> Length="300" Width="200" Value1=<%= depths(0) %> Value2=<%= depths(1) %>
+                                  Value3=<%= depths(2) %> Value4=<%= depths(3) %> Type="0" Thickness="1" CC="1"/>), AddressOf box.startRun)
         Return box
     End Function
 
@@ -61,8 +61,8 @@ Public Class BoxTests
     <Fact>
     Public Sub The_size_table_draws_a_tray_per_row_until_a_row_with_text()
         Dim db = NewDrawing("0,0")
-        Dim table = Path.Combine(Path.GetDirectoryName(GetType(BoxTests).Assembly.Location), "boxes.xlsx")
-        WithSettings(<Page19 EX="1" Path=<%= table %>/>, AddressOf New Box().startRun)
+        Dim table = Path.Combine(Dir, "boxes.xlsx")
+        WithSettings(Defaults(<Page19 EX="1" Path=<%= table %>/>), AddressOf New Box().startRun)
         Dim labels = All(Of MText)(db).OrderBy(Function(t) t.Location.X).ToList()
         Assert.Equal({"A1", "A2"}, labels.Select(Function(t) t.Contents))
         Assert.Equal(New Point3d(600, 0, 0), labels(1).Location)   ' the next tray two of the first one's lengths on

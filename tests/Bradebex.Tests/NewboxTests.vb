@@ -27,7 +27,7 @@ Public Class NewboxTests
         Dim said As New IO.StringWriter, before = Autodesk.AutoCAD.StandIn.Host.Output
         Autodesk.AutoCAD.StandIn.Host.Output = said
         Try
-            WithSettings(<Page26/>, AddressOf New Newbox().BoxstartRun)
+            WithSettings(Defaults(<Page26/>), AddressOf New Newbox().BoxstartRun)
         Finally
             Autodesk.AutoCAD.StandIn.Host.Output = before
         End Try
@@ -40,7 +40,7 @@ Public Class NewboxTests
         Dim db = NewDrawing()
         Autodesk.AutoCAD.StandIn.Host.Feed(Sections(db), "500,0")
         Dim nb As New Newbox
-        WithSettings(<Page26 Slot="0" Slotvalue="0" JTSlot="0" Aid_H="0" Aid_V="0" ErrMG="0" PCLP="0"/>, AddressOf nb.BoxstartRun)
+        WithSettings(Defaults(<Page26 Slot="0" Slotvalue="0" JTSlot="0" Aid_H="0" Aid_V="0" ErrMG="0" PCLP="0"/>), AddressOf nb.BoxstartRun)
         Dim lines = All(Of Line)(db).Where(Function(l) l.StartPoint.X >= 300).ToList()
         Dim vertical = Function(x As Double) lines.Single(Function(l) Math.Abs(l.StartPoint.X - x) < 0.001 AndAlso Math.Abs(l.EndPoint.X - x) < 0.001 AndAlso l.Length = 100)
         ' the base, 200 x 100 about the picked point, bent up on all four edges

@@ -13,9 +13,9 @@ Public Class StartTests
         IO.File.Move(skipped, skipped & ".away")
         Try
         WithSettingFile(Sub()
-                            Dim d = XDocument.Load(File)
+                            Dim d = XDocument.Load(SettingFile)
                             d.Root.Element("Page26").Attribute("PCLP").Remove()
-                            d.Save(File)
+                            d.Save(SettingFile)
                             s.LoadHD()
                             ' The defaults after the loading ran, so no listed DLL stopped it.
                             Assert.Equal("1", Value("/Setting/Page26/@PCLP"))
@@ -32,10 +32,10 @@ Public Class StartTests
     <Fact>
     Public Sub Exxmle_adds_a_missing_attribute_and_keeps_a_stored_one()
         WithSettingFile(Sub()
-                            Dim d = XDocument.Load(File)
+                            Dim d = XDocument.Load(SettingFile)
                             d.Root.Element("Page24").Attribute("Spacing").Remove()
                             d.Root.Element("Page24").SetAttributeValue("Count", "7")
-                            d.Save(File)
+                            d.Save(SettingFile)
                             Dim s As New CalbeTor.Setting
                             s.Exxmle("Page24", "Spacing", "100")
                             s.Exxmle("Page24", "Count", "10")
@@ -51,7 +51,7 @@ Public Class StartTests
                             s.save("/Setting/Home/@Pal", "4")
                             s.save("/Setting/Page21/@Name", "mine")
                             s.seveset()
-                            Assert.Equal("Setting", XDocument.Load(File).Root.Name.LocalName)
+                            Assert.Equal("Setting", XDocument.Load(SettingFile).Root.Name.LocalName)
                             Assert.Equal("1", Value("/Setting/Home/@Pal"))
                             Assert.Equal("门套", Value("/Setting/Page21/@Name"))
                             Assert.Equal("-0.1", Value("/Setting/Page6/Deepen/@Value1"))

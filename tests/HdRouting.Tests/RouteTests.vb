@@ -5,32 +5,14 @@ Imports HdRouting
 
 ''' <summary>jmk's route unfolding, run behind the key check from getpolyortext.</summary>
 Public Class RouteTests
-    Implements IDisposable
     Private ReadOnly said As New IO.StringWriter
-    Private Shared ReadOnly file As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(route_open).Assembly.Location), "setting.xml")
-    Private ReadOnly keep As Byte() = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)
 
-    ''' <summary>The keys jmk and valrirel's parameter() read, with the values 012's REHDSET writes.</summary>
-    Private Shared ReadOnly Settings As XElement =
-        <Setting>
-            <Home Material="201"><Module2 RMthickness="0.5" K="0.33" NOpc="0" RMdmc="0" KandTH="1" Multiple="0.85" Half="0"/></Home>
-            <Page6 lineDZ="0" Dottedline="1" Dimdottedline="1" Cssmt="1" M304="0">
-                <Color Color1="255,255,255" Color2="255,0,0" Color3="255,165,0" Color4="0,255,0" Color5="0,255,0" Color6="255,0,0" Color7="50,205,50" Color8="127,255,0" Color9="127,255,0" Color10="255,0,0" Color11="255,0,0" DPColor1="255,0,0" DPColor2="255,0,0" DPColor3="255,0,0"/>
-                <Layer Layer1="图层1" Layer2="图层2" Layer3="图层3" Layer4="图层4" Bylayer1="0" Bylayer2="0" Bylayer3="0" Bylayer4="0"/>
-            </Page6>
-            <Page13 Ldmc="0" angle1="90" angle2="90" Length="1000" Chamfer="1" Haha="0"/>
-            <Page15 Value1="10" Value2="5" Value3="20" Value4="0" Useframe="0" UseST="1" Pcount="5" Dim="1" Precision="1" PrecisionINL="0"/>
-            <Page17 Color="0,255,64"/>
-            <Page18 Along="1" Alcor="1" Tal="2" EX="0" EXvalue="50" NUM="1" Prefix="A" Texthight="5" Smtt="20" Cnt="5" Hbex="0" HbexValue="5" HbG="0" HbGValue="2" CNCN="0" ROJoin="0" ROJoinPC="0" CirSn="0" ROJoinCir="0" Link="1" CIRsegmentation="2" CIRbend="0" CIRbend_Section="30" Rendering="1" Start="1" LenAndSet="1" ArcLenght="50"/>
-        </Setting>
+    ''' <summary>jmk's page, with the values 012's REHDSET writes.</summary>
+    Private Shared ReadOnly Page18 As XElement =
+        <Page18 Along="1" Alcor="1" Tal="2" EX="0" EXvalue="50" NUM="1" Prefix="A" Texthight="5" Smtt="20" Cnt="5" Hbex="0" HbexValue="5" HbG="0" HbGValue="2" CNCN="0" ROJoin="0" ROJoinPC="0" CirSn="0" ROJoinCir="0" Link="1" CIRsegmentation="2" CIRbend="0" CIRbend_Section="30" Rendering="1" Start="1" LenAndSet="1" ArcLenght="50"/>
 
     Public Sub New()
         Host.Output = said
-        Settings.Save(file)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If keep Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllBytes(file, keep)
     End Sub
 
     ''' <summary>An L section (red face, white partner 2 inside) and the path, selected, then the placement point.</summary>
@@ -51,7 +33,7 @@ Public Class RouteTests
     End Function
 
     Private Shared Sub Run(along As Integer)
-        Call New route_open With {.along = along}.getpolyortext()
+        WithSettings(Defaults(Page18), Sub() Call New route_open With {.along = along}.getpolyortext())
     End Sub
 
     Private Shared Function Measured(db As Database) As List(Of Double)
@@ -90,7 +72,7 @@ Public Class RouteTests
 
     <Fact>
     Public Sub A_circle_path_is_cut_into_the_set_number_of_pieces()
-        Dim n = CInt(Settings.<Page18>.@CIRsegmentation)
+        Dim n = CInt(Page18.@CIRsegmentation)
         Dim db = Drawing(New Circle(Point3d.Origin, Vector3d.ZAxis, 500), 460, 60, 500, 60, 500, 0, 460, 58, 498, 58, 498, 0)
         Run(1)
         Assert.Contains("当前材料下料" & n & "份", All(Of MText)(db).Select(Function(t) t.Contents))

@@ -12,7 +12,6 @@ Imports lorratia.SoftKey
 ''' </summary>
 Public Class CabinetTests
     Implements IDisposable
-    Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(Cabinet).Assembly.Location)
     ''' <summary>The files found before a test wrote its own (Nothing: there was none), put back after it.</summary>
     Private Shared ReadOnly Found As New Dictionary(Of String, Byte())
 

@@ -8,10 +8,6 @@ Imports velriria
 ''' <summary>SDC behind the key check (runScbt, or public_value then openW) with the settings' defaults: panel
 ''' depth 300, back thickness 5, slot width 12, end margin 10, 3 slots, back spacing 100, clearance 3.</summary>
 Public Class SDCTests
-    Implements IDisposable
-    Private Shared ReadOnly file As String = Path.Combine(Path.GetDirectoryName(GetType(newSCBT).Assembly.Location), "setting.xml")
-    Private ReadOnly keep As Byte() = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)
-
     ''' <summary>The keys SDC reads, with the values 012's REHDSET writes.</summary>
     Private Shared ReadOnly Settings As XElement =
         <Setting>
@@ -22,14 +18,6 @@ Public Class SDCTests
             </Page6>
             <Page16 Value1="12" Value2="10" Value3="3" Value4="100" Value5="3" Value6="0.1" Value7="0.1" Value8="0.1"/>
         </Setting>
-
-    Public Sub New()
-        Settings.Save(file)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If keep Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllBytes(file, keep)
-    End Sub
 
     ' A cabinet front 1000 x 600 with walls 20 thick, an upright from floor to top and a shelf from it to the right wall.
     Private ReadOnly Outer As Polyline = Poly(True, 0, 0, 1000, 0, 1000, 600, 0, 600)
@@ -51,7 +39,7 @@ Public Class SDCTests
     Public Sub SDC_draws_side_panels_panels_3_and_4_the_back_panel_and_one_panel_per_piece()
         Dim db = NewDrawing("ALL", "2000,0")
         Add(db, Outer, Inner, Shelf, Upright)
-        Call New newSCBT().runScbt()
+        WithSettings(Settings, AddressOf New newSCBT().runScbt)
         ' Two side panels 300 x 600 (the outer height), panels 3 and 4 300 x 960 (the inner width), the back
         ' panel 1000 x 600, then the shelf's panel 300 x 470 and the upright's 300 x 560.
         Assert.Equal({"2000,600 300", "2000,0 600", "2600,600 300", "2600,0 600",
@@ -71,7 +59,7 @@ Public Class SDCTests
         Dim db = NewDrawing()
         Dim low = Poly(True, 0, 0, 1000, 0, 1000, 570, 0, 570)
         Dim sdc As New newSCBT()
-        sdc.public_value()
+        WithSettings(Settings, AddressOf sdc.public_value)
         sdc.openW(low, Poly(True, 20, 20, 980, 20, 980, 550, 20, 550), New Point3d(2000, 0, 0), New List(Of Polyline), New List(Of Polyline))
         ' Side panel 1's top edge: 3 slots 15 wide (12 + clearance 3), 8.5 from each end, 134 apart.
         Assert.Equal({2008.5, 2142.5, 2276.5}, Slots(db, y:=570).Where(Function(p) p.X < 2300).Select(Function(p) p.X))
@@ -84,7 +72,7 @@ Public Class SDCTests
         Dim db = NewDrawing()
         Add(db, Outer, Inner, Shelf, Upright)
         Dim sdc As New newSCBT()
-        sdc.public_value()
+        WithSettings(Settings, AddressOf sdc.public_value)
         sdc.Nob = True
         sdc.openW(Outer, Inner, New Point3d(2000, 0, 0), New List(Of Polyline) From {Shelf}, New List(Of Polyline) From {Upright})
         Assert.Equal({"2000,600 300", "2000,0 600", "2600,600 300", "2600,0 600",
@@ -105,7 +93,7 @@ Public Class SDCTests
         Dim said As New StringWriter(), was = Host.Output
         Host.Output = said
         Try
-            Call New newSCBT().runScbt()
+            WithSettings(Settings, AddressOf New newSCBT().runScbt)
         Finally
             Host.Output = was
         End Try

@@ -7,8 +7,6 @@ Imports hdframe
 
 ''' <summary>HDFM and CreateBlockFromSelection, run through the host; both write Frame.dwg beside the DLL, which the tests put back.</summary>
 Public Class FrameTests
-    Private ReadOnly dir As String = Path.GetDirectoryName(GetType(Frame).Assembly.Location)
-
     Public Sub New()
         Host.Register(GetType(Frame).Assembly)
     End Sub
@@ -30,7 +28,7 @@ Public Class FrameTests
 
     ''' <summary>Runs body, then puts back the Frame.dwg and Frame.xml found beside the DLL (JM with Useframe=1 reads them).</summary>
     Private Sub KeepFrame(body As Action)
-        KeepFile(Path.Combine(dir, "Frame.dwg"), Sub() KeepFile(Path.Combine(dir, "Frame.xml"), body))
+        KeepFile(Path.Combine(Dir, "Frame.dwg"), Sub() KeepFile(Path.Combine(Dir, "Frame.xml"), body))
     End Sub
 
     Private Shared Function HasFrameBlock(db As Database) As Boolean
@@ -46,10 +44,10 @@ Public Class FrameTests
                       Host.Execute("HDFM")
                       Assert.True(HasFrameBlock(db))
                       Dim saved As New Database(False, True)
-                      saved.ReadDwgFile(Path.Combine(dir, "Frame.dwg"), FileShare.Read, True, "")
+                      saved.ReadDwgFile(Path.Combine(Dir, "Frame.dwg"), FileShare.Read, True, "")
                       Assert.Equal(2, All(Of Entity)(saved).Count)
                       Assert.Equal(New Point3d(210, 148.5, 0), saved.Insbase)
-                      Dim xml = XDocument.Load(Path.Combine(dir, "Frame.xml")).Root
+                      Dim xml = XDocument.Load(Path.Combine(Dir, "Frame.xml")).Root
                       Assert.Equal("420", xml.@W)
                       Dim open = xml.Element("Open")
                       Assert.Equal("-150", open.@pX)
@@ -76,7 +74,7 @@ Public Class FrameTests
                       Host.Execute("CreateBlockFromSelection")
                       Assert.True(HasFrameBlock(db))
                       Dim saved As New Database(False, True)
-                      saved.ReadDwgFile(Path.Combine(dir, "Frame.dwg"), FileShare.Read, True, "")
+                      saved.ReadDwgFile(Path.Combine(Dir, "Frame.dwg"), FileShare.Read, True, "")
                       Assert.Equal(New Point3d(155, 170, 0), saved.Insbase)
                   End Sub)
     End Sub

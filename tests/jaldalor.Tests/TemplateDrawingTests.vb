@@ -12,8 +12,6 @@ Imports jaldalor
 Public Class TemplateDrawingTests
     Implements IDisposable
 
-    Private Shared ReadOnly Dir As String = Path.GetDirectoryName(GetType(GETing).Assembly.Location)
-    Private Shared ReadOnly SettingFile As String = Path.Combine(Dir, "setting.xml")
     Private Shared ReadOnly Bth As String = Path.Combine(Dir, "template", "bth.xml")
     Private Shared ReadOnly TemplateFile As String = Path.Combine(Dir, "template", "h007测试模板.HDP")
     Private ReadOnly savedSetting As Byte() = If(File.Exists(SettingFile), File.ReadAllBytes(SettingFile), Nothing)

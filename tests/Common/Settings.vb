@@ -1,12 +1,10 @@
-Imports System.IO
-Imports System.Xml.Linq
-
-''' <summary>The setting.xml that GETvalue reads beside valrirel.dll: a test writes its own and puts the one found back.</summary>
+''' <summary>out\, where the parts read setting.xml and their folders beside their DLLs: a test writes its own setting.xml and puts the one found back.</summary>
 Public Module Settings
-    Public ReadOnly File As String = Path.Combine(Path.GetDirectoryName(GetType(valrirel.GETvalue).Assembly.Location), "setting.xml")
+    Public ReadOnly Dir As String = IO.Path.GetDirectoryName(GetType(Settings).Assembly.Location)
+    Public ReadOnly SettingFile As String = IO.Path.Combine(Dir, "setting.xml")
 
-    ''' <summary>The keys Sheet_Metal.parameter() and GETdeep read, with the values 012's REHDSET writes.</summary>
-    Public Function Defaults() As XElement
+    ''' <summary>The keys Sheet_Metal.parameter(), GETdeep and jmk read, with the values 012's REHDSET writes, and the pages given.</summary>
+    Public Function Defaults(ParamArray pages As XElement()) As XElement
         Return <Setting>
                    <Home Material="201">
                        <Module2 RMthickness="0.5" K="0.33" NOpc="0" RMdmc="0" KandTH="1" Multiple="0.85" Half="0"/>
@@ -22,14 +20,15 @@ Public Module Settings
                    <Page13 Ldmc="0" angle1="90" angle2="90" Length="1000" Chamfer="1" Haha="0"/>
                    <Page15 Value1="10" Value2="5" Value3="20" Value4="0" Useframe="0" UseST="1" Pcount="5" Dim="1" Precision="1" PrecisionINL="0"/>
                    <Page17 Color="0,255,64"/>
+                   <%= pages %>
                </Setting>
     End Function
 
     ''' <summary>Runs body with xml as setting.xml.</summary>
     Public Sub WithSettings(xml As XElement, body As Action)
-        KeepFile(File, Sub()
-                           xml.Save(File)
-                           body()
-                       End Sub)
+        KeepFile(SettingFile, Sub()
+                                  xml.Save(SettingFile)
+                                  body()
+                              End Sub)
     End Sub
 End Module
