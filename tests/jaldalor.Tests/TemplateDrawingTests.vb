@@ -33,10 +33,10 @@ Public Class TemplateDrawingTests
         Add(db, New Line(New Point3d(0, 0, 0), New Point3d(100, 0, 0)), New Line(New Point3d(0, 20, 0), New Point3d(100, 20, 0)))
         Directory.CreateDirectory(Path.GetDirectoryName(Bth))
         File.WriteAllText(Bth, "<Name " & String.Join(" ", vars.Select(Function(v, i) $"Name{i + 1}=""{v}""")) & " />")
-        SetSetting("Page21", "Name", Path.GetFileNameWithoutExtension(TemplateFile))
+        Call New Setting().save("/Setting/Page21/@Name", Path.GetFileNameWithoutExtension(TemplateFile))
         Host.Feed("ALL")
         Call New GETent().stget()
-        SetSetting("Page21", "ComboBox1", New GETpat().GetFile().IndexOf(Path.GetFileNameWithoutExtension(TemplateFile)))
+        Call New Setting().save("/Setting/Page21/@ComboBox1", New GETpat().GetFile().IndexOf(Path.GetFileNameWithoutExtension(TemplateFile)))
         If stretch IsNot Nothing Then
             Host.Feed("90,-10", "110,10", "100,0", $"{100 + dx},{dy}")
             Call New GETent().lineEA()
@@ -51,7 +51,7 @@ Public Class TemplateDrawingTests
         For t = 0 To table.Length - 1
             SetAttr("/Base/Table", vars(t), table(t))
         Next
-        SetSetting("Home/Module4", "ComboBox1", New GETpat().GetFile().IndexOf(Path.GetFileNameWithoutExtension(TemplateFile)))
+        Call New Setting().save("/Setting/Home/Module4/@ComboBox1", New GETpat().GetFile().IndexOf(Path.GetFileNameWithoutExtension(TemplateFile)))
     End Sub
 
     ' Sets an attribute of the template's XML, as the template manager does.
@@ -64,17 +64,6 @@ Public Class TemplateDrawingTests
         doc.Save(x)
         k.UpdateHDP(TemplateFile, x)
         File.Delete(x)
-    End Sub
-
-    Private Shared Sub SetSetting(path As String, attr As String, value As Object)
-        Dim doc As New XmlDocument()
-        If File.Exists(SettingFile) Then doc.Load(SettingFile) Else doc.LoadXml("<Setting />")
-        Dim node As XmlElement = doc.DocumentElement
-        For Each part In path.Split("/"c)
-            node = If(CType(node.SelectSingleNode(part), XmlElement), CType(node.AppendChild(doc.CreateElement(part)), XmlElement))
-        Next
-        node.SetAttribute(attr, value.ToString())
-        doc.Save(SettingFile)
     End Sub
 
     ' A one-sheet workbook: the header row, then the rows (Nothing leaves a cell out).
@@ -94,9 +83,9 @@ Public Class TemplateDrawingTests
             Next
             wb.Workbook.AppendChild(New Sheets()).Append(New Sheet() With {.Id = wb.GetIdOfPart(ws), .SheetId = 1UI, .Name = "Sheet1"})
         End Using
-        SetSetting("Page24", "Path", xlsx)
-        SetSetting("Page24", "Count", 2)
-        SetSetting("Page24", "Spacing", 50)
+        Call New Setting().save("/Setting/Page24/@Path", xlsx)
+        Call New Setting().save("/Setting/Page24/@Count", 2)
+        Call New Setting().save("/Setting/Page24/@Spacing", 50)
     End Sub
 
     Private Shared Function Texts(db As Database) As String()
