@@ -24,14 +24,7 @@ Public Class NewboxTests
         Dim outer = Poly(False, 0, 30, 0, 0, 200, 0, 200, 30)
         outer.ColorIndex = 1
         Autodesk.AutoCAD.StandIn.Host.Feed(Add(db, outer, Poly(False, 1, 30, 1, 1, 199, 1, 199, 30)), "500,0")
-        Dim said As New IO.StringWriter, before = Autodesk.AutoCAD.StandIn.Host.Output
-        Autodesk.AutoCAD.StandIn.Host.Output = said
-        Try
-            WithSettings(Defaults(<Page26/>), AddressOf New Newbox().BoxstartRun)
-        Finally
-            Autodesk.AutoCAD.StandIn.Host.Output = before
-        End Try
-        Assert.Contains("请选择合适的截面", said.ToString())
+        Assert.Contains("请选择合适的截面", Said(Sub() WithSettings(Defaults(<Page26/>), AddressOf New Newbox().BoxstartRun)))
         Assert.Equal(2, All(Of Entity)(db).Count)
     End Sub
 

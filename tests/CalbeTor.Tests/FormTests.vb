@@ -72,15 +72,13 @@ Public Class FormTests
                             Ctl(Of ComboBox)(f, "ComboBox1").Items.Clear()
                             NewDrawing("")          ' Enter closes the message box
                             Host.WatchMessageBoxes()
-                            Dim said As New IO.StringWriter, was = Host.Output
-                            Host.Output = said
+                            Dim shown As String
                             Try
-                                Ctl(Of Button)(f, "HdButton24").PerformClick()
+                                shown = Said(Sub() Ctl(Of Button)(f, "HdButton24").PerformClick())
                             Finally
-                                Host.Output = was
                                 f.Close()
                             End Try
-                            Assert.Contains("[错误] 未选择模版", said.ToString())
+                            Assert.Contains("[错误] 未选择模版", shown)
                             Assert.Null(Application.OpenForms("Form22"))
                         End Sub)
     End Sub

@@ -51,6 +51,18 @@ Public Module Drawing
         Return p
     End Function
 
+    ''' <summary>Runs body and returns what the host printed meanwhile.</summary>
+    Public Function Said(body As Action) As String
+        Dim w As New IO.StringWriter, was = Host.Output
+        Host.Output = w
+        Try
+            body()
+        Finally
+            Host.Output = was
+        End Try
+        Return w.ToString()
+    End Function
+
     ''' <summary>Runs body, then puts the file back as it was found (or removes it when there was none).</summary>
     Public Sub KeepFile(file As String, body As Action)
         Dim keep As Byte() = If(IO.File.Exists(file), IO.File.ReadAllBytes(file), Nothing)

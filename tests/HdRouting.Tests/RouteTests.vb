@@ -5,15 +5,9 @@ Imports HdRouting
 
 ''' <summary>jmk's route unfolding, run behind the key check from getpolyortext.</summary>
 Public Class RouteTests
-    Private ReadOnly said As New IO.StringWriter
-
     ''' <summary>jmk's page, with the values 012's REHDSET writes.</summary>
     Private Shared ReadOnly Page18 As XElement =
         <Page18 Along="1" Alcor="1" Tal="2" EX="0" EXvalue="50" NUM="1" Prefix="A" Texthight="5" Smtt="20" Cnt="5" Hbex="0" HbexValue="5" HbG="0" HbGValue="2" CNCN="0" ROJoin="0" ROJoinPC="0" CirSn="0" ROJoinCir="0" Link="1" CIRsegmentation="2" CIRbend="0" CIRbend_Section="30" Rendering="1" Start="1" LenAndSet="1" ArcLenght="50"/>
-
-    Public Sub New()
-        Host.Output = said
-    End Sub
 
     ''' <summary>An L section (red face, white partner 2 inside) and the path, selected, then the placement point.</summary>
     Private Shared Function Drawing(path As Entity, ParamArray section As Double()) As Database
@@ -83,8 +77,7 @@ Public Class RouteTests
     Public Sub A_selection_without_a_path_draws_nothing()
         ' A green line is no path (only a polyline or a circle is).
         Dim db = Drawing(New Line(New Point3d(0, 60, 0), New Point3d(1000, 60, 0)), 40, 60, 0, 60, 0, 0, 40, 58, 2, 58, 2, 0)
-        Run(1)
-        Assert.Contains("未识别到路径", said.ToString())
+        Assert.Contains("未识别到路径", Said(Sub() Run(1)))
         Assert.Equal(3, All(Of Entity)(db).Count)
     End Sub
 End Class

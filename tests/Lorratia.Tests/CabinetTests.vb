@@ -426,15 +426,7 @@ Public Class CabinetTests
     <Fact>
     Public Sub A_missing_buckle_file_is_reported_and_gives_no_profile()
         NewDrawing()
-        Dim said As New StringWriter()
-        Dim before = Host.Output
-        Host.Output = said
-        Try
-            Dim c As New Cabinet With {.FilePath = Path.Combine(Dir, "Buckle\Buckle9\Buckle9.HDs")}
-            Assert.Empty(c.GETBuckle())
-        Finally
-            Host.Output = before
-        End Try
-        Assert.Contains("没有储存的卡扣数据.", said.ToString())
+        Dim c As New Cabinet With {.FilePath = Path.Combine(Dir, "Buckle\Buckle9\Buckle9.HDs")}
+        Assert.Contains("没有储存的卡扣数据.", Said(Sub() Assert.Empty(c.GETBuckle())))
     End Sub
 End Class

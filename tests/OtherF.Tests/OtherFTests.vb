@@ -1,4 +1,3 @@
-Imports System.IO
 Imports Autodesk.AutoCAD.Geometry
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.StandIn
@@ -16,14 +15,7 @@ Public Class OtherFTests
 
     ''' <summary>Runs a command and returns what it printed.</summary>
     Private Shared Function Run(command As String) As String
-        Dim w As New StringWriter()
-        Host.Output = w
-        Try
-            Host.Execute(command)
-        Finally
-            Host.Output = Console.Out
-        End Try
-        Return w.ToString()
+        Return Said(Sub() Host.Execute(command))
     End Function
 
     <Fact>

@@ -23,14 +23,7 @@ Public Class JMTests
 
     ''' <summary>Runs JM behind the check with these settings and returns what it wrote.</summary>
     Private Shared Function RunJM(xml As Xml.Linq.XElement) As String
-        Dim out As New StringWriter, keep = Host.Output
-        Host.Output = out
-        Try
-            WithSettings(xml, Sub() Call New Sheet_Metal().runJM())
-        Finally
-            Host.Output = keep
-        End Try
-        Return out.ToString()
+        Return Said(Sub() WithSettings(xml, Sub() Call New Sheet_Metal().runJM()))
     End Function
 
     ''' <summary>The dimensions measuring along X (widths) and along Y (heights), rounded.</summary>
@@ -83,32 +76,29 @@ Public Class JMTests
         NewDrawing()
         Dim ed = Application.DocumentManager.MdiActiveDocument.Editor
         Dim sm As New Sheet_Metal With {.paoyu = 0.5, .value_K = 0.33, .M201 = True}
-        Dim out As New StringWriter, keep = Host.Output
-        Host.Output = out
-        Try
-            Dim pair = Section(0, 100, 0, 0, 60, 0)
-            Dim red = CType(pair(0), Polyline), white = CType(pair(1), Polyline)
-            white.ColorIndex = 1
-            Assert.Empty(sm.GETopenPOLY(New List(Of MText), New List(Of twoPoly) From {New twoPoly(red, white, Nothing)}, ed, 2))
-            white.ColorIndex = 7 : red.ColorIndex = 7
-            Assert.Empty(sm.GETopenPOLY(New List(Of MText), New List(Of twoPoly) From {New twoPoly(red, white, Nothing)}, ed, 2))
-            red.ColorIndex = 1
-            Assert.Empty(sm.GETopenPOLY(New List(Of MText), New List(Of twoPoly) From {New twoPoly(red, Poly(False, 1, 100, 1, 1), Nothing)}, ed, 2))
-            ' Drawn the other way round, the partner with a doubled vertex: its merged copy is paired.
-            red = Poly(False, 60, 0, 0, 0, 0, 100) : red.ColorIndex = 1
-            white = Poly(False, 60, 1, 1, 1, 1, 1, 1, 100)
-            Dim parts = sm.GETopenPOLY(New List(Of MText) From {Note(30, 50, "L=300 左切=90,90")}, New List(Of twoPoly) From {New twoPoly(red, white, Nothing)}, ed, 2)
-            Assert.Equal(3, parts(0).Poly_white.NumberOfVertices)
-            Assert.Equal(New Point3d(1, 100, 0), parts(0).Poly_white.GetPoint3dAt(0))
-            Assert.Equal(1.0, parts(0).Thickness)
-            Assert.Equal(1.0, parts(0).Num)                                    ' a note without 数量= is one part
-            Assert.Equal(300.0, parts(0).Lenght)
-        Finally
-            Host.Output = keep
-        End Try
-        Assert.Contains("未识别到表面，请将表面颜色改为红色", out.ToString())
-        Assert.Contains("无法确定表面， 仅表面颜色改为红色即可", out.ToString())
-        Assert.Contains("图形不合理，请重新绘制或重新偏移材料厚度", out.ToString())
+        Dim shown = Said(
+            Sub()
+                Dim pair = Section(0, 100, 0, 0, 60, 0)
+                Dim red = CType(pair(0), Polyline), white = CType(pair(1), Polyline)
+                white.ColorIndex = 1
+                Assert.Empty(sm.GETopenPOLY(New List(Of MText), New List(Of twoPoly) From {New twoPoly(red, white, Nothing)}, ed, 2))
+                white.ColorIndex = 7 : red.ColorIndex = 7
+                Assert.Empty(sm.GETopenPOLY(New List(Of MText), New List(Of twoPoly) From {New twoPoly(red, white, Nothing)}, ed, 2))
+                red.ColorIndex = 1
+                Assert.Empty(sm.GETopenPOLY(New List(Of MText), New List(Of twoPoly) From {New twoPoly(red, Poly(False, 1, 100, 1, 1), Nothing)}, ed, 2))
+                ' Drawn the other way round, the partner with a doubled vertex: its merged copy is paired.
+                red = Poly(False, 60, 0, 0, 0, 0, 100) : red.ColorIndex = 1
+                white = Poly(False, 60, 1, 1, 1, 1, 1, 1, 100)
+                Dim parts = sm.GETopenPOLY(New List(Of MText) From {Note(30, 50, "L=300 左切=90,90")}, New List(Of twoPoly) From {New twoPoly(red, white, Nothing)}, ed, 2)
+                Assert.Equal(3, parts(0).Poly_white.NumberOfVertices)
+                Assert.Equal(New Point3d(1, 100, 0), parts(0).Poly_white.GetPoint3dAt(0))
+                Assert.Equal(1.0, parts(0).Thickness)
+                Assert.Equal(1.0, parts(0).Num)                                    ' a note without 数量= is one part
+                Assert.Equal(300.0, parts(0).Lenght)
+            End Sub)
+        Assert.Contains("未识别到表面，请将表面颜色改为红色", shown)
+        Assert.Contains("无法确定表面， 仅表面颜色改为红色即可", shown)
+        Assert.Contains("图形不合理，请重新绘制或重新偏移材料厚度", shown)
     End Sub
 
     <Fact>

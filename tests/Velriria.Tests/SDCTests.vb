@@ -1,8 +1,6 @@
-Imports System.IO
 Imports System.Xml.Linq
 Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.Geometry
-Imports Autodesk.AutoCAD.StandIn
 Imports velriria
 
 ''' <summary>SDC behind the key check (runScbt, or public_value then openW) with the settings' defaults: panel
@@ -90,15 +88,9 @@ Public Class SDCTests
     Public Sub Fewer_than_three_polylines_are_refused()
         Dim db = NewDrawing("ALL", "2000,0")
         Add(db, Outer, Inner)
-        Dim said As New StringWriter(), was = Host.Output
-        Host.Output = said
-        Try
-            WithSettings(Settings, AddressOf New newSCBT().runScbt)
-        Finally
-            Host.Output = was
-        End Try
-        Assert.Contains("图形有误", said.ToString())
-        Assert.DoesNotContain("请选择放置位置", said.ToString())
+        Dim shown = Said(Sub() WithSettings(Settings, AddressOf New newSCBT().runScbt))
+        Assert.Contains("图形有误", shown)
+        Assert.DoesNotContain("请选择放置位置", shown)
         Assert.Equal(2, All(Of Entity)(db).Count)
     End Sub
 End Class
