@@ -4,7 +4,6 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.StandIn
 Imports CalbeTor
 
-<Collection("setting.xml")>
 Public Class BuckleTests
     ''' <summary>Runs body, then puts the buckle files (named in folder Buckle\&lt;folder&gt;) back as they were found.</summary>
     Private Shared Sub KeepBuckles(folder As String, names As String(), body As Action)

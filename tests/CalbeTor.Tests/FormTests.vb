@@ -4,7 +4,6 @@ Imports Autodesk.AutoCAD.StandIn
 Imports CalbeTor
 
 ''' <summary>The setting dialogs save what their readers use; HDXX cuts the micro-joint gaps.</summary>
-<Collection("setting.xml")>
 Public Class FormTests
     ''' <summary>A designer control, by its name.</summary>
     Private Shared Function Ctl(Of T)(f As Form, name As String) As T

@@ -5,7 +5,6 @@ Imports Autodesk.AutoCAD.DatabaseServices
 Imports Autodesk.AutoCAD.StandIn
 Imports CalbeTor
 
-<Collection("setting.xml")>
 Public Class ProfileTests
     ''' <summary>Two open outlines (A has the smaller X) and depth lines joining vertex i to vertex i.</summary>
     Private Function DrawProfile(ParamArray lines As Line()) As String

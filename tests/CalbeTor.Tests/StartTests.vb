@@ -2,7 +2,6 @@ Imports System.IO
 Imports System.Reflection
 Imports System.Xml
 
-<Collection("setting.xml")>
 Public Class StartTests
     <Fact>
     Public Sub LOADHDSTART_loads_the_listed_DLLs_that_exist_and_skips_the_others()
