@@ -6,10 +6,10 @@ Imports Autodesk.AutoCAD.StandIn
 Imports CalbeTor
 
 Public Class ProfileTests
-    ''' <summary>Two open outlines (A has the smaller X) and depth lines joining vertex i to vertex i.</summary>
-    Private Function DrawProfile(ParamArray lines As Line()) As String
+    ''' <summary>Two open outlines (A has the smaller X) and the entities given: depth lines joining vertex i to vertex i, a wire hole.</summary>
+    Private Function DrawProfile(ParamArray more As Entity()) As String
         Dim db = NewDrawing()
-        Return Add(db, New Entity() {Poly(False, 0, 0, 100, 0, 100, 50), Poly(False, 10, 10, 90, 10, 90, 50)}.Concat(lines).ToArray())
+        Return Add(db, New Entity() {Poly(False, 0, 0, 100, 0, 100, 50), Poly(False, 10, 10, 90, 10, 90, 50)}.Concat(more).ToArray())
     End Function
 
     Private Function Colored(a As Point3d, b As Point3d, color As Integer) As Line
@@ -52,9 +52,7 @@ Public Class ProfileTests
     <Fact>
     Public Sub SQT_behind_the_key_writes_the_board_outline_and_its_wire_hole()
         WithSettingFile(Sub()
-                            Dim db = NewDrawing()
-                            Host.Feed(Add(db, Poly(False, 0, 0, 100, 0, 100, 50), Poly(False, 10, 10, 90, 10, 90, 50),
-                                          New Circle(New Point3d(50, 30, 0), Vector3d.ZAxis, 4)))
+                            Host.Feed(DrawProfile(New Circle(New Point3d(50, 30, 0), Vector3d.ZAxis, 4)))
                             Call New Save().transverseProfile()
                             Dim lines = Decrypted(Path.Combine(Dir, "transverse", "Public", "transverse.HDs")).Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries)
                             Assert.Equal(3, lines.Count(Function(l) l.StartsWith("X: ")))
