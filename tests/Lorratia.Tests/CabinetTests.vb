@@ -115,9 +115,11 @@ Public Class CabinetTests
 
     ''' <summary>
     ''' The cabinet of the joint tests, drawn with its buckles: board T1 across the whole width at y 400 to
-    ''' 418, board V standing on it from x 290 to 308 up to the top wall, and board T2 from the left wall to
-    ''' V's left face at y 600 to 618, with the values bk computes for them. Each board section has a round
-    ''' wire hole 6 across; V's section is 280 deep, so it sits 10 in from the walls' (Page3 T centred).
+    ''' 418, board V standing on it from x 290 to 308 up to the top wall, board T2 from the left wall to
+    ''' V's left face at y 600 to 618, and board V1 hanging under T1 from x 120 to 138, with the values bk
+    ''' computes for them. Each board section has a round wire hole 6 across; V's section is 280 deep, so it
+    ''' sits 10 in from the walls' (Page3 T centred). A board's first section segment is its top (T) or
+    ''' right (V) skin; the other skin unfolds back along the depth.
     ''' </summary>
     Private Shared Function Cabinet(db As Database, Optional rm As Boolean = False) As Cabinet
         Dim c = Prepared(db)
@@ -136,21 +138,29 @@ Public Class CabinetTests
         c.transversestartPoint = New Point3d(c.maxBOX1 + 1000, 0, 0)
         c.width = 560 : c.height = 18 : c.Lsaid = 1 : c.Rsaid = 1
         c.T_kakoukong_UP_UP.Add(270) : c.T_kakoukong_UP_LOWER.Add(288)
+        c.T_kakoukong_LOWER_UP.Add(100) : c.T_kakoukong_LOWER_LOWER.Add(118)
         c.transverse()
         c.T_kakoukong_UP_UP.Clear() : c.T_kakoukong_UP_LOWER.Clear()
+        c.T_kakoukong_LOWER_UP.Clear() : c.T_kakoukong_LOWER_LOWER.Clear()
         c.width = 270 : c.Rsaid = 0 : c.Tsaid_xia = 1
         c.transverse()
         c.VerticalstartPoint = New Point3d(c.transversestartPoint.X, 0, 0)
         c.width = 18 : c.height = 362 : c.Usaid = 1 : c.Vsaid_xia = 1
         c.V_kakoukong_left_UP.Add(162) : c.V_kakoukong_left_LOWER.Add(180)
         c.Vertical()
+        c.height = 380 : c.Usaid = 0 : c.Vsaid_xia = 0 : c.Vsaid_shang = 1
+        c.V_kakoukong_left_UP.Clear() : c.V_kakoukong_left_LOWER.Clear()
+        c.Vertical()
         c.box()
         Return c
     End Function
 
-    ''' <summary>Where T1, T2 and V start: after the top wall, each board 618 unfolded less 0.3 on both sides of its two bends, 1000 apart.</summary>
+    ''' <summary>
+    ''' Where T1, T2, V and V1 start: after the top wall, each board 618 (V 578) unfolded less 0.3 on both sides
+    ''' of its two bends, 1000 apart.
+    ''' </summary>
     Private Shared Function Starts(c As Cabinet) As Double()
-        Return {c.BackboardPoint.X, c.BackboardPoint.X + 1616.8, c.BackboardPoint.X + 2 * 1616.8}
+        Return {c.BackboardPoint.X, c.BackboardPoint.X + 1616.8, c.BackboardPoint.X + 2 * 1616.8, c.BackboardPoint.X + 2 * 1616.8 + 1576.8}
     End Function
 
     ''' <summary>The closed outlines in the hole colour (slots) whose lower edge is at y, by their left X.</summary>
@@ -221,7 +231,7 @@ Public Class CabinetTests
     Public Sub Every_joint_has_slots_on_both_parts_and_the_lower_buckle_holds_the_bottom_ends()
         Dim db = NewDrawing()
         Dim c = Cabinet(db)
-        Dim T1 = Starts(c)(0), T2 = Starts(c)(1), V = Starts(c)(2)
+        Dim T1 = Starts(c)(0), T2 = Starts(c)(1), V = Starts(c)(2), V1 = Starts(c)(3)
         Dim left = Row(db, 0, 338.8, 396)
         Assert.Equal(5, left.Count)
         ' The left wall's top and bottom ends, T1 and T2 at its height, KaWei in from each.
@@ -235,14 +245,19 @@ Public Class CabinetTests
         For Each y In {400 - 600 + 2, 400 - 600 + 20 + 270 + 2, 400 - 4}
             Assert.Equal(5, Row(db, c.upperstartPoint.X, c.BackboardPoint.X, y).Count)
         Next
-        ' T2's end against V and V's cross slots for it; V's bottom end on T1 and T1's cross slots for it.
+        ' T2's end against V and V's cross slots for it, in V's left skin (296.8 on, running back: 12 wide at
+        ' depth d from 564.8 - d); V's bottom end on T1 and T1's cross slots for it, in T1's top skin.
         Dim t2End = Row(db, T2, T2 + 300, -270 + 2)
         Assert.Equal(5, t2End.Count)
-        Assert.Equal(t2End, Row(db, V, V + 300, -180 + 2).Select(Function(x) x + 10))
-        Assert.Equal(Row(db, T1, T1 + 300, -288 + 2), Row(db, V, V + 300, -362 + 2).Select(Function(x) x + 10))
+        Assert.Equal(t2End, Row(db, V, V + 580, -180 + 2).Select(Function(x) Math.Round(564.8 - x + 10, 6)).Reverse())
+        Assert.Equal(Row(db, T1, T1 + 620, -288 + 2), Row(db, V, V + 580, -362 + 2).Select(Function(x) x + 10))
+        ' V1's top end against T1 and T1's cross slots for it, in T1's bottom skin (316.8 on).
+        Dim v1End = Row(db, V1, V1 + 580, -4)
+        Assert.Equal(5, v1End.Count)
+        Assert.Equal(v1End.Select(Function(x) Math.Round(604.8 - x - 10, 6)).Reverse(), Row(db, T1, T1 + 620, -118 + 2))
         ' Bottom wall (2 rows), bottom corners of the side walls, V's bottom end and T1 under it: 6 rows of 5.
         Dim notes = All(Of MText)(db).Select(Function(t) t.Text).ToList()
-        Assert.Equal({"数量: 70", "数量: 30"}, notes)
+        Assert.Equal({"数量: 80", "数量: 30"}, notes)
     End Sub
 
     <Fact>
@@ -253,10 +268,12 @@ Public Class CabinetTests
         Dim holes = All(Of Circle)(db).Where(Function(h) h.Radius = 3).Select(Function(h) h.Center).ToList()
         ' V's hole (x 100, y 6) in T1 at 100 + 10 along the depth, 6 right of V's left face at 270.
         Assert.Contains(New Point3d(T1 + 113, -270 - 9, 0), holes)
-        ' T2's hole (x 150, y 6) in V at 150 - 10, 6 above T2's bottom face 180 below V's top.
-        Assert.Contains(New Point3d(V + 143, -180 + 9, 0), holes)
+        ' T2's hole (x 150, y 6) in V's left skin at 150 - 10, 6 above T2's bottom face 180 below V's top.
+        Assert.Contains(holes, Function(h) h.DistanceTo(New Point3d(V + 576.8 - 146 + 3, -180 + 9, 0)) < 0.000001)
+        ' V1's hole in T1's bottom skin (316.8 on, depth d at 616.8 - d) at 110, 6 right of V1's left face at 100.
+        Assert.Contains(holes, Function(h) h.DistanceTo(New Point3d(T1 + 616.8 - 116 + 3, -100 - 9, 0)) < 0.000001)
         ' With the walls' (T1 and T2 in the left wall, T1 in the right, V in the top).
-        Assert.Equal(6, holes.Count)
+        Assert.Equal(7, holes.Count)
     End Sub
 
     <Fact>
@@ -266,15 +283,19 @@ Public Class CabinetTests
         Assert.Empty(All(Of Polyline)(db).Where(Function(p) p.ColorIndex = 1))
         Assert.Empty(All(Of MText)(db))
         Dim pins = All(Of Circle)(db).Where(Function(h) h.Radius = 1.5).ToList()
-        Dim at = Function(x0 As Double, y As Double) pins.Where(Function(p) p.Center.X > x0 AndAlso p.Center.X < x0 + 340 AndAlso Math.Abs(p.Center.Y - y) < 0.001).Select(Function(p) Math.Round(p.Center.X - x0, 6)).OrderBy(Function(x) x).ToList()
+        Dim at = Function(x0 As Double, y As Double) pins.Where(Function(p) p.Center.X > x0 AndAlso p.Center.X < x0 + 620 AndAlso Math.Abs(p.Center.Y - y) < 0.001).Select(Function(p) Math.Round(p.Center.X - x0, 6)).OrderBy(Function(x) x).ToList()
         ' On the left wall: mid T1 and T2, and mid the top and bottom walls at its ends.
         For Each y In {400 - 800 + 20 + 389, 400 - 800 + 20 + 589, 400 - 10, 400 - 800 + 10}
             Assert.Equal(c.T_Hole.Count, at(0, y).Count)
         Next
-        ' V's bottom end on T1 and T1 mid V; T2's end against V and V mid T2 (where V, 280 deep, has them).
-        Dim T1 = Starts(c)(0), T2 = Starts(c)(1), V = Starts(c)(2)
+        ' V's bottom end on T1 and T1 mid V; V1's top end and T1's bottom skin mid V1; T2's end against V and
+        ' V's left skin mid T2: only where V, 280 deep, has them, so three of T2's five.
+        Dim T1 = Starts(c)(0), T2 = Starts(c)(1), V = Starts(c)(2), V1 = Starts(c)(3)
         Assert.Equal(at(T1, -279), at(V, -362 + 3).Select(Function(x) x + 10))
-        Assert.Equal(at(T2, -270 + 3).Skip(1).Take(3), at(V, -171).Select(Function(x) x + 10))
+        Assert.Equal(at(V1, -3).Select(Function(x) Math.Round(616.8 - x - 10, 6)).Reverse(), at(T1, -109))
+        Dim t2End = at(T2, -270 + 3)
+        Assert.Equal(3, t2End.Count)
+        Assert.Equal(t2End, at(V, -171).Select(Function(x) Math.Round(576.8 - x + 10, 6)).Reverse())
     End Sub
 
     ''' <summary>

@@ -203,11 +203,12 @@ Partial Public Class Cabinet
     ''' <summary>
     ''' One horizontal board (横板): T_points unfolded, as long as the board (its top end is the board's
     ''' left end). Where a vertical board stands on it or hangs under it (T_kakoukong_UP_*, _LOWER_*,
-    ''' from the vertical board's left to its right face) it gets the slots that line up between the
-    ''' two (T_and1_V, T_and2_V) and the vertical board's wire holes (T_WireHole, measured from its left
-    ''' face). An end against a side wall (Lsaid/Rsaid) gets that wall's slots, an end against another
-    ''' board (Tsaid_shang/Tsaid_xia) that board's cross slots; with Page5/@RM all of these are pin
-    ''' holes, a crossing's at the middle of the board crossing. The next board goes to its right.
+    ''' from the vertical board's left to its right face) it gets, in the skin that board touches (top or
+    ''' bottom), the slots of the vertical board's end (V_and1_T, V_and2_T) and its wire holes (T_WireHole,
+    ''' measured from its left face). An end against a side wall (Lsaid/Rsaid) gets that wall's slots, an
+    ''' end against another board (Tsaid_shang/Tsaid_xia) those that line up between the two (T_and1_V,
+    ''' T_and2_V); with Page5/@RM all of these are pin holes, a crossing's at the middle of the board
+    ''' crossing, and at a board only those both boards hold. The next board goes to its right.
     ''' </summary>
     Public Sub transverse()
         Dim o As Point3d = transversestartPoint
@@ -221,7 +222,7 @@ Partial Public Class Cabinet
                 If Not wall AndAlso If(top, Tsaid_shang, Tsaid_xia) <> 1 Then Continue For
                 Dim ref As Double = If(top, o.Y, o.Y - width)
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_Hole, shift, 0, SlotY(ref, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, If(wall, T_Hole, Held(T_Hole, V_points, False)), shift, 0, SlotY(ref, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
                     Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, If(wall, If(top, T_and1_left, T_and1_right), T_and1_V), TBuckle1ONList, If(wall, If(top, T_and2_left, T_and2_right), T_and2_V), TBuckle2ONList, shift, 0, ref, top, False)
                 End If
@@ -229,11 +230,11 @@ Partial Public Class Cabinet
             ' Vertical boards on top of it hold it with their bottom ends, so with the lower buckle.
             For Each v In T_kakoukong_UP_UP.Zip(T_kakoukong_UP_LOWER, Function(a, b) Tuple.Create(a, b, True)).Concat(T_kakoukong_LOWER_UP.Zip(T_kakoukong_LOWER_LOWER, Function(a, b) Tuple.Create(a, b, False)))
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, V_Hole, shift, 0, o.Y - (v.Item1 + v.Item2) / 2)
+                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, V_Hole, shift, 0, o.Y - (v.Item1 + v.Item2) / 2, If(v.Item3, 1, -1))
                 Else
-                    Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_and1_V, VBuckle1ONList_T, T_and2_V, VBuckle2ONList_T, 0, 0, o.Y - v.Item2, False, v.Item3)
+                    Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, V_and1_T, VBuckle1ONList_T, V_and2_T, VBuckle2ONList_T, 0, 0, o.Y - v.Item2, False, v.Item3, If(v.Item3, 1, -1))
                 End If
-                WireHoles(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_WireHole, 0, o.Y - v.Item1, True)
+                WireHoles(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_WireHole, 0, o.Y - v.Item1, True, If(v.Item3, 1, -1))
             Next
             tr.Commit()
             transversestartPoint = New Point3d(o.X + w + PanelGap, o.Y, 0)
@@ -243,11 +244,12 @@ Partial Public Class Cabinet
     ''' <summary>
     ''' One vertical board (纵板): V_points unfolded, as long as the board (its top end is the board's top).
     ''' Horizontal boards meeting it from either side (V_kakoukong_*, from their top to their bottom face)
-    ''' get the slots that line up between the two (T_and1_V, T_and2_V) and their wire holes
-    ''' (V_WireHole, measured from their bottom face). An end against the top or bottom wall
-    ''' (Usaid/Dsaid) gets that wall's slots, an end against another board (Vsaid_shang/Vsaid_xia) that
-    ''' board's cross slots, the bottom end with the lower buckle; with Page5/@RM all of these are pin
-    ''' holes, a crossing's at the middle of the board meeting it.
+    ''' get, in the skin they touch (left or right), the slots of their ends (T_and1_V, T_and2_V) and their
+    ''' wire holes (V_WireHole, measured from their bottom face). An end against the top or bottom wall
+    ''' (Usaid/Dsaid) gets that wall's slots, an end against another board (Vsaid_shang/Vsaid_xia) those
+    ''' that line up between the two (V_and1_T, V_and2_T), the bottom end with the lower buckle; with
+    ''' Page5/@RM all of these are pin holes, a crossing's at the middle of the board meeting it, and at a
+    ''' board only those both boards hold.
     ''' </summary>
     Public Sub Vertical()
         Dim o As Point3d = VerticalstartPoint
@@ -261,18 +263,18 @@ Partial Public Class Cabinet
                 If Not wall AndAlso If(top, Vsaid_shang, Vsaid_xia) <> 1 Then Continue For
                 Dim ref As Double = If(top, o.Y, o.Y - height)
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, V_Hole, shift, 0, SlotY(ref, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
+                    Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, If(wall, V_Hole, Held(V_Hole, T_points, True)), shift, 0, SlotY(ref, top, KaWei1, Buckle1_kong) + Buckle1_kong / 2)
                 Else
-                    Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, If(wall, If(top, V_and1_UP, V_and1_LOWER), T_and1_V), VBuckle1ONList, If(wall, If(top, V_and2_UP, V_and2_LOWER), T_and2_V), VBuckle2ONList, shift, 0, ref, top, Not top)
+                    Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, If(wall, If(top, V_and1_UP, V_and1_LOWER), V_and1_T), VBuckle1ONList, If(wall, If(top, V_and2_UP, V_and2_LOWER), V_and2_T), VBuckle2ONList, shift, 0, ref, top, Not top)
                 End If
             Next
-            For Each t In V_kakoukong_left_UP.Zip(V_kakoukong_left_LOWER, Function(a, b) Tuple.Create(a, b)).Concat(V_kakoukong_right_UP.Zip(V_kakoukong_right_LOWER, Function(a, b) Tuple.Create(a, b)))
+            For Each t In V_kakoukong_left_UP.Zip(V_kakoukong_left_LOWER, Function(a, b) Tuple.Create(a, b, -1)).Concat(V_kakoukong_right_UP.Zip(V_kakoukong_right_LOWER, Function(a, b) Tuple.Create(a, b, 1)))
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, T_Hole, shift, 0, o.Y - (t.Item1 + t.Item2) / 2)
+                    Pins(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, T_Hole, shift, 0, o.Y - (t.Item1 + t.Item2) / 2, t.Item3)
                 Else
-                    Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, T_and1_V, TBuckle1ONList_V, T_and2_V, TBuckle2ONList_V, 0, 0, o.Y - t.Item2, False, False)
+                    Slots(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, T_and1_V, TBuckle1ONList_V, T_and2_V, TBuckle2ONList_V, 0, 0, o.Y - t.Item2, False, False, t.Item3)
                 End If
-                WireHoles(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, V_WireHole, 0, o.Y - t.Item2, False)
+                WireHoles(tr, btr, o, V_points, V_DEEP, False, V_minY.Y, V_WireHole, 0, o.Y - t.Item2, False, t.Item3)
             Next
             tr.Commit()
             VerticalstartPoint = New Point3d(o.X + w + PanelGap, o.Y, 0)
@@ -389,15 +391,15 @@ Partial Public Class Cabinet
     ''' this panel's frame), each Width long along the depth (ending at the position, or starting there
     ''' when the buckle is turned) and high across the panel from y0. Returns how many were cut.
     ''' </summary>
-    Private Function BoardSlots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, idx As List(Of Double), pos As List(Of Double), posShift As Double, xShift As Double, slotW As Double, turned As String, y0 As Double, high As Double) As Double
+    Private Function BoardSlots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, idx As List(Of Double), pos As List(Of Double), posShift As Double, xShift As Double, slotW As Double, turned As String, y0 As Double, high As Double, side As Integer) As Double
         Dim n As Double = 0
         If idx Is Nothing Then Return 0
         For Each k As Double In idx
             If k < 0 OrElse k >= pos.Count Then Continue For
             Dim p As Double = depthMin + pos(CInt(k)) + posShift
             Dim a As Double = If(CBool(turned), p, p - slotW)
-            Dim u0 As Double = UAt(pts, deep, swap, a)
-            Dim u1 As Double = UAt(pts, deep, swap, a + slotW)
+            Dim u0 As Double = UAt(pts, deep, swap, a, side)
+            Dim u1 As Double = UAt(pts, deep, swap, a + slotW, side)
             If Double.IsNaN(u0) OrElse Double.IsNaN(u1) Then Continue For
             AddRect(tr, btr, o.X + Math.Min(u0, u1) + xShift, y0, Math.Abs(u1 - u0), high, acColor_KKK, layerName1)
             n += 1
@@ -409,17 +411,17 @@ Partial Public Class Cabinet
     ''' The slots of both buckles (their own indices and positions), KaWei in from the line ref: above
     ''' it, or below it when down. Counted for box() under the buckle (the lower one with lower).
     ''' </summary>
-    Private Sub Slots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), posShift As Double, xShift As Double, ref As Double, down As Boolean, lower As Boolean)
-        Dim n1 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx1, pos1, posShift, xShift, Buckle1_Width, Buckle1J_direction, SlotY(ref, down, KaWei1, Buckle1_kong), Buckle1_kong)
-        Dim n2 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx2, pos2, posShift, xShift, Buckle2_Width, Buckle2J_direction, SlotY(ref, down, KaWei2, Buckle2_kong), Buckle2_kong)
+    Private Sub Slots(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, idx1 As List(Of Double), pos1 As List(Of Double), idx2 As List(Of Double), pos2 As List(Of Double), posShift As Double, xShift As Double, ref As Double, down As Boolean, lower As Boolean, Optional side As Integer = 0)
+        Dim n1 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx1, pos1, posShift, xShift, Buckle1_Width, Buckle1J_direction, SlotY(ref, down, KaWei1, Buckle1_kong), Buckle1_kong, side)
+        Dim n2 As Double = BoardSlots(tr, btr, o, pts, deep, swap, depthMin, idx2, pos2, posShift, xShift, Buckle2_Width, Buckle2J_direction, SlotY(ref, down, KaWei2, Buckle2_kong), Buckle2_kong, side)
         Cut(If(lower, 1, 0)) += n1
         Cut(If(lower, 3, 2)) += n2
     End Sub
 
     ''' <summary>Pin holes (销孔, diameter Page5/Hole/@D) at the hole positions, on the line y.</summary>
-    Private Sub Pins(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, holes As List(Of Double), posShift As Double, xShift As Double, y As Double)
+    Private Sub Pins(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, holes As List(Of Double), posShift As Double, xShift As Double, y As Double, Optional side As Integer = 0)
         For Each h As Double In holes
-            Dim x As Double = UAt(pts, deep, swap, depthMin + h + posShift)
+            Dim x As Double = UAt(pts, deep, swap, depthMin + h + posShift, side)
             If Double.IsNaN(x) Then Continue For
             Append(tr, btr, New Circle(New Point3d(o.X + x + xShift, y, 0), Vector3d.ZAxis, hole_D / 2), acColor_KKK, layerName1)
         Next
@@ -430,10 +432,10 @@ Partial Public Class Cabinet
     ''' from depthMin, across from its face at y0 (upwards, or downwards when down); round ones (shape 0)
     ''' as circles W across, the others as rectangles.
     ''' </summary>
-    Private Sub WireHoles(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, wires As List(Of obmelia.PrileNor.WireHole), xShift As Double, y0 As Double, down As Boolean)
+    Private Sub WireHoles(tr As Transaction, btr As BlockTableRecord, o As Point3d, pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, depthMin As Double, wires As List(Of obmelia.PrileNor.WireHole), xShift As Double, y0 As Double, down As Boolean, Optional side As Integer = 0)
         For Each wh In wires
-            Dim u0 As Double = UAt(pts, deep, swap, depthMin + wh.X)
-            Dim u1 As Double = UAt(pts, deep, swap, depthMin + wh.X + wh.W)
+            Dim u0 As Double = UAt(pts, deep, swap, depthMin + wh.X, side)
+            Dim u1 As Double = UAt(pts, deep, swap, depthMin + wh.X + wh.W, side)
             If Double.IsNaN(u0) OrElse Double.IsNaN(u1) Then Continue For
             Dim x As Double = o.X + Math.Min(u0, u1) + xShift
             Dim y As Double = If(down, y0 - wh.Y - wh.H, y0 + wh.Y)
@@ -612,21 +614,35 @@ Partial Public Class Cabinet
     ''' <summary>
     ''' The unfolded position of the depth coordinate p on the first section segment running along the depth
     ''' (Y, or X for the swapped sections) that holds it, or NaN. With deep it counts the bend offsets as Unfold does; without, the
-    ''' plain length along the section.
+    ''' plain length along the section. With side 1 or -1 it takes, of the segments holding p, the one furthest
+    ''' across to that side: a board's top (or right) skin, or its bottom (or left) one.
     ''' </summary>
-    Private Function UAt(pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, p As Double) As Double
+    Private Function UAt(pts As List(Of Point3d), deep As List(Of DEEP), swap As Boolean, p As Double, Optional side As Integer = 0) As Double
         Dim run As Double = 0
+        Dim found As Double = Double.NaN, skin As Double
         For i As Integer = 1 To pts.Count - 1
             Dim a As Double = If(swap, pts(i - 1).X, pts(i - 1).Y)
             Dim b As Double = If(swap, pts(i).X, pts(i).Y)
             Dim across As Double = If(swap, pts(i).Y - pts(i - 1).Y, pts(i).X - pts(i - 1).X)
             Dim start As Double = run
             If deep IsNot Nothing Then start += BendOffset(pts, deep, swap, i - 1)
-            If Math.Abs(across) < valueRCha AndAlso p >= Math.Min(a, b) AndAlso p <= Math.Max(a, b) Then Return start + Math.Abs(p - a)
+            If Math.Abs(across) < valueRCha AndAlso p >= Math.Min(a, b) AndAlso p <= Math.Max(a, b) Then
+                If side = 0 Then Return start + Math.Abs(p - a)
+                Dim c As Double = If(swap, pts(i).Y, pts(i).X)
+                If Double.IsNaN(found) OrElse side * c > side * skin Then found = start + Math.Abs(p - a) : skin = c
+            End If
             run += pts(i - 1).DistanceTo(pts(i))
             If deep IsNot Nothing Then run += BendOffset(pts, deep, swap, i - 1) + BendOffset(pts, deep, swap, i)
         Next
-        Return Double.NaN
+        Return found
+    End Function
+
+    ''' <summary>
+    ''' The pin holes (in the walls' frame, as T_Hole and V_Hole) the board with the section pts holds too: at a
+    ''' board's end against another board only these are drilled, so each has its partner on the other part.
+    ''' </summary>
+    Private Function Held(holes As List(Of Double), pts As List(Of Point3d), swap As Boolean) As List(Of Double)
+        Return holes.Where(Function(h) Not Double.IsNaN(UAt(pts, Nothing, swap, If(swap, T_minX.X, V_minY.Y) + h - FrameShift(swap)))).ToList()
     End Function
 
     Private Function StartDrawing() As Transaction
