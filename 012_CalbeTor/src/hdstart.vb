@@ -31,8 +31,21 @@ Public Class hdstart
                 c.Height = CType(c, Label).PreferredHeight
             End If
             If TypeOf c Is ButtonBase Then CType(c, ButtonBase).UseCompatibleTextRendering = True
+            ' Mono draws a combo item only if its font's whole line fits the item, and the Chinese glyphs' fallback
+            ' line is taller than the stand-in for 黑体: the combo draws its items itself, at the measured line.
+            If TypeOf c Is ComboBox Then
+                CType(c, ComboBox).DrawMode = DrawMode.OwnerDrawFixed
+                CType(c, ComboBox).ItemHeight = TextRenderer.MeasureText("门", c.Font).Height
+                AddHandler CType(c, ComboBox).DrawItem, AddressOf DrawComboItem
+            End If
             SetSmoothFontForControls(c)
         Next
+    End Sub
+
+    Private Sub DrawComboItem(sender As Object, e As DrawItemEventArgs)
+        e.DrawBackground()
+        If e.Index >= 0 Then TextRenderer.DrawText(e.Graphics, sender.GetItemText(sender.Items(e.Index)), e.Font, e.Bounds, e.ForeColor, TextFormatFlags.VerticalCenter)
+        e.DrawFocusRectangle()
     End Sub
 
     Public Function GETicon() As Icon
