@@ -8,7 +8,9 @@ Public Class StartTests
         Dim s As New CalbeTor.Setting
         Dim listed = s.GetALLdll()
         Dim before = AppDomain.CurrentDomain.GetAssemblies().Where(Function(a) Not a.IsDynamic).Select(Function(a) Path.GetFullPath(a.Location)).ToList()
-        Dim skipped = listed.First(Function(p) IO.File.Exists(p) AndAlso Not before.Contains(Path.GetFullPath(p)))
+        ' One that no other part references (dalbeno, obmelia, valrirel and jaldalor are): Mono keeps a failed
+        ' load of a referenced one, and the later tests that use it would fail.
+        Dim skipped = listed.First(Function(p) IO.File.Exists(p) AndAlso Not before.Contains(Path.GetFullPath(p)) AndAlso Not {"dalbeno.dll", "obmelia.dll", "valrirel.dll", "jaldalor.dll"}.Contains(Path.GetFileName(p)))
         IO.File.Move(skipped, skipped & ".away")
         Try
         WithSettingFile(Sub()
