@@ -227,14 +227,14 @@ Partial Public Class Cabinet
                     Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, If(wall, If(top, T_and1_left, T_and1_right), T_and1_V), TBuckle1ONList, If(wall, If(top, T_and2_left, T_and2_right), T_and2_V), TBuckle2ONList, shift, 0, ref, top, False)
                 End If
             Next
-            ' Vertical boards on top of it hold it with their bottom ends, so with the lower buckle.
-            For Each v In T_kakoukong_UP_UP.Zip(T_kakoukong_UP_LOWER, Function(a, b) Tuple.Create(a, b, True)).Concat(T_kakoukong_LOWER_UP.Zip(T_kakoukong_LOWER_LOWER, Function(a, b) Tuple.Create(a, b, False)))
+            ' Vertical boards on top of it (side 1, its top skin) hold it with their bottom ends, so with the lower buckle.
+            For Each v In T_kakoukong_UP_UP.Zip(T_kakoukong_UP_LOWER, Function(a, b) Tuple.Create(a, b, 1)).Concat(T_kakoukong_LOWER_UP.Zip(T_kakoukong_LOWER_LOWER, Function(a, b) Tuple.Create(a, b, -1)))
                 If F5Checkbox3 = True Then
-                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, V_Hole, shift, 0, o.Y - (v.Item1 + v.Item2) / 2, If(v.Item3, 1, -1))
+                    Pins(tr, btr, o, T_points, T_DEEP, True, T_minX.X, V_Hole, shift, 0, o.Y - (v.Item1 + v.Item2) / 2, v.Item3)
                 Else
-                    Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, V_and1_T, VBuckle1ONList_T, V_and2_T, VBuckle2ONList_T, 0, 0, o.Y - v.Item2, False, v.Item3, If(v.Item3, 1, -1))
+                    Slots(tr, btr, o, T_points, T_DEEP, True, T_minX.X, V_and1_T, VBuckle1ONList_T, V_and2_T, VBuckle2ONList_T, 0, 0, o.Y - v.Item2, False, v.Item3 = 1, v.Item3)
                 End If
-                WireHoles(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_WireHole, 0, o.Y - v.Item1, True, If(v.Item3, 1, -1))
+                WireHoles(tr, btr, o, T_points, T_DEEP, True, T_minX.X, T_WireHole, 0, o.Y - v.Item1, True, v.Item3)
             Next
             tr.Commit()
             transversestartPoint = New Point3d(o.X + w + PanelGap, o.Y, 0)
