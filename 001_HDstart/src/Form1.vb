@@ -10,9 +10,9 @@ Public Class Form1
         ' 获取当前 DLL 文件所在的路径
         Dim dllPath As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
 
-        Application.Quit()
         ' HD.exe must sit in the plug-in DLL's folder; Process.Start throws if it is absent.
         System.Diagnostics.Process.Start(System.IO.Path.Combine(dllPath, "HD.exe"))
+        Application.Quit()
     End Sub
 
     Private Sub Label1_Click(sender As Object, e As EventArgs) Handles Label1.Click
@@ -39,7 +39,9 @@ Public Class Form1
 
         Dim newX As Integer = -5
         Dim newY As Integer = 0
-        e.Graphics.DrawString(" 红豆速拆已完成重要更新，带来了多项优化和新功能，以提升您的使用体验", Label1.Font, New SolidBrush(Label1.ForeColor), newX, newY)
+        Using textBrush As New SolidBrush(Label1.ForeColor)
+            e.Graphics.DrawString(" 红豆速拆已完成重要更新，带来了多项优化和新功能，以提升您的使用体验", Label1.Font, textBrush, newX, newY)
+        End Using
     End Sub
 
     Private Sub Label2_Paint(sender As Object, e As PaintEventArgs) Handles Label2.Paint
@@ -49,7 +51,9 @@ Public Class Form1
 
         Dim newX As Integer = -5
         Dim newY As Integer = 0
-        e.Graphics.DrawString("是否立即关闭CAD进行安装", Label2.Font, New SolidBrush(Label2.ForeColor), newX, newY)
+        Using textBrush As New SolidBrush(Label2.ForeColor)
+            e.Graphics.DrawString("是否立即关闭CAD进行安装", Label2.Font, textBrush, newX, newY)
+        End Using
     End Sub
 
 End Class
