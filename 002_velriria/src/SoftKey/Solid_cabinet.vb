@@ -113,7 +113,7 @@ Public Class Solid_cabinet
     Public In_Startpoint As New Point3d()
     ''' <summary>
     ''' BACK_Start is the lower-left corner of the back panel. It is assigned only in borban, while
-    ''' right, lower, Open_in_H and Open_in_W read it.
+    ''' lower, Open_in_H and Open_in_W read it.
     ''' </summary>
     Public BACK_Start As Point3d
     Public HK As Double
@@ -412,7 +412,7 @@ Public Class Solid_cabinet
                             End If
                         Next
                         ' The order of these calls matters. right sets In_Startpoint, which every
-                        ' inner panel below draws from. right and lower read BACK_Start, which
+                        ' inner panel below draws from. lower reads BACK_Start, which
                         ' only borban assigns.
                         Left(Max_height, Max_width, Min_height, Min_width, x1, x2, y1, y2)
                         right(Max_height, Max_width, Min_height, Min_width, x1, x2, y1, y2)
@@ -478,12 +478,13 @@ Public Class Solid_cabinet
 
 
                                 ' Kstart is the partition's lower-left corner relative to the
-                                ' inner outline's lower-left corner. The inner panel methods add
+                                ' inner outline's lower-left corner, raised by the bottom gap y2.
+                                ' The inner panel methods add
                                 ' it to BACK_Start to place holes on the back panel. flf is the
                                 ' back-slot count along this partition: width 900, Kong_BJ 50,
                                 ' Kong_width 18 and back_Spacing 150 give Floor(832 / 150) + 1 =
                                 ' 6.
-                                Dim Kstart As New Point3d(poly1.GeometricExtents.MinPoint.X - secondMaxArea.GeometricExtents.MinPoint.X, poly1.GeometricExtents.MinPoint.Y - secondMaxArea.GeometricExtents.MinPoint.Y, 0.0)
+                                Dim Kstart As New Point3d(poly1.GeometricExtents.MinPoint.X - secondMaxArea.GeometricExtents.MinPoint.X, poly1.GeometricExtents.MinPoint.Y - secondMaxArea.GeometricExtents.MinPoint.Y + y2, 0.0)
                                 ' Open_in_H takes the partition length as HIGHT, the H_width
                                 ' setting as its depth, and x1 and x2 as tab depths. The
                                 ' partition's short side is passed as ness.
@@ -513,14 +514,15 @@ Public Class Solid_cabinet
                                 '  计算flf
                                 Dim flf As Integer = Math.Floor(((height - Kong_BJ) - Kong_width) / back_Spacing) + 1
 
-                                Dim Kstart As New Point3d(poly1.GeometricExtents.MinPoint.X - secondMaxArea.GeometricExtents.MinPoint.X, poly1.GeometricExtents.MinPoint.Y - secondMaxArea.GeometricExtents.MinPoint.Y, 0.0)
+                                Dim Kstart As New Point3d(poly1.GeometricExtents.MinPoint.X - secondMaxArea.GeometricExtents.MinPoint.X + x1, poly1.GeometricExtents.MinPoint.Y - secondMaxArea.GeometricExtents.MinPoint.Y, 0.0)
                                 ' Back-slot positions start Kong_BJ from the partition's bottom
                                 ' and repeat every back_Spacing, each Kong_width long. Example:
                                 ' Kong_BJ 50, Kong_width 18 and back_Spacing 150 give 50..68,
-                                ' 200..218, 350..368 and so on, flf entries in all.
+                                ' 200..218, 350..368 and so on, flf entries in all, or none when
+                                ' Nob is set.
                                 Dim A_KONG_Aa_K As Double = Kong_BJ
                                 Dim A_KONG_Aa_KA As Double = Kong_BJ + Kong_width
-                                For q As Integer = 0 To flf - 1 Step 1
+                                For q As Integer = 0 To If(Nob, -1, flf - 1) Step 1
                                     A_Kong.Add(New TaggedNumber(A_KONG_Aa_K, "K"))
                                     A_Kong_jiao.Add(New TaggedNumber(A_KONG_Aa_KA, "K"))
                                     A_KONG_Aa_K += back_Spacing
@@ -535,8 +537,8 @@ Public Class Solid_cabinet
                                 ' Walks backwards so that RemoveAt does not shift entries still to
                                 ' be visited. A back slot starting within Kong_width before a
                                 ' crossing, or within 12.0 after one, is dropped from both lists.
-                                ' With fewer than three entries the loop body never runs.
-                                For h As Integer = A_Kong.Count - 2 To 1 Step -1
+                                ' With fewer than two entries the loop body never runs.
+                                For h As Integer = A_Kong.Count - 1 To 1 Step -1
                                     Dim item1 As TaggedNumber = A_Kong(h - 1)
                                     Dim item2 As TaggedNumber = A_Kong(h)
                                     If item1.Label = "K" And item2.Label = "A" Then
@@ -818,7 +820,7 @@ Public Class Solid_cabinet
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
             Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
             ' 计算中点
-            Dim middle_Point As New Point3d(BACK_Start.X + Max_width + depth, Startpoint.Y, 0.0)
+            Dim middle_Point As New Point3d(Startpoint.X + depth * 2 + Max_width + depth, Startpoint.Y, 0.0)
             Dim Max_L1 As New Line(New Point3d(middle_Point.X + depth, middle_Point.Y - Max_height / 2, 0.0), New Point3d(middle_Point.X + depth, middle_Point.Y + Max_height / 2, 0.0))
             btr.AppendEntity(Max_L1)
             tr.AddNewlyCreatedDBObject(Max_L1, True)
@@ -892,8 +894,8 @@ Public Class Solid_cabinet
             tr.AddNewlyCreatedDBObject(Max_L_L, True)
             Dim pline_1_Out_lower As New Polyline()
             pline_1_Out_lower.AddVertexAt(0, New Point2d(middle_Point.X + depth - Kong_BJ + K_K, middle_Point.Y - Max_height / 2), 0, 0, 0)
-            pline_1_Out_lower.AddVertexAt(1, New Point2d(middle_Point.X + depth - Kong_BJ + K_K, middle_Point.Y - Max_height / 2 + valueU), 0, 0, 0)
-            pline_1_Out_lower.AddVertexAt(2, New Point2d(middle_Point.X + depth - Kong_BJ - Kong_width - K_K, middle_Point.Y - Max_height / 2 + valueU), 0, 0, 0)
+            pline_1_Out_lower.AddVertexAt(1, New Point2d(middle_Point.X + depth - Kong_BJ + K_K, middle_Point.Y - Max_height / 2 + valueD), 0, 0, 0)
+            pline_1_Out_lower.AddVertexAt(2, New Point2d(middle_Point.X + depth - Kong_BJ - Kong_width - K_K, middle_Point.Y - Max_height / 2 + valueD), 0, 0, 0)
             pline_1_Out_lower.AddVertexAt(3, New Point2d(middle_Point.X + depth - Kong_BJ - Kong_width - K_K, middle_Point.Y - Max_height / 2), 0, 0, 0)
             btr.AppendEntity(pline_1_Out_lower)
             tr.AddNewlyCreatedDBObject(pline_1_Out_lower, True)
@@ -1101,8 +1103,8 @@ Public Class Solid_cabinet
 
             Dim pline_1_Out_lower As New Polyline()
             pline_1_Out_lower.AddVertexAt(0, New Point2d(min_point1.X + Min_width, min_point1.Y + depth - Kong_BJ), 0, 0, 0)
-            pline_1_Out_lower.AddVertexAt(1, New Point2d(min_point1.X + Min_width + valueL, min_point1.Y + depth - Kong_BJ), 0, 0, 0)
-            pline_1_Out_lower.AddVertexAt(2, New Point2d(min_point1.X + Min_width + valueL, min_point1.Y + depth - Kong_BJ - Kong_width), 0, 0, 0)
+            pline_1_Out_lower.AddVertexAt(1, New Point2d(min_point1.X + Min_width + valueR, min_point1.Y + depth - Kong_BJ), 0, 0, 0)
+            pline_1_Out_lower.AddVertexAt(2, New Point2d(min_point1.X + Min_width + valueR, min_point1.Y + depth - Kong_BJ - Kong_width), 0, 0, 0)
             pline_1_Out_lower.AddVertexAt(3, New Point2d(min_point1.X + Min_width, min_point1.Y + depth - Kong_BJ - Kong_width), 0, 0, 0)
             btr.AppendEntity(pline_1_Out_lower)
             tr.AddNewlyCreatedDBObject(pline_1_Out_lower, True)
@@ -1308,8 +1310,8 @@ Public Class Solid_cabinet
 
             Dim pline_1_Out_lower As New Polyline()
             pline_1_Out_lower.AddVertexAt(0, New Point2d(min_point1.X + Min_width, min_point1.Y - depth + Kong_BJ), 0, 0, 0)
-            pline_1_Out_lower.AddVertexAt(1, New Point2d(min_point1.X + Min_width + valueL, min_point1.Y - depth + Kong_BJ), 0, 0, 0)
-            pline_1_Out_lower.AddVertexAt(2, New Point2d(min_point1.X + Min_width + valueL, min_point1.Y - depth + Kong_BJ + Kong_width), 0, 0, 0)
+            pline_1_Out_lower.AddVertexAt(1, New Point2d(min_point1.X + Min_width + valueR, min_point1.Y - depth + Kong_BJ), 0, 0, 0)
+            pline_1_Out_lower.AddVertexAt(2, New Point2d(min_point1.X + Min_width + valueR, min_point1.Y - depth + Kong_BJ + Kong_width), 0, 0, 0)
             pline_1_Out_lower.AddVertexAt(3, New Point2d(min_point1.X + Min_width, min_point1.Y - depth + Kong_BJ + Kong_width), 0, 0, 0)
             btr.AppendEntity(pline_1_Out_lower)
             tr.AddNewlyCreatedDBObject(pline_1_Out_lower, True)
@@ -1436,7 +1438,7 @@ Public Class Solid_cabinet
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
             Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
-            ' Stored in a field because right, lower and the inner panel methods place shapes
+            ' Stored in a field because lower and the inner panel methods place shapes
             ' relative to it.
             BACK_Start = New Point3d(Startpoint.X + depth * 2, Startpoint.Y - Max_height / 2, 0.0)
             Dim L1 As New Line(New Point3d(BACK_Start.X, BACK_Start.Y, 0.0), New Point3d(BACK_Start.X, BACK_Start.Y + Kong_BJ - K_K, 0.0))
@@ -1617,7 +1619,7 @@ Public Class Solid_cabinet
     ''' <summary>
     ''' Draws a horizontal partition laid on its side: its length HIGHT runs along +Y from
     ''' In_Startpoint and its depth Width along +X. The left edge gets back tabs, the ends get tabs
-    ''' valueL long at the side-panel slot pitch, and the edge at X + Width gets a notch for each
+    ''' valueL and valueR long at the side-panel slot pitch, and the edge at X + Width gets a notch for each
     ''' crossing in int1 and int2.
     ''' </summary>
     Public Sub Open_in_H(HIGHT As Double, int1 As List(Of TaggedNumber), int2 As List(Of TaggedNumber), Width As Double, valueL As Double, valueR As Double, back_numCopies As Integer, Kstart As Point3d, ness As Double)
@@ -1704,7 +1706,7 @@ Public Class Solid_cabinet
 
             ' End tabs start Kong_BJ from the edge at X + Width and repeat every Spacing towards
             ' the left, numCopies in all. Each is Kong_width wide and reaches valueL beyond the
-            ' end.
+            ' bottom end, or valueR beyond the top end.
             Dim L_H1_top As New Line(New Point3d(In_Startpoint.X + Width, In_Startpoint.Y, 0.0), New Point3d(In_Startpoint.X + Width - Kong_BJ, In_Startpoint.Y, 0.0))
             btr.AppendEntity(L_H1_top)
             tr.AddNewlyCreatedDBObject(L_H1_top, True)
@@ -1735,8 +1737,8 @@ Public Class Solid_cabinet
             tr.AddNewlyCreatedDBObject(L_H1_lower, True)
             Dim pline_Left_lower As New Polyline()
             pline_Left_lower.AddVertexAt(0, New Point2d(In_Startpoint.X + Width - Kong_BJ, In_Startpoint.Y + HIGHT), 0, 0, 0)
-            pline_Left_lower.AddVertexAt(1, New Point2d(In_Startpoint.X + Width - Kong_BJ, In_Startpoint.Y + HIGHT + valueL), 0, 0, 0)
-            pline_Left_lower.AddVertexAt(2, New Point2d(In_Startpoint.X + Width - Kong_BJ - Kong_width, In_Startpoint.Y + HIGHT + valueL), 0, 0, 0)
+            pline_Left_lower.AddVertexAt(1, New Point2d(In_Startpoint.X + Width - Kong_BJ, In_Startpoint.Y + HIGHT + valueR), 0, 0, 0)
+            pline_Left_lower.AddVertexAt(2, New Point2d(In_Startpoint.X + Width - Kong_BJ - Kong_width, In_Startpoint.Y + HIGHT + valueR), 0, 0, 0)
             pline_Left_lower.AddVertexAt(3, New Point2d(In_Startpoint.X + Width - Kong_BJ - Kong_width, In_Startpoint.Y + HIGHT), 0, 0, 0)
             btr.AppendEntity(pline_Left_lower)
             tr.AddNewlyCreatedDBObject(pline_Left_lower, True)
