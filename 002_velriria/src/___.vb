@@ -1,5 +1,6 @@
 Imports Autodesk.AutoCAD.Geometry
 Imports System.Xml
+Imports System.Globalization
 Public Class HOLE
     Public Property loc As Point3d
     Public Property houdu As Double
@@ -50,9 +51,9 @@ Public Class GETvalue
             s = GETSETstring("/Setting/" & path1 & "/@" & name)
         End If
         Dim a As Double
-        ' TryParse uses the current culture and fails on Nothing or empty text, so these read as
+        ' TryParse uses the invariant culture and fails on Nothing or empty text, so these read as
         ' 0.
-        If Double.TryParse(s, a) Then
+        If Double.TryParse(s, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, a) Then
             Return a
         Else
             Return 0
