@@ -188,10 +188,18 @@ Partial Public Class Sheet_Metal
                         ' Exit Sub inside the Using disposes the transaction without Commit, so
                         ' every entity already added for this part is discarded, not just the
                         ' rest.
-                        If poly11 Is Nothing Then ed.WriteMessage("带圆弧封闭图形需要留出0.01缝隙") : Exit Sub
+                        If poly11 Is Nothing Then
+                            For Each offObj As DBObject In colcolt
+                                offObj.Dispose()
+                            Next
+                            ed.WriteMessage("带圆弧封闭图形需要留出0.01缝隙") : Exit Sub
+                        End If
                         Dim arred4 As CircularArc2d = poly11.GetArcSegment2dAt(i + 1)
                         Dim arcpt1 As Point3d = poly11.GetPoint3dAt(i + 1)
                         Dim arcpt2 As Point3d = poly11.GetPoint3dAt(i + 2)
+                        For Each offObj As DBObject In colcolt
+                            offObj.Dispose()
+                        Next
                         Dim ra1, ra2 As Double
                         ra1 = Math.Atan2(arcpt1.Y - arred4.Center.Y, arcpt1.X - arred4.Center.X)
                         ra2 = Math.Atan2(arcpt2.Y - arred4.Center.Y, arcpt2.X - arred4.Center.X)
@@ -263,7 +271,7 @@ Partial Public Class Sheet_Metal
                                             rllc.ColorIndex = DPColor1
                                         End If
                                     Case 2
-                                        If DPlayerName1 = "" Then
+                                        If DPlayerName2 = "" Then
                                             If fxx = "左折" Then rllc.Layer = layerName2
                                             If fxx = "右折" Then rllc.Layer = layerName3
                                         Else
@@ -271,7 +279,7 @@ Partial Public Class Sheet_Metal
                                             rllc.ColorIndex = DPColor2
                                         End If
                                     Case 3
-                                        If DPlayerName1 = "" Then
+                                        If DPlayerName3 = "" Then
                                             If fxx = "左折" Then rllc.Layer = layerName2
                                             If fxx = "右折" Then rllc.Layer = layerName3
                                         Else
