@@ -246,6 +246,9 @@ Partial Public Class Sheet_Metal
                                 qzx = -Rarc_length
                             End If
                         End If
+                        For Each offObj As DBObject In line_clps
+                            offObj.Dispose()
+                        Next
 
                     End If
                     '切割下限
