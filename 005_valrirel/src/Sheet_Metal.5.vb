@@ -117,6 +117,9 @@ Partial Public Class Sheet_Metal
                     Dim ARCph_OFFSET As Autodesk.AutoCAD.Geometry.CircularArc2d = plOFFSET.GetArcSegment2dAt(i + 1)
                     Dim PtS_OFFSET As Point3d = plOFFSET.GetPoint3dAt(i + 1)
                     Dim PtEd_OFFSET As Point3d = plOFFSET.GetPoint3dAt(i + 2)
+                    For Each offsetObj As DBObject In offsetCurves
+                        offsetObj.Dispose()
+                    Next
                     Dim startangle As Double = Math.Atan2(PtS_OFFSET.Y - ARCph_OFFSET.Center.Y, PtS_OFFSET.X - ARCph_OFFSET.Center.X)
                     Dim endangle As Double = Math.Atan2(PtEd_OFFSET.Y - ARCph_OFFSET.Center.Y, PtEd_OFFSET.X - ARCph_OFFSET.Center.X)
                     If i < poly.Poly_red.NumberOfVertices - 2 Then
@@ -468,8 +471,8 @@ Partial Public Class Sheet_Metal
         lineStart.X + direction.X * EXlength,
         lineStart.Y + direction.Y * EXlength,
         lineStart.Z)
-        ' A failed extension is not undone, so leaders grow by a factor of 1.2 on each try. A
-        ' leader of 10 becomes 12, then 14.4.
+        ' The leader grows by a factor of 1.2 and is put back if the new position is not valid. A
+        ' leader of 10 becomes 12.
         currentItem.textPT = newPos
         items.Item(indexToExtend) = currentItem
 
@@ -477,11 +480,13 @@ Partial Public Class Sheet_Metal
         If IsPositionValid(items, indexToExtend, minD) Then
             Return True
         End If
+        currentItem.textPT = lineEnd
+        items.Item(indexToExtend) = currentItem
         Return False
     End Function
     ' 尝试同时延长两个TextPoint的引线以解决冲突
     Private Function ExtendBothTextPoints(ByRef items As List(Of textANDline), ByVal indexA As Integer, ByVal indexB As Integer, ByVal minD As Double, ByVal EXlength As Double) As Boolean
-        ' Both calls run before the results are combined, so both leaders are always extended,
+        ' Both calls run before the results are combined, so both leaders are always tried,
         ' even when the first one fails.
         Dim resultA = ExtendTextPoint(items, indexA, minD, EXlength)
         Dim resultB = ExtendTextPoint(items, indexB, minD, EXlength)
