@@ -197,7 +197,6 @@ Partial Public Class Sheet_Metal
                     allline.Add(CType(ent, Line))
                 End If
             Next
-        End Using
 
         ' Pairing needs at least two polylines.
         If allPolylines.Count < 2 Then
@@ -229,13 +228,17 @@ Partial Public Class Sheet_Metal
 
         If polyList.Count = 0 Then
             ed.WriteMessage("未识别到截面图")
+            trans.Commit()
             Return
         End If
 
         ' 获取放置位置 
         Dim ptOptions As PromptPointOptions = New PromptPointOptions("请选择放置位置: ")
         Dim pointRes As PromptPointResult = ed.GetPoint(ptOptions)
-        If pointRes.Status <> PromptStatus.OK Then Return
+        If pointRes.Status <> PromptStatus.OK Then
+            trans.Commit()
+            Return
+        End If
 
         Dim targetPt As Point3d = pointRes.Value
 
@@ -293,6 +296,8 @@ Partial Public Class Sheet_Metal
         If Garea = True Then
             GETALLarea(AllArea, targetPt, 30, AllPCL)
         End If
+            trans.Commit()
+        End Using
         Dim AAA As New one
         ' Runs after layout and receives the same KeyPath and mD8 used for the key check.
         AAA.Calculate(KeyPath, mD8) '进行计算
