@@ -12,7 +12,7 @@ Public Class GETex
             Dim workbook As WorkbookPart = spreadsheet.WorkbookPart
             Dim sheet As Sheet = workbook.Workbook.Descendants(Of Sheet)().First()
             Dim rows As List(Of Row) = DirectCast(workbook.GetPartById(sheet.Id), WorksheetPart).Worksheet.Descendants(Of Row)().ToList()
-            For i As Integer = 0 To rows.Count - 2
+            For i As Integer = 0 To rows.Count - 1
                 Dim cells As List(Of Cell) = rows(i).Descendants(Of Cell)().ToList()
                 For Each cell As Cell In cells
                     ' Shared strings are resolved to their text. Other cells compare by their raw
