@@ -445,16 +445,17 @@ Public Class GETpat
         ' Only unsigned numeric literals on both sides match, e.g. 2^3 becomes 8 and 1.5^2 becomes
         ' 2.25; a parenthesised base such as (1+1)^2 does not match and is passed on unchanged.
         Dim powerMatches As MatchCollection = Regex.Matches(processedExpression, "(\d+(?:\.\d+)?)\^(\d+(?:\.\d+)?)")
-        For Each m As Match In powerMatches
+        For idx As Integer = powerMatches.Count - 1 To 0 Step -1
+            Dim m As Match = powerMatches(idx)
             Try
                 Dim baseValue As Double = Double.Parse(m.Groups(1).Value)
                 Dim exponent As Double = Double.Parse(m.Groups(2).Value)
                 Dim powerResult As Double = Math.Pow(baseValue, exponent)
 
-                processedExpression = processedExpression.Replace(m.Value, powerResult.ToString())
+                processedExpression = processedExpression.Remove(m.Index, m.Length).Insert(m.Index, powerResult.ToString())
             Catch ex As System.Exception
                 Console.WriteLine($"解析幂运算失败: {ex.Message}")
-                processedExpression = processedExpression.Replace(m.Value, "0")
+                processedExpression = processedExpression.Remove(m.Index, m.Length).Insert(m.Index, "0")
             End Try
         Next
 
