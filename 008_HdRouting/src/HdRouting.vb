@@ -39,11 +39,18 @@ Public Class SweepSurfaceBuilder
         End If
 
         ' 扫掠路径长度不可为0（用GetDistanceAtParameter检查实际长度）
-        Dim distStart As Double = routeToSweep.GetDistanceAtParameter(routeToSweep.StartParam)
-        Dim distEnd As Double = routeToSweep.GetDistanceAtParameter(routeToSweep.EndParam)
-        If Math.Abs(distEnd - distStart) <= 0.000001 Then
-            Throw New ArgumentException("扫掠路径的长度必须大于0。", "route")
-        End If
+        Try
+            Dim distStart As Double = routeToSweep.GetDistanceAtParameter(routeToSweep.StartParam)
+            Dim distEnd As Double = routeToSweep.GetDistanceAtParameter(routeToSweep.EndParam)
+            If Math.Abs(distEnd - distStart) <= 0.000001 Then
+                Throw New ArgumentException("扫掠路径的长度必须大于0。", "route")
+            End If
+        Catch
+            If needDispose AndAlso routeToSweep IsNot Nothing Then
+                routeToSweep.Dispose()
+            End If
+            Throw
+        End Try
 
         ' Declared outside the Try so both Catch blocks can dispose a partly built surface.
         Dim result As SweptSurface = Nothing
