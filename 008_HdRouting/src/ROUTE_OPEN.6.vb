@@ -270,6 +270,8 @@ Partial Public Class route_open
                 ' The next piece starts MAXlength + 10 to the right, at the original height. After
                 ' the loop pp sits one slot past the last piece, which is where the end closing
                 ' piece is drawn.
+                If STradiu <> 0 Then acLine.Dispose()
+                If ENradiu <> 0 Then acLine2.Dispose()
                 pp = New Point3d(pp.X + MAXlength + 10, ARCstartpoint.Y, 0)
 
             Next
