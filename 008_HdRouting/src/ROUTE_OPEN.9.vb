@@ -443,8 +443,8 @@ Partial Public Class route_open
                             WR2 = thickness * Math.Sin(Ed1 * Math.PI / 180)
                             HR2 = thickness * Math.Cos(Ed1 * Math.PI / 180)
                         End If
-                        If Quadrant = 1 Then ptcm4 = New Point3d(ptS1.X - WR2, ptS1.Y + HR2, 0) '一
-                        If Quadrant = 2 Then ptcm4 = New Point3d(ptS1.X - WR2, ptS1.Y - HR2, 0) '二
+                        If Quadrant = 1 Then ptcm4 = New Point3d(ptS1.X - HR2, ptS1.Y + WR2, 0) '一
+                        If Quadrant = 2 Then ptcm4 = New Point3d(ptS1.X - HR2, ptS1.Y - WR2, 0) '二
                         If Quadrant = 3 Then ptcm4 = New Point3d(ptS1.X + WR2, ptS1.Y - HR2, 0) '三
                         If Quadrant = 4 Then ptcm4 = New Point3d(ptS1.X + WR2, ptS1.Y + HR2, 0) '四
                         iscm1 = True
@@ -491,8 +491,8 @@ Partial Public Class route_open
                             WR22 = thickness * Math.Sin((90 - Ed1) * Math.PI / 180)
                             HR22 = thickness * Math.Cos((90 - Ed1) * Math.PI / 180)
                         End If
-                        If Quadrant = 1 Then ptcm2 = New Point3d(ptE1.X - WR22, ptE1.Y + HR22, 0) '一
-                        If Quadrant = 2 Then ptcm2 = New Point3d(ptE1.X - WR22, ptE1.Y - HR22, 0) '二
+                        If Quadrant = 1 Then ptcm2 = New Point3d(ptE1.X - HR22, ptE1.Y + WR22, 0) '一
+                        If Quadrant = 2 Then ptcm2 = New Point3d(ptE1.X - HR22, ptE1.Y - WR22, 0) '二
                         If Quadrant = 3 Then ptcm2 = New Point3d(ptE1.X + WR22, ptE1.Y - HR22, 0) '三
                         If Quadrant = 4 Then ptcm2 = New Point3d(ptE1.X + WR22, ptE1.Y + HR22, 0) '四
                         iscm2 = True
