@@ -653,14 +653,14 @@ LineList As List(Of Line), CMline As List(Of Line))
                 If no > 0 Then
                     If SL = "右折" Then
                         NewST2 = Uchikei_ST
-                        ' The quadrant grouping here is 1/3 against 2/4, unlike hen and daen. For
+                        ' The quadrant grouping here is 1/4 against 2/3, as with hen and daen. For
                         ' example, thickness 10 and Angle 30 give NewEN2 = Uchikei_ST + (-5,
                         ' 8.66), a step of 10 at 120 degrees.
-                        If no = 1 Or no = 3 Then
+                        If no = 1 Or no = 4 Then
                             daen_in = thickness * Math.Sin(roCO * Math.PI / 180)
                             hen_in = thickness * Math.Cos(roCO * Math.PI / 180)
                         End If
-                        If no = 2 Or no = 4 Then
+                        If no = 2 Or no = 3 Then
                             hen_in = thickness * Math.Sin(roCO * Math.PI / 180)
                             daen_in = thickness * Math.Cos(roCO * Math.PI / 180)
                         End If
@@ -726,13 +726,13 @@ LineList As List(Of Line), CMline As List(Of Line))
                     If EL = "右折" Then
                         NewST1 = EN
                         ' Using 90 - roCO swaps sin and cos compared with the start side. For
-                        ' example, thickness 10 and Angle 30 give NewEN1 = EN + (-8.66, 5).
-                        If no = 2 Or no = 4 Then
+                        ' example, thickness 10 and Angle 30 give NewEN1 = EN + (-5, 8.66).
+                        If no = 1 Or no = 4 Then
                             daen_in = thickness * Math.Sin((90 - roCO) * Math.PI / 180)
                             hen_in = thickness * Math.Cos((90 - roCO) * Math.PI / 180)
                         End If
 
-                        If no = 1 Or no = 3 Then
+                        If no = 2 Or no = 3 Then
                             hen_in = thickness * Math.Sin((90 - roCO) * Math.PI / 180)
                             daen_in = thickness * Math.Cos((90 - roCO) * Math.PI / 180)
                         End If
