@@ -141,12 +141,14 @@ Public Class route_open
         Dim ln, ln1 As Double
         Dim firstLine As New Line(poly.GetPoint3dAt(0), poly.GetPoint3dAt(1))
         ln = firstLine.Length
+        firstLine.Dispose()
         For i As Integer = 0 To poly.NumberOfVertices - 2
             Dim pt, Ptt As Point3d
             pt = poly.GetPoint3dAt(i)
             Ptt = poly.GetPoint3dAt(i + 1)
             Dim LNN As New Line(pt, Ptt)
             ln1 = LNN.Length
+            LNN.Dispose()
             If ln > ln1 Then
                 ln = ln1
             End If
@@ -372,11 +374,15 @@ Public Class route_open
                 Dim pt1 As Point3d = poly.GetPoint3dAt(j)
                 If IsPointOnLineSegment2D(ROUTELine, pt1) = True Then
                     PT = pt1
+                    segLine.Dispose()
                     segLine = ROUTELine
                     Pb = True
                     Exit For
                 End If
             Next
+            If segLine IsNot ROUTELine Then
+                ROUTELine.Dispose()
+            End If
         Next
         ' The closing segment is tried only when no open segment matched.
         If route.Closed And Pb = False Then
@@ -385,11 +391,15 @@ Public Class route_open
                 Dim pt1 As Point3d = poly.GetPoint3dAt(j)
                 If IsPointOnLineSegment2D(ROUTELine, pt1) = True Then
                     PT = pt1
+                    segLine.Dispose()
                     segLine = ROUTELine
                     Pb = True
                     Exit For
                 End If
             Next
+            If segLine IsNot ROUTELine Then
+                ROUTELine.Dispose()
+            End If
         End If
         ' Problems are only reported; the method carries on with whatever segLine holds.
         If Pb = False Then
