@@ -79,10 +79,11 @@ Partial Public Class route_open
             Dim lefthbdw As Double
 
             For jj = 0 To poly.NumberOfVertices - 2
-                ' A skipped pass does not reach the st_b update at the end, so st_b keeps the
-                ' bulge of the arc that claimed this segment.
+                ' A skipped pass does not reach the st_b update at the end, so st_b is set here
+                ' to the bulge of the skipped segment.
                 If lian = True Then
                     lian = False
+                    st_b = poly.GetBulgeAt(jj)
                 Else
 
                     Dim ysPt As Point3d = poly.GetPoint3dAt(jj)
@@ -180,6 +181,9 @@ Partial Public Class route_open
                                 cornerPt = wt.GetPoint3dAt(2)
                                 MINptX = New Point3d(cornerPt.X, MINptX.Y, 0)
                             End If
+                            If wt.GetPoint3dAt(0).Y > MINptX.Y Then
+                                MINptX = New Point3d(MINptX.X, wt.GetPoint3dAt(0).Y, 0)
+                            End If
                             wt.Closed = True
                             wt.Layer = Sheet_Metal.layerName1
                             If Sheet_Metal.Bylayer1 = False Then
@@ -206,6 +210,9 @@ Partial Public Class route_open
                                 acBlkTblRec.AppendEntity(txt)
 
                                 acTrans.AddNewlyCreatedDBObject(txt, True)
+                                If txt.Location.X < MAXptX.X Then
+                                    MAXptX = New Point3d(txt.Location.X, MAXptX.Y, 0)
+                                End If
                             Else
                                 entlist.Add(txt)
                             End If
