@@ -47,19 +47,19 @@ Partial Public Class route_open
 
             '定义列表数组
             Dim lefMAXpiece As Integer
-            ' This is a floating division rounded to Integer with banker's rounding, and the last
-            ' group takes the remainder. Ropiece 7 in 2 groups gives 4 then 3, and Ropiece 5 in 2
-            ' groups gives 2 then 3. A RopieceG of 0 makes the Integer conversion overflow. When
-            ' the rounded share times (RopieceG - 1) reaches Ropiece, the last group gets no
-            ' pieces.
-            lefMAXpiece = Ropiece / RopieceG
+            ' This is an integer division, and the first Ropiece Mod RopieceG groups take one
+            ' extra piece. Ropiece 7 in 2 groups gives 4 then 3, and Ropiece 5 in 2 groups gives
+            ' 3 then 2. A RopieceG of 0 makes the division throw.
+            lefMAXpiece = Ropiece \ RopieceG
             For rg As Integer = 0 To RopieceG - 1 Step 1
                 Dim LEFmubiaopiece As Integer
-                If rg = RopieceG - 1 Then
-                    LEFmubiaopiece = Ropiece - lefMAXpiece * (RopieceG - 1)
+                If rg < Ropiece Mod RopieceG Then
+                    LEFmubiaopiece = lefMAXpiece + 1
                 Else
                     LEFmubiaopiece = lefMAXpiece
                 End If
+                LSTden = New List(Of Point3d)
+                STendsJG = True
 
                 For lefp As Integer = 0 To LEFmubiaopiece - 1 Step 1
                     '组合SPLINE
@@ -235,7 +235,7 @@ Partial Public Class route_open
                         End If
                     End If
 
-                    ' LSTden is filled once, from the very first piece only. It holds that piece's
+                    ' LSTden is filled once per group, from its first piece only. It holds that piece's
                     ' right outline moved one pitch (MAXlength) to the left, in absolute
                     ' coordinates, and the start extension is built from it.
                     If STendsJG = True Then
@@ -461,18 +461,16 @@ Partial Public Class route_open
 
                 '标注尺寸   长度尺寸  水平
                 If INHDB = 1 Then ' 出图为正向头
-                    ' Vertex 1 is the corner at bend depth only in the four-vertex profile. In the
-                    ' six-vertex profile it lies level with GHbasepoint, so the value taken here
-                    ' depends on which profile was drawn.
-                    MAXstLSTlenth = HBDpt.GetPoint3dAt(1).Y
+                    ' The bend depth is GHbasepoint.Y + HBDH in both the four-vertex and the
+                    ' six-vertex profile.
+                    MAXstLSTlenth = GHbasepoint.Y + HBDH
                 End If
                 If INHDB = 2 Then ' 出图为负向头
-                    MAXSTstLSTlenth = HBDpt.GetPoint3dAt(1).Y
+                    MAXSTstLSTlenth = GHbasepoint.Y + HBDH
                 End If
                 ' Rotation stays 0, so this measures the X span from GHbasepoint to GHendpoint
                 ' (first and last vertex), without the widened legs. Its text is centred between
-                ' vertex 0 and vertex 3, which is the widened corner in the six-vertex profile and
-                ' the end point in the four-vertex one.
+                ' the first and the last vertex.
                 Dim Ddis1 As RotatedDimension = New RotatedDimension  '竖标注  建议加到后面 防止遮挡标注
                 ' Text size, arrow and extension values are set after GETdimStyle_Layer, so they
                 ' take effect over whatever that call applies.
@@ -480,7 +478,7 @@ Partial Public Class route_open
                 Ddis1.Dimtxt = BIAO
                 Ddis1.XLine1Point = HBDpt.GetPoint3dAt(0)
                 Ddis1.XLine2Point = HBDpt.GetPoint3dAt(HBDpt.NumberOfVertices - 1)
-                Ddis1.TextPosition = New Point3d(HBDpt.GetPoint3dAt(0).X + (HBDpt.GetPoint3dAt(3).X - HBDpt.GetPoint3dAt(0).X) / 2, MAXSTstLSTlenth + Ddis1.Dimtxt * 2, 0)
+                Ddis1.TextPosition = New Point3d(HBDpt.GetPoint3dAt(0).X + (HBDpt.GetPoint3dAt(HBDpt.NumberOfVertices - 1).X - HBDpt.GetPoint3dAt(0).X) / 2, MAXSTstLSTlenth + Ddis1.Dimtxt * 2, 0)
                 Ddis1.DimLinePoint = HBDpt.GetPoint3dAt(0)
                 ' Arrows are half the text height, and the extension lines extend and are offset
                 ' by one text height. BIAO 3 gives text 3 and arrows 1.5.
