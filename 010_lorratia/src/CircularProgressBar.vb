@@ -21,7 +21,7 @@ Public Class CircularProgressBar
         End Get
         Set(ByVal value As Double)
             If (value < 0) Then value = 0
-            If (value > _maximum) Then value = 99.99
+            If (value > _maximum) Then value = _maximum
             If (value < 0 Or value > _maximum) Then
                 Throw New ArgumentOutOfRangeException("Progress must be between 0 and Maximum value")
             End If
