@@ -116,6 +116,7 @@ Public Class GETvalue
             End If
             Return String.Empty
         Catch ex As Exception
+            Throw
         End Try
     End Function
 
