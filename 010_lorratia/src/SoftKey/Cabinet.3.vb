@@ -98,6 +98,7 @@ Partial Public Class Cabinet
             Dim bt As BlockTable = CType(tr.GetObject(db.BlockTableId, OpenMode.ForRead), BlockTable)
             Dim btr As BlockTableRecord = CType(tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite), BlockTableRecord)
             CallBZ(tr)
+            Dim Form As ProForm1 = Nothing
 
             Try
                 Dim pso As New PromptSelectionOptions()
@@ -181,7 +182,7 @@ Partial Public Class Cabinet
                 ' The frame panels start half the outer height above the picked point.
                 Dim leftstart As Point3d = New Point3d(centerpoint1.X, centerpoint1.Y + height1 / 2, centerpoint1.Z)
                 leftstartPoint = leftstart
-                Dim Form As New ProForm1()
+                Form = New ProForm1()
                 Form.Show()
                 ' The progress steps run as 100 - n - (100 - n) / 6 * k. Example: 10 boards give 0
                 ' here, then 15, 30, 45, 60 and 75, then 89 before one step per board.
@@ -660,6 +661,9 @@ Partial Public Class Cabinet
 
             Catch ex As Autodesk.AutoCAD.Runtime.Exception
                 ed.WriteMessage(vbLf & "ErrorFP: " & ex.Message & vbLf)
+                If Form IsNot Nothing Then
+                    Form.Close()
+                End If
             End Try
             box()
             If GetLabel = True Then
