@@ -106,12 +106,12 @@ Partial Public Class Cabinet
 
 
             If match_reX1P.Success Then
-                ' Double.Parse follows the current culture's number format. A captured token such
+                ' Double.Parse reads these values in the invariant number format. A captured token such
                 ' as "1-2" fits the pattern but throws FormatException, and that aborts the whole
                 ' load.
-                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value)
-                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value)
-                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value)
+                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim startPoint As New Point3d(SX1, SY1, SZ1)
                 T_points.Add(startPoint)
             End If
@@ -1245,7 +1245,7 @@ Partial Public Class Cabinet
                         V11 = V_minY.Y + TBuckle1ONList_V(iV1) + Buckle1_Width
                         V12 = V_minY.Y + TBuckle1ONList_V(iV1) - Buckle1_kle_reserve
                         V13 = V_minY.Y + TBuckle1ONList_V(iV1) + Buckle1WH + Buckle1_kle_reserve - (Buckle1_Width - Buckle1_Width_reserve)
-                        If V11 > V_points(i).Y And V12 < V_points(i - 1).Y Then
+                        If V11 < V_points(i - 1).Y And V12 > V_points(i).Y Then
                             If V13 > V_points(i).Y And V13 < V_points(i - 1).Y Then
                                 VBuckle1_List_x1.Add(iV1)
                             End If
@@ -1512,7 +1512,7 @@ Partial Public Class Cabinet
                         Dim BC2 As Double = lower_minX.X + LoBuckle1ONList(iXDOWN) - Buckle1_Width
                         Dim BC4 As Double = lower_minX.X + LoBuckle1ONList(iXDOWN) - Buckle1_kle_reserve - Buckle1WH + (Buckle1_Width - Buckle1_Width_reserve)
                         If BC1 < lower_points(i).X And BC2 > lower_points(i - 1).X Then
-                            If BC4 < lower_points(i).X Then
+                            If BC4 < lower_points(i).X And BC4 > lower_points(i - 1).X Then
                                 lowerBuckle1_List_x1.Add(iXDOWN)
                             End If
                         End If
@@ -1543,7 +1543,7 @@ Partial Public Class Cabinet
 
         V_and1_UP = CList_T_and1_up_and1down_V.Intersect(UpBuckle1_List_x1).ToList()
         V_and1_LOWER = CList_T_and1_up_and1down_V.Intersect(lowerBuckle1_List_x1).ToList()
-        V_and1_T = VBuckle1_List_y1.Intersect(CList_T_and1_down).ToList()
+        V_and1_T = CList_T_and1_up_and1down_V.Intersect(CList_T_and1_down).ToList()
 
         Dim UP_and1_up2 As New List(Of Double)
         Dim Lower_and1_up2 As New List(Of Double)
