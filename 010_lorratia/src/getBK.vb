@@ -48,7 +48,7 @@ Public Class GetBK
         ' Create a Polyline from the list of vertices
 
 
-        Dim polyline As New Polyline()
+        Using polyline As New Polyline()
         Dim vertexCount As Double = 0
 
 
@@ -61,6 +61,7 @@ Public Class GetBK
         Dim ext As Extents3d = polyline.GeometricExtents
         Dim width As Double = ext.MaxPoint.X - ext.MinPoint.X
         Return width
+        End Using
     End Function
 
 
