@@ -204,8 +204,6 @@ Partial Public Class box111
                     End If
 
                 Next
-                tr.Commit()
-            End Using
             If polylines.Count < 2 Then
                 ed.WriteMessage("未找到截面图")
                 Exit Sub
@@ -241,6 +239,8 @@ Partial Public Class box111
                 ed.WriteMessage("请选择合适的截面")
                 Exit Sub
             End If
+                tr.Commit()
+            End Using
         End If
 
     End Sub
@@ -359,7 +359,8 @@ Partial Public Class box111
                 bulge = original.GetBulgeAt(i - 1) ' 获取当前顶点的 Bulge 值
             End If
 
-            reversedPolyline.AddVertexAt(reversedPolyline.NumberOfVertices, pt, -bulge, original.GetStartWidthAt(i), original.GetEndWidthAt(i))
+            Dim seg As Integer = If(i = 0, nverts - 1, i - 1)
+            reversedPolyline.AddVertexAt(reversedPolyline.NumberOfVertices, pt, -bulge, original.GetEndWidthAt(seg), original.GetStartWidthAt(seg))
 
 
         Next
@@ -677,10 +678,10 @@ Partial Public Class box111
 
         '正常折弯参数
         Dim aa As Double = angle * Math.PI / 180
-        ' Worked example for angle 45, poryR 1 and value_K 0.4: chang = Round(π·0.42·0.7854/180,
-        ' 2) = 0.01, dd = Round(2·1.02·tan 22.5° − 0.01, 2) = 0.83, ee = 0.4·tan 22.5° ≈ 0.166. A
-        ' right fold then gets endCC ≈ −0.415 + 0.166 = −0.249.
-        Dim chang As Double = Math.Round(Math.PI * (0.02 + (value_K * poryR)) * aa / 180, 2)
+        ' Worked example for angle 45, poryR 1 and value_K 0.4: chang = Round(π·0.42·45/180,
+        ' 2) = 0.33, dd = Round(2·1.02·tan 22.5° − 0.33, 2) = 0.51, ee = 0.4·tan 22.5° ≈ 0.166. A
+        ' right fold then gets endCC ≈ −0.255 + 0.166 = −0.089.
+        Dim chang As Double = Math.Round(Math.PI * (0.02 + (value_K * poryR)) * angle / 180, 2)
         Dim dd As Double = Math.Round(2 * (0.02 + poryR) * Math.Tan(aa / 2) - chang, 2)
         Dim ee As Double = poryR * value_K * Math.Tan(angle / 2 * (Math.PI / 180))
 
@@ -799,7 +800,7 @@ Partial Public Class box111
 
         '正常折弯参数
         Dim aa As Double = angle * Math.PI / 180
-        Dim chang As Double = Math.Round(Math.PI * (0.02 + (value_K * poryR)) * aa / 180, 2)
+        Dim chang As Double = Math.Round(Math.PI * (0.02 + (value_K * poryR)) * angle / 180, 2)
         Dim dd As Double = Math.Round(2 * (0.02 + poryR) * Math.Tan(aa / 2) - chang, 2)
         Dim ee As Double = poryR * value_K * Math.Tan(angle / 2 * (Math.PI / 180))
 
@@ -908,7 +909,7 @@ Partial Public Class box111
 
         '正常折弯参数
         Dim aa As Double = angle * Math.PI / 180
-        Dim chang As Double = Math.Round(Math.PI * (0.02 + (value_K * poryR)) * aa / 180, 2)
+        Dim chang As Double = Math.Round(Math.PI * (0.02 + (value_K * poryR)) * angle / 180, 2)
         Dim dd As Double = Math.Round(2 * (0.02 + poryR) * Math.Tan(aa / 2) - chang, 2)
         Dim ee As Double = poryR * value_K * Math.Tan(angle / 2 * (Math.PI / 180))
 
@@ -1015,7 +1016,7 @@ Partial Public Class box111
 
         '正常折弯参数
         Dim aa As Double = angle * Math.PI / 180
-        Dim chang As Double = Math.Round(Math.PI * (0.02 + (value_K * poryR)) * aa / 180, 2) '角度弯曲的长度   0.985
+        Dim chang As Double = Math.Round(Math.PI * (0.02 + (value_K * poryR)) * angle / 180, 2) '角度弯曲的长度   0.985
         Dim dd As Double = Math.Round(2 * (0.02 + poryR) * Math.Tan(aa / 2) - chang, 2) ' 2* 三角形的不含弧度的直线长度（黄虚线长度）  1.735
         Dim ee As Double = poryR * value_K * Math.Tan(angle / 2 * (Math.PI / 180))
 
