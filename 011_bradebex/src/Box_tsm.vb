@@ -44,11 +44,11 @@ Public Class Box_tsm
                 Dim ent As Entity = TryCast(tr.GetObject(objId, OpenMode.ForRead), Entity)
 
                 If TypeOf ent Is Polyline Then
-                    polylineList.Add(DirectCast(ent, Polyline))
+                    polylineList.Add(DirectCast(ent.Clone(), Polyline))
                 ElseIf TypeOf ent Is MText Then
-                    mtextlist.Add(DirectCast(ent, MText))
+                    mtextlist.Add(DirectCast(ent.Clone(), MText))
                 ElseIf TypeOf ent Is Line Then
-                    Linelist.Add(DirectCast(ent, Line))
+                    Linelist.Add(DirectCast(ent.Clone(), Line))
                 End If
             Next
         End Using
@@ -130,7 +130,7 @@ Public Class Box_tsm
 
             Dim startPoint As Point3d = poly.GetPoint3dAt(i)
             Dim nextPoint As Point3d = poly.GetPoint3dAt(i + TMop.SP)
-            If poly.GetBulgeAt(i) = 0 Then
+            If poly.GetBulgeAt(Math.Min(i, i + TMop.SP)) = 0 Then
                 Dim segmentLine As New Line(startPoint, nextPoint)
 
                 '-------------------------------------计算焊缝------------------------------------
@@ -148,7 +148,7 @@ Public Class Box_tsm
                     Sheet_Metal.direction(startPoint, nextPoint, poly.GetPoint3dAt(i - 2), ANgle, Direction)
                 End If
                 Dim EGT As Integer = 0
-                Sheet_Metal.GETcc(Direction, ANgle, PRcc, TMop.poly.Thickness, TMop.poly.RMThickness, Deepen, nextPoint, backpoly.GetPoint3dAt(i + 1), EGT)
+                Sheet_Metal.GETcc(Direction, ANgle, PRcc, TMop.poly.Thickness, TMop.poly.RMThickness, Deepen, nextPoint, backpoly.GetPoint3dAt(i + TMop.SP), EGT)
 
                 '-------------------------------------计算焊缝----------
                 Dim Ylenght1 As Double = 0.0
@@ -627,7 +627,7 @@ Public Class Box_tsm
             If rePdirection = "右折" Then
                 EGTin = -1
             End If
-            Sheet_Metal.GETcc(rePdirection, angle, PRcc, TSP.Thickness, TSP.RMThickness, Deepen, polylen.GetPoint3dAt(TSP.TstPt), backpoly.GetPoint3dAt(TSP.TstPt), EGT)
+            Sheet_Metal.GETcc(rePdirection, angle, PRcc, TSP.Thickness, TSP.RMThickness, Deepen, polylen.GetPoint3dAt(TSP.TstPt + 1), backpoly.GetPoint3dAt(TSP.TstPt + 1), EGT)
         End If
 
         Return PRcc
@@ -664,7 +664,7 @@ Public Class Box_tsm
             End If
 
 
-            Sheet_Metal.GETcc(rePdirection, angle, PRcc, TSP.Thickness, TSP.RMThickness, Deepen, polylen.GetPoint3dAt(TSP.TstPt), backpoly.GetPoint3dAt(TSP.TstPt), EGT)
+            Sheet_Metal.GETcc(rePdirection, angle, PRcc, TSP.Thickness, TSP.RMThickness, Deepen, polylen.GetPoint3dAt(TSP.TstPt + 1), backpoly.GetPoint3dAt(TSP.TstPt + 1), EGT)
         End If
 
         If TSP.TDt = -1 And TSP.TstPt > 0 Then
@@ -723,7 +723,7 @@ Public Class Box_tsm
                 EGTin = -1
             End If
 
-            Sheet_Metal.GETcc(rePdirection, angle, PRcc, TSP.Thickness, TSP.RMThickness, Deepen, polylen.GetPoint3dAt(TSP.VstPt), backpoly.GetPoint3dAt(TSP.VstPt), EGT)
+            Sheet_Metal.GETcc(rePdirection, angle, PRcc, TSP.Thickness, TSP.RMThickness, Deepen, polylen.GetPoint3dAt(TSP.VstPt + 1), backpoly.GetPoint3dAt(TSP.VstPt + 1), EGT)
         End If
 
         If TSP.VDt = -2 And TSP.VstPt > 0 Then
@@ -800,7 +800,7 @@ Public Class Box_tsm
             If rePdirection = "右折" Then
                 EGTin = -1
             End If
-            Sheet_Metal.GETcc(rePdirection, angle, PRcc, TSP.Thickness, TSP.RMThickness, Deepen, polylen.GetPoint3dAt(TSP.VstPt), backpoly.GetPoint3dAt(TSP.VstPt), EGT)
+            Sheet_Metal.GETcc(rePdirection, angle, PRcc, TSP.Thickness, TSP.RMThickness, Deepen, polylen.GetPoint3dAt(TSP.VstPt + 1), backpoly.GetPoint3dAt(TSP.VstPt + 1), EGT)
         End If
         Return PRcc
     End Function
@@ -830,6 +830,9 @@ Public Class Box_tsm
 
                     Dim intersectionPoints1 As New Point3dCollection()
                     polyline1back.IntersectWith(polyline2back, Intersect.OnBothOperands, intersectionPoints1, IntPtr.Zero, IntPtr.Zero)
+                    If intersectionPoints1.Count = 0 Then
+                        Continue For
+                    End If
                     ' A is the first crossing of the two red outlines and B that of the back
                     ' outlines. DT is the quadrant of B around A: 1 upper right, 2 upper left, 3
                     ' lower left, 4 lower right, and 0 when they share an X or a Y.
@@ -1010,18 +1013,18 @@ Public Class Box_tsm
                 ' wrong colour, item i gets no partner at all.
                 If Not ((polylist(i).ColorIndex <> 1 And shortestPolyline.ColorIndex <> 1) Or
                        (polylist(i).ColorIndex = 1 And shortestPolyline.ColorIndex = 1)) Then
-                    Dim REpoly1 As Polyline
-                    Dim REpoly2 As Polyline
+                    Dim REpoly1 As Polyline = Nothing
+                    Dim REpoly2 As Polyline = Nothing
 
 
                     Dim POLYthick As Double = GetThickness(polylist(i), shortestPolyline, REpoly1, REpoly2)
 
 
-                    If polylist(i).ColorIndex = 1 Then
+                    If polylist(i).ColorIndex = 1 And REpoly1 IsNot Nothing Then
 
                         result.Add(New Smpoly(REpoly1, REpoly2, POLYthick))
                     End If
-                    If shortestPolyline.ColorIndex = 1 Then
+                    If shortestPolyline.ColorIndex = 1 And REpoly1 IsNot Nothing Then
 
                         result.Add(New Smpoly(REpoly2, REpoly1, POLYthick))
                     End If
