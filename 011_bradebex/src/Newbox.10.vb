@@ -311,7 +311,7 @@ Partial Public Class Newbox
                                 End If
                                 ' Start-side bend lines join this segment to the previous straight
                                 ' one, so the first segment has none.
-                                If pointcount > lowerstart Then
+                                If pointcount > lowerstart And i > 0 Then
 
                                     Dim bent_list_right As List(Of Line) = upst_CT_right(CType(ct_right(i), Line), CType(ct_right(i - 1), Line), If(i > 0, CType(ct_right_ref(i - 1), Line), New Line), THICKNESS1)
                                     ' The bend lines are always computed but drawn only when
