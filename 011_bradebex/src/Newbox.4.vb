@@ -38,6 +38,7 @@ Partial Public Class Newbox
             rotatedPoly.TransformBy(rotationMatrix)
             Dim newStartPoint As Point3d = rotatedPoly.GetPoint3dAt(I)
             Dim newEndPoint As Point3d = rotatedPoly.GetPoint3dAt(I + 1)
+            line1.Dispose()
             Return rotatedPoly
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             line1?.Dispose()
