@@ -296,6 +296,7 @@ Partial Public Class Newbox
             poly.AddVertexAt(0, New Point2d(Pt2.X, Pt2.Y), 0, 0, 0)
         End If
 
+        rec.Dispose()
         Return poly
     End Function
     ''' <summary>
@@ -537,8 +538,7 @@ Partial Public Class Newbox
                             direction2 = "左折"
                         End If
                     End If
-                    Dim l1 As Line = New Line(ptA1, ptA2)
-                    Dim l2 As Line = New Line(ptB1, ptB2)
+                    Using l1 As Line = New Line(ptA1, ptA2), l2 As Line = New Line(ptB1, ptB2)
 
                     ' poly1's bulge at st1 is 0 inside this branch, so this test reduces to |bulge
                     ' of poly2 at st2| < 0.1. It checks whether poly2's segment is also close to
@@ -569,6 +569,7 @@ Partial Public Class Newbox
                             Return False
                         End If
                     End If
+                    End Using
 
                 End If
                 Choose = True
