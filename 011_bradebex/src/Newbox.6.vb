@@ -286,7 +286,8 @@ Partial Public Class Newbox
     End Function
     ''' <summary>
     ''' Returns the point on the line yOffset above (or below, if negative) the chosen end.
-    ''' Near-horizontal and near-vertical lines (within 1e-6) return early from the start point.
+    ''' Near-horizontal lines (within 1e-6) return early from the start point, and near-vertical
+    ''' lines return early from the chosen end.
     ''' </summary>
     Public Function GetNewL(ByVal line As Line, ByVal yOffset As Double, ByVal STandEN As Integer) As Point3d
         Dim point1 As Point3d = line.StartPoint
@@ -298,8 +299,9 @@ Partial Public Class Newbox
         End If
         ' 检查直线是否垂直
         If Abs(point2.X - point1.X) < 0.000001 Then
-            ' 垂直线情况，在起点基础上按偏移量调整y坐标
-            Return New Point3d(point1.X, point1.Y + yOffset, point1.Z)
+            ' 垂直线情况，在所选端点基础上按偏移量调整y坐标
+            Dim vBase As Point3d = If(STandEN = 2, point2, point1)
+            Return New Point3d(vBase.X, vBase.Y + yOffset, vBase.Z)
         End If
         Dim baseX, baseY, baseZ As Double
         ' STandEN must be 1 (start) or 2 (end). Any other value leaves basePoint at its default
