@@ -300,7 +300,7 @@ Partial Public Class Newbox
                                     End If
                                     ' The first segment has no predecessor, so the leading corner
                                     ' is built only from the second segment on.
-                                    If i > polyFIXstart Then
+                                    If i > polyFIXstart And order > 0 Then
                                         Dim collection As List(Of Line) = leftst_CT_UP(st1422up(order), st1422up(order - 1), If(order > 0, CType(st11up(order - 1), Line), New Line), d_offset)
                                         ' The corner lines are computed either way but drawn only
                                         ' for this end type and a non-right end angle.
@@ -341,7 +341,7 @@ Partial Public Class Newbox
                                         CType(st1422down(order), Line).StartPoint = New Point3d(pt5.X, pt5.Y + d_offset, 0)
                                         CType(st1422down(order), Line).EndPoint = New Point3d(pt6.X, pt6.Y + d_offset, 0)
                                     End If
-                                    If i > polyFIXstart Then
+                                    If i > polyFIXstart And order > 0 Then
                                         Dim collection As List(Of Line) = leftst_CT_Lower(st1422down(order), st1422down(order - 1), If(order > 0, CType(st11down(order - 1), Line), New Line), d_offset)
                                         If Rightopen.DT.DT2type = False And Rightopen.DT.Angle2 <> Math.PI / 2 Then
                                             For Each acLine As Line In collection
