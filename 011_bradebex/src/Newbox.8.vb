@@ -360,7 +360,7 @@ Partial Public Class Newbox
                                     CType(StList_R_B1.Item(RBox), Line).EndPoint = New Point3d(List_R_B1_ed.X, List_R_B1_ed.Y - Thi1, 0)
                                 End If
 
-                                If i > Poly_R_Sp Then
+                                If i > Poly_R_Sp And RBox > 0 Then
                                     ' Corner lines toward the previous segment are made only after
                                     ' the first segment. The previous top line is used only when
                                     ' RBox > 0.
@@ -410,7 +410,7 @@ Partial Public Class Newbox
 
                                 End If
 
-                                If i > Poly_R_Sp Then
+                                If i > Poly_R_Sp And RBox > 0 Then
                                     Dim leftoen_DT_list As List(Of Line) = leftst_CT_Lower(CType(StList_R_B2.Item(RBox), Line), CType(StList_R_B2.Item(RBox - 1), Line), If(RBox > 0, CType(STList_R_T2.Item(RBox - 1), Line), New Line), Thi1)
                                     If Rightopen.DT.DT2type = False And Rightopen.DT.Angle2 <> PI / 2 Then
                                         For Each l As Line In leftoen_DT_list
