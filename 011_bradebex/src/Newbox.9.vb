@@ -320,7 +320,7 @@ Partial Public Class Newbox
                                     CType(tt3(kk), Line).StartPoint = New Point3d(lst1.X - ll, lst1.Y, 0)
                                     CType(tt3(kk), Line).EndPoint = New Point3d(led1.X - ll, led1.Y, 0)
                                 End If
-                                If i > startpoint Then
+                                If i > startpoint And kk > 0 Then
                                     ' Joins this segment to the previous straight one. The
                                     ' helper's lines are added only when DT1type is off and Angle1
                                     ' is not π/2.
@@ -354,19 +354,23 @@ Partial Public Class Newbox
 
                             ' ll is not reset between the right and left blocks. A value set
                             ' above, either the negated right CC or 0, carries into this block
-                            ' unless the segment lies on the start line and PCLP overwrites it
-                            ' here.
+                            ' unless PCLP overwrites it here: the negated left CC on the start
+                            ' line, or 0 elsewhere while Aid_V is cleared.
                             If (Rightopen.DT.Angle2 <> Math.PI / 2 Or Rightopen.DT.DT2type = True Or cat = 2 Or cat = 3) And Not cat = 1 And cat <> 0 Then
                                 If PCLP = True Then
                                     If Math.Abs(st1.Y - sty1) < 0.01 And Math.Abs(st2.Y - sty1) < 0.01 Then
                                         ll = -AllStpt.left.CC
+                                    Else
+                                        If Aid_V = False Then
+                                            ll = 0
+                                        End If
                                     End If
                                 End If
                                 If Rightopen.DT.Angle2 <> Math.PI / 2 Then
                                     CType(tt4(kk), Line).StartPoint = New Point3d(lst2.X + ll, lst2.Y, 0)
                                     CType(tt4(kk), Line).EndPoint = New Point3d(led2.X + ll, led2.Y, 0)
                                 End If
-                                If i > startpoint Then
+                                If i > startpoint And kk > 0 Then
                                     Dim ress As List(Of Line) = upst_CT_left(CType(tt4(kk), Line), CType(tt4(kk - 1), Line), If(kk > 0, CType(tt2(kk - 1), Line), New Line), ll)
                                     If Rightopen.DT.DT2type = False And Rightopen.DT.Angle2 <> Math.PI / 2 Then
                                         For Each res As Line In ress
