@@ -458,7 +458,7 @@ Partial Public Class Newbox
                     condition = False
                 End If
 
-                If poly1.GetBulgeAt(i) = 0 And condition = False Then
+                If outPolyline1.GetBulgeAt(i) = 0 And condition = False Then
                     JC = False
                     Exit For
                 End If
