@@ -320,7 +320,7 @@ Public Class OpLeft
                         ' LineUL is the first segment's top edge. It was set there because that
                         ' CtY was positive, and its end is pulled onto the new point.
                         lineOut3 = GetNewL(New Line(lineOut3, lineOut5), UPcc)
-                        LineUL.EndPoint = lineOut3
+                        If LineUL IsNot Nothing Then LineUL.EndPoint = lineOut3
                     End If
                     IntersectSucceeded1 = False
                 End If
@@ -571,10 +571,10 @@ Public Class OpLeft
         Dim x As Double = poly.DTpt.Angle_min * (Math.PI / 180)
         Dim y As Double = poly.DTpt.Angle_max * (Math.PI / 180)
 
-        If poly.DTpt.Angle_min = 1 Then '后高(A1)
+        If poly.DTpt.AngleDT_min = 1 Then '后高(A1)
             Ylenght1 = (ST.Y - EN.Y) / Math.Tan(x)
         End If
-        If poly.DTpt.Angle_max = 1 Then '后高(A2)
+        If poly.DTpt.AngleDT_max = 1 Then '后高(A2)
             Ylenght2 = (ST.Y - EN.Y) / Math.Tan(y)
         End If
 
