@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports System.IO
 Imports System.Text
 Imports System.Windows.Forms
@@ -70,6 +71,7 @@ Public Class Buckle1
                             polylineData.Add(New Tuple(Of Point2d, Double)(pol.GetPoint2dAt(i), pol.GetBulgeAt(i)))
                         Next
 
+                        pol.Dispose()
                         polylinesData.Add(polylineData)
                         IDamp.Add(id)
                         ' This shows once per polyline, before the file is written.
@@ -109,6 +111,7 @@ Public Class Buckle1
                             polylineDataM.Add(New Tuple(Of Point2d, Double)(pol.GetPoint2dAt(i), pol.GetBulgeAt(i)))
                         Next
 
+                        pol.Dispose()
                         polylinesDataM.Add(polylineDataM)
                         IDM.Add(id)
                     End If
@@ -145,6 +148,7 @@ Public Class Buckle1
                             polylineDataB.Add(New Tuple(Of Point2d, Double)(pol.GetPoint2dAt(i), pol.GetBulgeAt(i)))
                         Next
 
+                        pol.Dispose()
                         polylinesDataB.Add(polylineDataB)
                         IDB.Add(id)
                     End If
@@ -186,6 +190,7 @@ Public Class Buckle1
                             polylineDataBM.Add(New Tuple(Of Point2d, Double)(pol.GetPoint2dAt(i), pol.GetBulgeAt(i)))
                         Next
 
+                        pol.Dispose()
                         polylinesDataBM.Add(polylineDataBM)
                         IDBM.Add(id)
                     End If
@@ -220,9 +225,9 @@ Public Class Buckle1
         For Each polylineData As List(Of Tuple(Of Point2d, Double)) In polylinesData
             sb.AppendLine("Polyline Start")
             For Each data As Tuple(Of Point2d, Double) In polylineData
-                ' The numbers are formatted with the current culture, and the reader parses them
-                ' with the current culture too.
-                sb.AppendLine(String.Format("{0},{1},{2}", data.Item1.X, data.Item1.Y, data.Item2))
+                ' The numbers are formatted with the invariant culture, and the reader parses them
+                ' with the invariant culture too.
+                sb.AppendLine(String.Format(CultureInfo.InvariantCulture, "{0},{1},{2}", data.Item1.X, data.Item1.Y, data.Item2))
             Next
             sb.AppendLine("Polyline End")
         Next
@@ -327,12 +332,11 @@ Public Class Buckle1
                         End If
                     Else
                         Dim values As String() = line.Split(","c)
-                        ' A line that does not split into exactly three fields is ignored, and
-                        ' this also happens if the culture's decimal separator is a comma.
+                        ' A line that does not split into exactly three fields is ignored.
                         If values.Length = 3 Then
-                            Dim x As Double = Double.Parse(values(0))
-                            Dim y As Double = Double.Parse(values(1))
-                            Dim bulge As Double = Double.Parse(values(2))
+                            Dim x As Double = Double.Parse(values(0), CultureInfo.InvariantCulture)
+                            Dim y As Double = Double.Parse(values(1), CultureInfo.InvariantCulture)
+                            Dim bulge As Double = Double.Parse(values(2), CultureInfo.InvariantCulture)
                             currentPolyline.Add(New Tuple(Of Point2d, Double)(New Point2d(x, y), bulge))
                         End If
                     End If
