@@ -75,6 +75,7 @@ Public Class Buckle2
                             ' with that vertex and replayed in the same order.
                             singlePolylineData.Add(New Tuple(Of Point2d, Double)(originalPolyline.GetPoint2dAt(i), originalPolyline.GetBulgeAt(i)))
                         Next
+                        originalPolyline.Dispose()
                         polylinesData.Add(singlePolylineData)
                         selectedIDs.Add(id)
                         ' Shown once per polyline and before any file is written.
@@ -117,6 +118,7 @@ Public Class Buckle2
                         For i As Integer = 0 To originalPolyline.NumberOfVertices - 1
                             singlePolylineData.Add(New Tuple(Of Point2d, Double)(originalPolyline.GetPoint2dAt(i), originalPolyline.GetBulgeAt(i)))
                         Next
+                        originalPolyline.Dispose()
                         polylinesData.Add(singlePolylineData)
                         selectedIDs.Add(id)
                     End If
@@ -151,6 +153,7 @@ Public Class Buckle2
                         For i As Integer = 0 To originalPolyline.NumberOfVertices - 1
                             singlePolylineData.Add(New Tuple(Of Point2d, Double)(originalPolyline.GetPoint2dAt(i), originalPolyline.GetBulgeAt(i)))
                         Next
+                        originalPolyline.Dispose()
                         polylinesData1.Add(singlePolylineData)
                         selectedIDs.Add(id)
                     End If
@@ -190,6 +193,7 @@ Public Class Buckle2
                         For i As Integer = 0 To originalPolyline.NumberOfVertices - 1
                             singlePolylineData.Add(New Tuple(Of Point2d, Double)(originalPolyline.GetPoint2dAt(i), originalPolyline.GetBulgeAt(i)))
                         Next
+                        originalPolyline.Dispose()
                         polylinesData.Add(singlePolylineData)
                         selectedIDs.Add(id)
                     End If
@@ -220,9 +224,9 @@ Public Class Buckle2
             sb.AppendLine("Polyline Start")
             For Each pointAndBulge As Tuple(Of Point2d, Double) In singlePolylineData
                 ' One vertex per line as "x,y,bulge". Values are written and later parsed with the
-                ' current culture, and the reader accepts only lines that split into exactly three
+                ' invariant culture, and the reader accepts only lines that split into exactly three
                 ' fields.
-                sb.AppendLine($"{pointAndBulge.Item1.X},{pointAndBulge.Item1.Y},{pointAndBulge.Item2}")
+                sb.AppendLine(String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0},{1},{2}", pointAndBulge.Item1.X, pointAndBulge.Item1.Y, pointAndBulge.Item2))
             Next
             sb.AppendLine("Polyline End")
         Next
@@ -302,9 +306,9 @@ Public Class Buckle2
                     Else
                         Dim parts As String() = line.Split(","c)
                         If parts.Length = 3 Then
-                            Dim x As Double = Double.Parse(parts(0))
-                            Dim y As Double = Double.Parse(parts(1))
-                            Dim bulge As Double = Double.Parse(parts(2))
+                            Dim x As Double = Double.Parse(parts(0), System.Globalization.CultureInfo.InvariantCulture)
+                            Dim y As Double = Double.Parse(parts(1), System.Globalization.CultureInfo.InvariantCulture)
+                            Dim bulge As Double = Double.Parse(parts(2), System.Globalization.CultureInfo.InvariantCulture)
                             singlePolylineData.Add(New Tuple(Of Point2d, Double)(New Point2d(x, y), bulge))
                         End If
                     End If
