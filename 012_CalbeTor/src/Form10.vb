@@ -60,6 +60,7 @@ Public Class Form10
         For Each ctrl As Control In Me.Controls
             If Not Btnall.Contains(ctrl) Then ' 如果不是确定或取消按钮
                 Me.Controls.Remove(ctrl)
+                ctrl.Dispose()
             End If
         Next
         radioButtonsAndFiles.Clear()
