@@ -61,6 +61,7 @@ Public Class Form11
         For Each ctrl As Control In Me.Controls
             If Not excludedButtons.Contains(ctrl) Then ' 如果不是确定或取消按钮
                 Me.Controls.Remove(ctrl)
+                Me.BeginInvoke(New MethodInvoker(AddressOf ctrl.Dispose))
             End If
         Next
         radioButtonsAndFiles.Clear()
