@@ -41,6 +41,7 @@ Public Class Form12
         For Each ctrl As Control In Me.Controls
             If Not ListOfButtonText.Contains(ctrl) Then
                 Me.Controls.Remove(ctrl)
+                ctrl.Dispose()
             End If
         Next
         radioButtonsAndFiles.Clear()
