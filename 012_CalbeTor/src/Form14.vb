@@ -7,6 +7,7 @@ Public Class Form14
     ''' Values are base names without extension, not full paths.
     ''' </summary>
     Dim radioButtonsAndFiles As New Dictionary(Of RadioButton, String)()
+    Private listFont As Font
     Public dllDirectory As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
     Private Sub HdButton13_Click(sender As Object, e As EventArgs) Handles HdButton13.Click
         ' 获取用户选择的文件路径
@@ -67,6 +68,7 @@ Public Class Form14
             ' replaces the old panel instead of stacking another.
             If Not buttonsToKeep.Contains(button) Then
                 Controls.Remove(button)
+                button.Dispose()
             End If
         Next
 
@@ -86,7 +88,9 @@ Public Class Form14
         ' client area.
         Me.Controls.Add(panel)
 
+        If listFont IsNot Nothing Then listFont.Dispose()
         Dim font15 As New Font("黑体", 15, FontStyle.Regular)
+        listFont = font15
 
         ' 循环创建单选框、删除按钮和分隔线
         For i As Integer = 0 To GETF.Count - 1
@@ -185,7 +189,7 @@ Public Class Form14
                 ' 删除所有搜索目录下所有名为fileName加上任意扩展名的文件
                 For Each dir As String In searchDirs
                     ' This deletes every extension of the name, top-level only.
-                    Dim files As String() = Directory.GetFiles(dir, fileName & ".*")
+                    Dim files As String() = Directory.GetFiles(dir, fileName & ".*").Where(Function(f) String.Equals(Path.GetFileNameWithoutExtension(f), fileName, StringComparison.OrdinalIgnoreCase)).ToArray()
                     For Each filePath As String In files
                         File.Delete(filePath)
                     Next
