@@ -192,49 +192,61 @@ Public Class Form2
         ' file open. The handler waits briefly before reading, then moves the text update onto the
         ' UI thread.
         System.Threading.Thread.Sleep(100)
-        If Me.InvokeRequired Then
-            Me.Invoke(New MethodInvoker(Sub()
-                                            TextBox2.Text = G_up()
-                                        End Sub))
-        Else
-            TextBox2.Text = G_up()
-        End If
-        ' Invalidating the group box reruns its Paint handler, which re-reads the file and
-        ' refreshes the depth-tool status.
-        GroupBox1.Invalidate()
+        Try
+            If Me.InvokeRequired Then
+                Me.Invoke(New MethodInvoker(Sub()
+                                                TextBox2.Text = G_up()
+                                            End Sub))
+            Else
+                TextBox2.Text = G_up()
+            End If
+            ' Invalidating the group box reruns its Paint handler, which re-reads the file and
+            ' refreshes the depth-tool status.
+            GroupBox1.Invalidate()
+        Catch ex As Exception
+        End Try
     End Sub
     Private Sub OnFile2Changed(ByVal source As Object, ByVal e As FileSystemEventArgs)
         System.Threading.Thread.Sleep(100)
-        If Me.InvokeRequired Then
-            Me.Invoke(New MethodInvoker(Sub()
-                                            TextBox1.Text = G_lower()
-                                        End Sub))
-        Else
-            TextBox1.Text = G_lower()
-        End If
-        GroupBox2.Invalidate()
+        Try
+            If Me.InvokeRequired Then
+                Me.Invoke(New MethodInvoker(Sub()
+                                                TextBox1.Text = G_lower()
+                                            End Sub))
+            Else
+                TextBox1.Text = G_lower()
+            End If
+            GroupBox2.Invalidate()
+        Catch ex As Exception
+        End Try
     End Sub
     Private Sub OnFile3Changed(ByVal source As Object, ByVal e As FileSystemEventArgs)
         System.Threading.Thread.Sleep(100)
-        If Me.InvokeRequired Then
-            Me.Invoke(New MethodInvoker(Sub()
-                                            TextBox3.Text = G_left()
-                                        End Sub))
-        Else
-            TextBox3.Text = G_left()
-        End If
-        GroupBox3.Invalidate()
+        Try
+            If Me.InvokeRequired Then
+                Me.Invoke(New MethodInvoker(Sub()
+                                                TextBox3.Text = G_left()
+                                            End Sub))
+            Else
+                TextBox3.Text = G_left()
+            End If
+            GroupBox3.Invalidate()
+        Catch ex As Exception
+        End Try
     End Sub
     Private Sub OnFile4Changed(ByVal source As Object, ByVal e As FileSystemEventArgs)
         System.Threading.Thread.Sleep(100)
-        If Me.InvokeRequired Then
-            Me.Invoke(New MethodInvoker(Sub()
-                                            TextBox4.Text = G_right()
-                                        End Sub))
-        Else
-            TextBox4.Text = G_right()
-        End If
-        GroupBox4.Invalidate()
+        Try
+            If Me.InvokeRequired Then
+                Me.Invoke(New MethodInvoker(Sub()
+                                                TextBox4.Text = G_right()
+                                            End Sub))
+            Else
+                TextBox4.Text = G_right()
+            End If
+            GroupBox4.Invalidate()
+        Catch ex As Exception
+        End Try
     End Sub
     Public Function G_left() As String
         Dim encryptedLines As String = System.IO.File.ReadAllText(Path.Combine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location), "left\Public\left.HDs"))
@@ -455,6 +467,7 @@ Public Class Form2
         Using circleBrush As SolidBrush = New SolidBrush(circleColor)
             g.FillEllipse(circleBrush, 65 * dpiScaleX, 464 * dpiScaleY, 15 * dpiScaleX, 15 * dpiScaleY)
         End Using
+        g2.Dispose()
         Label8.Text = msg
     End Sub
     ''' <summary>
@@ -499,6 +512,7 @@ Public Class Form2
         Using circleBrush As SolidBrush = New SolidBrush(circleColor)
             g.FillEllipse(circleBrush, 65 * dpiScaleX, 464 * dpiScaleY, 15 * dpiScaleX, 15 * dpiScaleY)
         End Using
+        g2.Dispose()
         Label2.Text = msg
     End Sub
     ''' <summary>
@@ -543,6 +557,7 @@ Public Class Form2
         Using circleBrush As SolidBrush = New SolidBrush(circleColor)
             g.FillEllipse(circleBrush, 65 * dpiScaleX, 464 * dpiScaleY, 15 * dpiScaleX, 15 * dpiScaleY)
         End Using
+        g2.Dispose()
         Label4.Text = msg
     End Sub
     ''' <summary>
@@ -586,6 +601,7 @@ Public Class Form2
         Using circleBrush As SolidBrush = New SolidBrush(circleColor)
             g.FillEllipse(circleBrush, 65 * dpiScaleX, 464 * dpiScaleY, 15 * dpiScaleX, 15 * dpiScaleY)
         End Using
+        g2.Dispose()
         Label6.Text = msg
     End Sub
     ''' <summary>
@@ -780,10 +796,6 @@ Public Class Form2
         SaveValue("Back3sizeCT", TextBox7.Text)
         SaveValue("Back3size", TextBox5.Text)
         SaveValue("UNdepthvalue", TextBox6.Text)
-        SaveValue("Rdepth", TextBox4.Text)
-        SaveValue("Ldepth", TextBox3.Text)
-        SaveValue("Ddepth", TextBox1.Text)
-        SaveValue("Udepth", TextBox2.Text)
         ' The watchers are shut down before the files are rewritten below, so those writes do not
         ' raise Changed events back into this form.
         If Not watcher1 Is Nothing Then
@@ -814,6 +826,10 @@ Public Class Form2
             TextBox3.Text = TextBox6.Text
             TextBox4.Text = TextBox6.Text
         End If
+        SaveValue("Rdepth", TextBox4.Text)
+        SaveValue("Ldepth", TextBox3.Text)
+        SaveValue("Ddepth", TextBox1.Text)
+        SaveValue("Udepth", TextBox2.Text)
         ' The comparison is textual, so "18.0" differs from "18" and triggers a rewrite even
         ' though the value is the same. G_up also refreshes up_points and the extremes that
         ' Save_up reads.
