@@ -479,7 +479,6 @@ Partial Class Form21
         ' 
         ' Form21
         ' 
-        AcceptButton = HdButton3
         AutoScaleDimensions = New SizeF(96F, 96F)
         AutoScaleMode = AutoScaleMode.Dpi
         BackColor = SystemColors.Info
