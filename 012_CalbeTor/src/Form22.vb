@@ -27,7 +27,7 @@ Public Class Form22
     ''' </summary>
     Public Function GetDwgImage(ByVal FileName As String) As Image
         If Exists(FileName) Then
-            Dim dwgImageFileStream As System.IO.FileStream
+            Dim dwgImageFileStream As System.IO.FileStream = Nothing
             Dim dwgImageFileReader As System.IO.BinaryReader
 
             Dim bmpImageFileHeader As BITMAPFILEHEADER
@@ -80,8 +80,8 @@ Public Class Form22
                         End If
                         bmpImageFileHeader.bfReserved1 = 0
                         bmpImageFileHeader.bfReserved2 = 0
-                        ' 1078 = 14 + 40 + 256 * 4, the offset after a 256-entry palette.
-                        bmpImageFileHeader.bfOffBits = 1078
+                        ' Pixels follow the 14 + 40 header bytes and any palette; 1078 for 8 bpp.
+                        bmpImageFileHeader.bfOffBits = CUInt(If(dwgBitPerPixelSeek < 9, 54 + 4 * (2 ^ (dwgBitPerPixelSeek)), 54))
 
                         ' Field order and widths (2+4+2+2+4) must stay as is to form the 14-byte
                         ' file header.
@@ -101,6 +101,8 @@ Public Class Form22
                 End Select
             Catch ex As Exception
                 Return Nothing
+            Finally
+                If dwgImageFileStream IsNot Nothing Then dwgImageFileStream.Close()
             End Try
         End If
     End Function
