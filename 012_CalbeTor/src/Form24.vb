@@ -13,6 +13,7 @@ Public Class Form24
         Dim g As Graphics = Me.CreateGraphics()
         Dim scaleX As Single = g.DpiX / 96.0F
         Dim scaleY As Single = g.DpiY / 96.0F
+        g.Dispose()
 
         For Each ctrl As Control In parentControl.Controls
             ' 给父控件添加鼠标单击事件处理程序
