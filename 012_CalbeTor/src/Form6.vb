@@ -324,6 +324,10 @@ Public Class Form6
             save("STEN", "EXlength", "1")
         End If
 
+        If CheckBox11.Checked = False And CheckBox12.Checked = False Then
+            save("STEN", "EXlength", "0")
+        End If
+
         '步骤1
         If CheckBox15.Checked = True Then
             save("Bylayer4", "Layer", "1")
