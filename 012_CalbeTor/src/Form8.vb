@@ -58,6 +58,7 @@ Public Class Form8
         For Each ctrl As Control In Me.Controls
             If Not excludedControls.Contains(ctrl) Then
                 Me.Controls.Remove(ctrl)
+                ctrl.Dispose()
             End If
         Next
         ' Stale radio buttons must not map to deleted files.
