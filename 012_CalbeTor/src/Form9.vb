@@ -44,6 +44,7 @@ Public Class Form9
         For Each ctrl As Control In Me.Controls
             If Not controlsToKeep.Contains(ctrl) Then
                 Me.Controls.Remove(ctrl)
+                ctrl.Dispose()
             End If
         Next
         ' 清空旧的单选按钮与文件的对应关系
