@@ -141,7 +141,7 @@ Public Class GETent
             Form1.Show()
 
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
-            ed.WriteMessage(vbLf & "发生错误: " & vbCrLf & vbCrLf)
+            ed.WriteMessage(vbLf & "发生错误: " & ex.Message & vbCrLf & vbCrLf)
         End Try
     End Sub
 
@@ -200,7 +200,9 @@ Public Class GETent
         ' (110,60)-(130,70), max becomes (-30,-20) and min becomes (-10,-10).
         max = New Point3d(Basis.X - max.X, Basis.Y - max.Y, 0)
         min = New Point3d(Basis.X - min.X, Basis.Y - min.Y, 0)
-        Dim linear As Linear = New Linear(max, min, getvpt())
+        Dim ang As Double = getvpt()
+        If Double.IsNaN(ang) Then Return
+        Dim linear As Linear = New Linear(max, min, ang)
 
         '生成XML
         SevaXML_Linear(fileName, linear)
@@ -454,9 +456,9 @@ Public Class GETent
 
         ' 获取基点
         ppr_base = ed.GetPoint(options_base)
-        ' Return Nothing in a Double function yields 0, so a cancelled prompt gives an angle of 0
-        ' and the Linear element is still written.
-        If ppr_base.Status <> PromptStatus.OK Then Return Nothing
+        ' A cancelled prompt returns NaN, so the caller stops before the Linear element is
+        ' written.
+        If ppr_base.Status <> PromptStatus.OK Then Return Double.NaN
         Dim basePoint As Point3d = ppr_base.Value
 
         ' 定义获取线性尺寸的PromptPointOptions
@@ -469,7 +471,7 @@ Public Class GETent
 
         ' 获取线性尺寸
         ppr_size = ed.GetPoint(options_size)
-        If ppr_size.Status <> PromptStatus.OK Then Return Nothing
+        If ppr_size.Status <> PromptStatus.OK Then Return Double.NaN
 
         ' The angle is in radians, measured from the positive X axis in the XY plane. Z is
         ' ignored.
