@@ -75,7 +75,7 @@ Public Class HDkeyen
             Throw New InvalidDataException("无效的红豆模版文件")
         End If
 
-        Using package As New FileStream(packageFilePath, FileMode.Open)
+        Using package As New FileStream(packageFilePath, FileMode.Open, FileAccess.Read, FileShare.Read)
             Using reader As New BinaryReader(package)
                 ' 跳过头部
                 reader.ReadBytes(CUSTOM_HEADER.Length)
@@ -121,7 +121,7 @@ Public Class HDkeyen
             Throw New InvalidDataException("无效的红豆模版文件")
         End If
 
-        Using package As New FileStream(packageFilePath, FileMode.Open)
+        Using package As New FileStream(packageFilePath, FileMode.Open, FileAccess.Read, FileShare.Read)
             Using reader As New BinaryReader(package)
                 ' 跳过头部
                 reader.ReadBytes(CUSTOM_HEADER.Length)
@@ -176,7 +176,7 @@ Public Class HDkeyen
             Throw New InvalidDataException("无效的红豆模版文件")
         End If
 
-        Using package As New FileStream(packageFilePath, FileMode.Open)
+        Using package As New FileStream(packageFilePath, FileMode.Open, FileAccess.Read, FileShare.Read)
             Using reader As New BinaryReader(package)
                 ' 跳过头部
                 reader.ReadBytes(CUSTOM_HEADER.Length)
@@ -231,7 +231,7 @@ Public Class HDkeyen
             Directory.CreateDirectory(outputDir)
         End If
 
-        Using package As New FileStream(packageFilePath, FileMode.Open)
+        Using package As New FileStream(packageFilePath, FileMode.Open, FileAccess.Read, FileShare.Read)
             Using reader As New BinaryReader(package)
                 ' 跳过头部
                 reader.ReadBytes(CUSTOM_HEADER.Length)
@@ -328,7 +328,7 @@ Public Class HDkeyen
     'hdp包验证
     Private Function HDVCP(packageFilePath As String) As Boolean
         Try
-            Using package As New FileStream(packageFilePath, FileMode.Open)
+            Using package As New FileStream(packageFilePath, FileMode.Open, FileAccess.Read, FileShare.Read)
                 Using reader As New BinaryReader(package)
                     Dim header As String = Encoding.UTF8.GetString(reader.ReadBytes(CUSTOM_HEADER.Length))
                     Return header = CUSTOM_HEADER
