@@ -73,6 +73,7 @@ Public Class HDControl
             ' 读取文件内容
             Dim lines As String() = descontent.Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries)
 
+            SyncLock points
             ' 清空点列表
             points.Clear()
 
@@ -92,13 +93,14 @@ Public Class HDControl
                         ' 确保解析的值是有效的数字
                         Dim x As Single
                         Dim y As Single
-                        If Single.TryParse(xPart, x) AndAlso Single.TryParse(yPart, y) Then
+                        If Single.TryParse(xPart, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, x) AndAlso Single.TryParse(yPart, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, y) Then
                             ' 将点添加到列表中
                             points.Add(New PointF(x, y))
                         End If
                     End If
                 End If
             Next
+            End SyncLock
         Catch ex As System.Exception
             MessageBox.Show("读取文件时出错: " & ex.Message)
         End Try
@@ -109,7 +111,8 @@ Public Class HDControl
 
         ' 绘制坐标点
         Dim g As Graphics = e.Graphics
-        Dim linePen As Pen = New Pen(Color.Black, 1)
+        Using linePen As Pen = New Pen(Color.Black, 1)
+        SyncLock points
 
         If points.Count > 1 Then
             ' 计算缩放比例和偏移量
@@ -162,6 +165,18 @@ Public Class HDControl
             Next
 
         End If
+        End SyncLock
+        End Using
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso watcher IsNot Nothing Then
+            watcher.EnableRaisingEvents = False
+            RemoveHandler watcher.Changed, AddressOf OnFileChanged
+            watcher.Dispose()
+            watcher = Nothing
+        End If
+        MyBase.Dispose(disposing)
     End Sub
 
 End Class
