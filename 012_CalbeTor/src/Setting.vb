@@ -29,7 +29,11 @@ Public Class Setting
                 If IO.File.Exists(path) Then
                     ' A listed DLL that is not on disk is skipped without error, so any subset of
                     ' the modules may be installed.
-                    System.Reflection.Assembly.LoadFrom(path)
+                    Try
+                        System.Reflection.Assembly.LoadFrom(path)
+                    Catch loadEx As Exception
+                        Console.WriteLine($"模块加载错误: {loadEx.Message}")
+                    End Try
                 End If
             Next
 
@@ -735,7 +739,7 @@ Public Class Setting
                 doc.AppendChild(xmlDeclaration)
 
                 ' 创建根元素（可选）
-                Dim root As Xml.XmlElement = doc.CreateElement("Root")
+                Dim root As Xml.XmlElement = doc.CreateElement("Setting")
                 doc.AppendChild(root)
             End If
 
@@ -937,7 +941,9 @@ Public Class Setting
         Dpo.AllowZero = True
         ' The typed value is rounded to an integer with CInt, which rounds halves to even: 2.5 is
         ' stored as 2 and 3.5 as 4.
-        Dim value = CInt(ed.GetDouble(Dpo).Value.ToString)
+        Dim res = ed.GetDouble(Dpo)
+        If res.Status <> PromptStatus.OK Then Return
+        Dim value = CInt(res.Value.ToString)
         ' This writes only an attribute that already exists. If setting.xml has no Home element
         ' with an HDparameters attribute, nothing is saved.
         save("/Setting/Home/@HDparameters", value)
