@@ -113,7 +113,7 @@ Public Class Solid_cabinet
     Public In_Startpoint As New Point3d()
     ''' <summary>
     ''' BACK_Start is the lower-left corner of the back panel. It is assigned only in borban, while
-    ''' lower, Open_in_H and Open_in_W read it.
+    ''' Open_in_H and Open_in_W read it.
     ''' </summary>
     Public BACK_Start As Point3d
     Public HK As Double
@@ -412,7 +412,7 @@ Public Class Solid_cabinet
                             End If
                         Next
                         ' The order of these calls matters. right sets In_Startpoint, which every
-                        ' inner panel below draws from. lower reads BACK_Start, which
+                        ' inner panel below draws from. The inner panels read BACK_Start, which
                         ' only borban assigns.
                         Left(Max_height, Max_width, Min_height, Min_width, x1, x2, y1, y2)
                         right(Max_height, Max_width, Min_height, Min_width, x1, x2, y1, y2)
@@ -1213,9 +1213,9 @@ Public Class Solid_cabinet
         End Using
     End Sub
     ''' <summary>
-    ''' Draws the bottom panel below the side panels as a mirror of up in Y. min_point1 is at
-    ''' BACK_Start.X and depth below the side panels' bottom. The front edge is at min_point1.Y -
-    ''' depth and the back groove line at min_point1.Y - back_tss.
+    ''' Draws the bottom panel below the side panels as a mirror of up in Y. min_point1 is 2 * depth
+    ''' to the right of Startpoint and depth below the side panels' bottom. The front edge is at
+    ''' min_point1.Y - depth and the back groove line at min_point1.Y - back_tss.
     ''' </summary>
     Public Sub lower(Max_height As Double, Max_width As Double, Min_height As Double, Min_width As Double, valueL As Double, valueR As Double, valueU As Double, valueD As Double)
 
@@ -1233,7 +1233,7 @@ Public Class Solid_cabinet
             ' 获取块表和块表记录
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
             Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
-            Dim min_point1 As Point3d = New Point3d(BACK_Start.X, Startpoint.Y - Max_height / 2 - depth, 0.0)
+            Dim min_point1 As Point3d = New Point3d(Startpoint.X + depth * 2, Startpoint.Y - Max_height / 2 - depth, 0.0)
 
             Dim Max_L1 As New Line(New Point3d(min_point1.X, min_point1.Y - depth, 0.0), New Point3d(min_point1.X + Min_width, min_point1.Y - depth, 0.0))
             btr.AppendEntity(Max_L1)
@@ -1438,7 +1438,7 @@ Public Class Solid_cabinet
             Dim bt As BlockTable = tr.GetObject(db.BlockTableId, OpenMode.ForRead)
             Dim btr As BlockTableRecord = tr.GetObject(bt(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
 
-            ' Stored in a field because lower and the inner panel methods place shapes
+            ' Stored in a field because the inner panel methods place shapes
             ' relative to it.
             BACK_Start = New Point3d(Startpoint.X + depth * 2, Startpoint.Y - Max_height / 2, 0.0)
             Dim L1 As New Line(New Point3d(BACK_Start.X, BACK_Start.Y, 0.0), New Point3d(BACK_Start.X, BACK_Start.Y + Kong_BJ - K_K, 0.0))
