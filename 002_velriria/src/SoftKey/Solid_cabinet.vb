@@ -418,8 +418,8 @@ Public Class Solid_cabinet
                         right(Max_height, Max_width, Min_height, Min_width, x1, x2, y1, y2)
                         up(Max_height, Max_width, Min_height, Min_width, x1, x2, y1, y2)
                         lower(Max_height, Max_width, Min_height, Min_width, x1, x2, y1, y2)
-                        ' Nob True skips the back panel and also suppresses the repeated back tabs
-                        ' and back-panel holes in Open_in_H.
+                        ' Nob True skips the back panel and also suppresses the back tabs and
+                        ' back-panel holes of the partitions.
                         If Not Nob Then
                             borban(Max_height, Max_width, Min_height, Min_width, x1, x2, y1, y2)
                         End If
@@ -1655,8 +1655,10 @@ Public Class Solid_cabinet
             pline_Left_UP.AddVertexAt(1, New Point2d(In_Startpoint.X - back_tss, In_Startpoint.Y + Kong_BJ), 0, 0, 0)
             pline_Left_UP.AddVertexAt(2, New Point2d(In_Startpoint.X - back_tss, In_Startpoint.Y + Kong_BJ + Kong_width), 0, 0, 0)
             pline_Left_UP.AddVertexAt(3, New Point2d(In_Startpoint.X, In_Startpoint.Y + Kong_BJ + Kong_width), 0, 0, 0)
-            btr.AppendEntity(pline_Left_UP)
-            tr.AddNewlyCreatedDBObject(pline_Left_UP, True)
+            If Nob = False Then
+                btr.AppendEntity(pline_Left_UP)
+                tr.AddNewlyCreatedDBObject(pline_Left_UP, True)
+            End If
 
             Dim pline_Left_Int As New Polyline()
             ' This is the matching hole on the back panel. It sits at BACK_Start plus the
@@ -1669,13 +1671,14 @@ Public Class Solid_cabinet
             pline_Left_Int.AddVertexAt(2, New Point2d(Kstart_dw.X + Kong_width + K_K * 2, Kstart_dw.Y + ness), 0, 0, 0)
             pline_Left_Int.AddVertexAt(3, New Point2d(Kstart_dw.X, Kstart_dw.Y + ness), 0, 0, 0)
             pline_Left_Int.Closed = True
-            btr.AppendEntity(pline_Left_Int)
-            tr.AddNewlyCreatedDBObject(pline_Left_Int, True)
+            If Nob = False Then
+                btr.AppendEntity(pline_Left_Int)
+                tr.AddNewlyCreatedDBObject(pline_Left_Int, True)
+            End If
 
-            Dim aif As Double = In_Startpoint.Y + Kong_BJ + Kong_width
-            ' With Nob True only the first back tab and the first back-panel hole are drawn. The
-            ' repeats and the gap lines between tabs are skipped, and the left edge is closed by
-            ' one line from just above the first tab.
+            Dim aif As Double = In_Startpoint.Y + Kong_BJ + If(Nob, 0, Kong_width)
+            ' With Nob True no back tab and no back-panel hole is drawn, and the left edge is
+            ' closed by one line from the first tab's place.
             If Nob = False Then
                 ' back_numCopies is the caller's flf. Tabs step up the edge by back_Spacing, while
                 ' the back-panel holes step right by the same amount, because the partition lies
