@@ -85,6 +85,28 @@ Public Class SDCTests
     End Sub
 
     <Fact>
+    Public Sub Solid_cabinet_lays_its_panels_out_from_the_picked_point_with_each_gap_on_its_own_side()
+        Dim db = NewDrawing()
+        Dim sc As New velriria.SoftKey.Solid_cabinet()
+        WithSettings(Settings, AddressOf sc.public_value)
+        sc.Startpoint = New Point3d(2000, 0, 0)
+        ' FindPolyline's order for an outer 1000 x 600 and an inner 950 x 540 with gaps left 20, right 30, top 20, bottom 40.
+        sc.Left(600, 1000, 540, 950, 20, 30, 20, 40)
+        sc.right(600, 1000, 540, 950, 20, 30, 20, 40)
+        sc.up(600, 1000, 540, 950, 20, 30, 20, 40)
+        sc.lower(600, 1000, 540, 950, 20, 30, 20, 40)
+        sc.borban(600, 1000, 540, 950, 20, 30, 20, 40)
+        ' Left panel, right panel past the back panel, top and bottom panels over and under the back panel, back panel.
+        Assert.Equal({"2000,300 295", "2000,-300 600", "3905,300 295", "3905,-300 600", "2600,900 950", "2600,605 295",
+                      "2600,-605 950", "2600,-605 295", "2600,300 1000", "2600,-300 600"}, Dims(db))
+        ' The top and bottom panels' right end tabs reach the right gap past the end; the right panel's bottom notch is the bottom gap deep.
+        Dim open = All(Of Polyline)(db).Where(Function(p) Not p.Closed).Select(Function(p) p.GeometricExtents).ToList()
+        Assert.Equal(3580.0, open.Where(Function(e) e.MinPoint.Y > 600).Max(Function(e) e.MaxPoint.X))
+        Assert.Equal(3580.0, open.Where(Function(e) e.MaxPoint.Y < -600).Max(Function(e) e.MaxPoint.X))
+        Assert.Contains(open, Function(e) e.MinPoint.X > 3900 AndAlso e.MinPoint.Y = -300 AndAlso e.MaxPoint.Y = -260)
+    End Sub
+
+    <Fact>
     Public Sub Fewer_than_three_polylines_are_refused()
         Dim db = NewDrawing("ALL", "2000,0")
         Add(db, Outer, Inner)
