@@ -107,6 +107,20 @@ Public Class SDCTests
     End Sub
 
     <Fact>
+    Public Sub Decimal_settings_read_the_same_under_a_comma_culture()
+        Dim was = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim sdc As New newSCBT()
+            WithSettings(Settings, AddressOf sdc.public_value)
+            ' setting.xml's 0.1, not 1.
+            Assert.Equal({0.1, 0.1}, {sdc.HK, sdc.HK_HK})
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = was
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Fewer_than_three_polylines_are_refused()
         Dim db = NewDrawing("ALL", "2000,0")
         Add(db, Outer, Inner)
