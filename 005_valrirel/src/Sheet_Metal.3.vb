@@ -316,7 +316,7 @@ Partial Public Class Sheet_Metal
 
                             Else
                                 ' For n1 from 1 to 3, the matching DP layer and colour replace the
-                                ' fold-direction layer only when DPlayerName1 is not empty.
+                                ' fold-direction layer only when that DP layer name is not empty.
                                 ' Otherwise the left or right fold layer is used as for n1 = 0.
                                 Select Case n1
                                     Case 1
@@ -333,7 +333,7 @@ Partial Public Class Sheet_Metal
                                         End If
 
                                     Case 2
-                                        If DPlayerName1 = "" Then
+                                        If DPlayerName2 = "" Then
                                             If FZDircstring = "左折" Then
                                                 CTPCBZ_line.Layer = layerName2
                                             End If
@@ -346,7 +346,7 @@ Partial Public Class Sheet_Metal
                                         End If
 
                                     Case 3
-                                        If DPlayerName1 = "" Then
+                                        If DPlayerName3 = "" Then
                                             If FZDircstring = "左折" Then
                                                 CTPCBZ_line.Layer = layerName2
                                             End If
