@@ -268,7 +268,7 @@ Partial Public Class Sheet_Metal
                             End If
                         Else
                             ' Lines made by an automatic corner (pcGONG 1 to 3) use the DP layer
-                            ' and colour settings when DPlayerName1 is not empty. Otherwise they
+                            ' and colour settings when that DP layer name is not empty. Otherwise they
                             ' fall back to the fold-direction layer.
                             If pcGONG = 0 Then '不是自动封角
                                 If Pname = "左折" Then
@@ -292,7 +292,7 @@ Partial Public Class Sheet_Metal
                                             pline.ColorIndex = DPColor1
                                         End If
                                     Case 2
-                                        If DPlayerName1 = "" Then
+                                        If DPlayerName2 = "" Then
                                             If Pname = "左折" Then
                                                 pline.Layer = layerName2
                                             End If
@@ -304,7 +304,7 @@ Partial Public Class Sheet_Metal
                                             pline.ColorIndex = DPColor2
                                         End If
                                     Case 3
-                                        If DPlayerName1 = "" Then
+                                        If DPlayerName3 = "" Then
                                             If Pname = "左折" Then
                                                 pline.Layer = layerName2
                                             End If
