@@ -137,4 +137,19 @@ Public Class JMTests
         Assert.True(starts(1).X > 159 AndAlso starts(1).Y = 0)
         Assert.True(starts(2).X = 0 AndAlso starts(2).Y < -1000)             ' the third part starts the next row
     End Sub
+
+    <Fact>
+    Public Sub JM_draws_a_grooved_bend_on_its_own_DP_layer()
+        For Each haha In {"0", "1"}
+            Dim db = NewDrawing("ALL", "0,-500")
+            Add(db, Section(0, 100, 0, 0, 60, 0))
+            Add(db, New Line(New Point3d(0, 0, 0), New Point3d(1, 1, 0)) With {.ColorIndex = 2})    ' a groove of the second kind
+            Add(db, Note(30, 50, "L=500 左切=90,90"))
+            Dim xml = Defaults()
+            xml.<Page6>.<Deepen>.@Layer1 = ""
+            xml.<Page13>.@Haha = haha
+            RunJM(xml)
+            Assert.Contains("加深刀2", All(Of Line)(db).Select(Function(l) l.Layer))
+        Next
+    End Sub
 End Class
