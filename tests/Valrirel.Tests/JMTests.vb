@@ -152,4 +152,14 @@ Public Class JMTests
             Assert.Contains("加深刀2", All(Of Line)(db).Select(Function(l) l.Layer))
         Next
     End Sub
+
+    <Fact>
+    Public Sub JM_keeps_the_bend_schematic_labels_by_the_part()
+        Dim db = NewDrawing("ALL", "0,-500")
+        Add(db, Section(0, 0, -5, 0, -5, 10, -55, 10, -55, -490))
+        Add(db, Note(-30, -100, "L=500 左切=90,90"))
+        RunJM(Defaults())
+        ' A label conflict the schematic cannot settle leaves its leaders as they were.
+        Assert.All(All(Of MText)(db), Sub(t) Assert.InRange(t.Location.DistanceTo(New Point3d(0, -500, 0)), 0, 5000))
+    End Sub
 End Class
