@@ -116,8 +116,8 @@ Partial Public Class Cabinet
                 T_points.Add(startPoint)
             End If
             If match_reX1D.Success Then
-                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value)
-                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value)
+                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
 
 
                 T_DEEP.Add(New DEEP(position, value))
@@ -126,11 +126,11 @@ Partial Public Class Cabinet
             End If
 
             If match_reX1Q.Success Then
-                Dim shape As Double = Double.Parse(match_reX1Q.Groups(1).Value)
-                Dim x As Double = Double.Parse(match_reX1Q.Groups(2).Value)
-                Dim y As Double = Double.Parse(match_reX1Q.Groups(3).Value)
-                Dim w As Double = Double.Parse(match_reX1Q.Groups(4).Value)
-                Dim h As Double = Double.Parse(match_reX1Q.Groups(5).Value)
+                Dim shape As Double = Double.Parse(match_reX1Q.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim x As Double = Double.Parse(match_reX1Q.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(match_reX1Q.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim w As Double = Double.Parse(match_reX1Q.Groups(4).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim h As Double = Double.Parse(match_reX1Q.Groups(5).Value, System.Globalization.CultureInfo.InvariantCulture)
                 TWire.Add(New PrileNor.WireHole(shape, x, y, w, h))
             End If
 
@@ -196,15 +196,15 @@ Partial Public Class Cabinet
 
 
             If match_reX1P.Success Then
-                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value)
-                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value)
-                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value)
+                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim startPoint As New Point3d(SX1, SY1, SZ1)
                 V_points.Add(startPoint)
             End If
             If match_reX1D.Success Then
-                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value)
-                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value)
+                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
 
 
                 V_DEEP.Add(New DEEP(position, value))
@@ -213,11 +213,11 @@ Partial Public Class Cabinet
             End If
 
             If match_reX1Q.Success Then
-                Dim shape As Double = Double.Parse(match_reX1Q.Groups(1).Value)
-                Dim x As Double = Double.Parse(match_reX1Q.Groups(2).Value)
-                Dim y As Double = Double.Parse(match_reX1Q.Groups(3).Value)
-                Dim w As Double = Double.Parse(match_reX1Q.Groups(4).Value)
-                Dim h As Double = Double.Parse(match_reX1Q.Groups(5).Value)
+                Dim shape As Double = Double.Parse(match_reX1Q.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim x As Double = Double.Parse(match_reX1Q.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(match_reX1Q.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim w As Double = Double.Parse(match_reX1Q.Groups(4).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim h As Double = Double.Parse(match_reX1Q.Groups(5).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Vwire.Add(New PrileNor.WireHole(shape, x, y, w, h))
             End If
 
@@ -277,15 +277,15 @@ Partial Public Class Cabinet
             Dim match_reX1D As Match = Regex.Match(line, regexlengthDEEP)
 
             If match_reX1P.Success Then
-                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value)
-                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value)
-                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value)
+                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim startPoint As New Point3d(SX1, SY1, SZ1)
                 left_points.Add(startPoint)
             End If
             If match_reX1D.Success Then
-                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value)
-                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value)
+                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
 
 
                 left_DEEP.Add(New DEEP(position, value))
@@ -347,15 +347,15 @@ Partial Public Class Cabinet
             Dim match_reX1D As Match = Regex.Match(line, regexlengthDEEP)
 
             If match_reX1P.Success Then
-                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value)
-                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value)
-                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value)
+                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim startPoint As New Point3d(SX1, SY1, SZ1)
                 right_points.Add(startPoint)
             End If
             If match_reX1D.Success Then
-                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value)
-                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value)
+                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
 
 
                 right_DEEP.Add(New DEEP(position, value))
@@ -420,15 +420,15 @@ Partial Public Class Cabinet
             Dim match_reX1D As Match = Regex.Match(line, regexlengthDEEP)
 
             If match_reX1P.Success Then
-                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value)
-                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value)
-                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value)
+                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim startPoint As New Point3d(SX1, SY1, SZ1)
                 up_points.Add(startPoint)
             End If
             If match_reX1D.Success Then
-                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value)
-                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value)
+                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
 
 
                 up_DEEP.Add(New DEEP(position, value))
@@ -487,15 +487,15 @@ Partial Public Class Cabinet
             Dim match_reX1D As Match = Regex.Match(line, regexlengthDEEP)
 
             If match_reX1P.Success Then
-                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value)
-                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value)
-                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value)
+                Dim SX1 As Double = Double.Parse(match_reX1P.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SY1 As Double = Double.Parse(match_reX1P.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim SZ1 As Double = Double.Parse(match_reX1P.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim startPoint As New Point3d(SX1, SY1, SZ1)
                 lower_points.Add(startPoint)
             End If
             If match_reX1D.Success Then
-                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value)
-                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value)
+                Dim position As Double = Double.Parse(match_reX1D.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim value As Double = Double.Parse(match_reX1D.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
 
 
                 lower_DEEP.Add(New DEEP(position, value))
