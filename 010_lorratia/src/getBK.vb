@@ -37,9 +37,9 @@ Public Class GetBK
                     ' Parse points and bulge
                     Dim parts As String() = line.Split(","c)
                     If parts.Length = 3 Then
-                        Dim x As Double = Double.Parse(parts(0))
-                        Dim y As Double = Double.Parse(parts(1))
-                        Dim bulge As Double = Double.Parse(parts(2))
+                        Dim x As Double = Double.Parse(parts(0), System.Globalization.CultureInfo.InvariantCulture)
+                        Dim y As Double = Double.Parse(parts(1), System.Globalization.CultureInfo.InvariantCulture)
+                        Dim bulge As Double = Double.Parse(parts(2), System.Globalization.CultureInfo.InvariantCulture)
                         currentList.Add(New Tuple(Of Point2d, Double)(New Point2d(x, y), bulge))
                     End If
                 End If
