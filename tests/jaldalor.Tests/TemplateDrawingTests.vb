@@ -133,6 +133,15 @@ Public Class TemplateDrawingTests
     End Sub
 
     <Fact>
+    Public Sub A_stretch_formula_with_a_power_ending_another_one_takes_each_power_on_its_own()
+        MakeTemplate({"L"}, 10, 0, "2^2+L^2", "")
+        SetAttr("/Base/Patname", "L", "12")
+        Dim db = NewDrawing("50,10")
+        Call New GETing().HDdrawRun()
+        Assert.Equal(100 + 148, All(Of Line)(db).Max(Function(l) l.Length), 6)
+    End Sub
+
+    <Fact>
     Public Sub A_label_keeps_the_text_between_hashes_and_whole_words_only_and_a_template_without_regions_is_drawn()
         MakeTemplate({"W", "N"}, 0, 0, Nothing, "#W#=W,#N#=N, NW")
         SetAttr("/Base/Patname", "W", "300")
