@@ -119,14 +119,14 @@ Public Class CabinetTests
     ''' V's left face at y 600 to 618, and board V1 hanging under T1 from x 120 to 138, with the values bk
     ''' computes for them. Each board section has a round wire hole 6 across; V's section is 280 deep, so it
     ''' sits 10 in from the walls' (Page3 T centred). A board's first section segment is its top (T) or
-    ''' right (V) skin; the other skin unfolds back along the depth.
+    ''' right (V) skin; the other skin unfolds back along the depth. V's right skin starts flange deep.
     ''' </summary>
-    Private Shared Function Cabinet(db As Database, Optional rm As Boolean = False) As Cabinet
+    Private Shared Function Cabinet(db As Database, Optional rm As Boolean = False, Optional flange As Double = 0) As Cabinet
         Dim c = Prepared(db)
         c.F5Checkbox3 = rm
         c.LOWER_Buckle1Data = c.Buckle1Data.Select(Function(l) l.Select(Function(v) Tuple.Create(New Point2d(v.Item1.X, -v.Item1.Y), v.Item2)).ToList()).ToList()
         Save("transverse/Public/transverse.HDs", String.Join(Environment.NewLine, "X: 0, Y: 18, Z: 0", "X: 300, Y: 18, Z: 0", "X: 300, Y: 0, Z: 0", "X: 0, Y: 0, Z: 0", "shape: 0, x: 150, y: 6, w: 6, h: 6"))
-        Save("Vertical/Public/Vertical.HDs", String.Join(Environment.NewLine, "X: 18, Y: 0, Z: 0", "X: 18, Y: 280, Z: 0", "X: 0, Y: 280, Z: 0", "X: 0, Y: 0, Z: 0", "shape: 0, x: 100, y: 6, w: 6, h: 6"))
+        Save("Vertical/Public/Vertical.HDs", String.Join(Environment.NewLine, $"X: 18, Y: {flange}, Z: 0", "X: 18, Y: 280, Z: 0", "X: 0, Y: 280, Z: 0", "X: 0, Y: 0, Z: 0", "shape: 0, x: 100, y: 6, w: 6, h: 6"))
         c.Share_Buckle1()
         c.left_kakoukong_up.Insert(0, 598) : c.left_kakoukong_lower.Insert(0, 580)
         c.up_kakoukong_left.Add(270) : c.up_kakoukong_right.Add(288)
@@ -258,6 +258,18 @@ Public Class CabinetTests
         ' Bottom wall (2 rows), bottom corners of the side walls, V's bottom end and T1 under it: 6 rows of 5.
         Dim notes = All(Of MText)(db).Select(Function(t) t.Text).ToList()
         Assert.Equal({"数量: 80", "数量: 30"}, notes)
+    End Sub
+
+    <Fact>
+    Public Sub A_vertical_board_with_a_shorter_right_skin_takes_slots_only_where_both_skins_are_at_both_ends()
+        Dim db = NewDrawing()
+        Dim c = Cabinet(db, flange:=100)
+        Dim T1 = Starts(c)(0), V = Starts(c)(2)
+        Dim top = Row(db, V, V + 580, -4)
+        Assert.Equal(3, top.Count)
+        Assert.Equal(top, Row(db, V, V + 580, -362 + 2))
+        ' T1's cross slots for V's bottom end, 100 further along the depth than with a full skin.
+        Assert.Equal(top.Select(Function(x) x + 110), Row(db, T1, T1 + 620, -288 + 2))
     End Sub
 
     <Fact>
