@@ -568,6 +568,9 @@ Public Class CircleRouteBuilder
                         If poly.GetPoint3dAt(2).X > maxPoint.X Then
                             maxPoint = New Point3d(poly.GetPoint3dAt(2).X, maxPoint.Y, 0)
                         End If
+                        If poly.GetPoint3dAt(0).Y > maxPoint.Y Then
+                            maxPoint = New Point3d(maxPoint.X, poly.GetPoint3dAt(0).Y, 0)
+                        End If
                         poly.Closed = True
                         poly.Layer = RO.Sheet_Metal.layerName1
                         If RO.Sheet_Metal.Bylayer1 = False Then
@@ -593,6 +596,9 @@ Public Class CircleRouteBuilder
                             trans.AddNewlyCreatedDBObject(Mtext, True)
                         Else
                             ssagcutList.Add(Mtext)
+                        End If
+                        If Mtext.Location.X < minPoint.X Then
+                            minPoint = New Point3d(Mtext.Location.X, minPoint.Y, 0)
                         End If
                         '标数  同图文一样文字
                         Dim Mtext1 As New MText()
@@ -965,6 +971,9 @@ Public Class CircleRouteBuilder
                         If poly.GetPoint3dAt(2).X > maxPoint.X Then
                             maxPoint = New Point3d(poly.GetPoint3dAt(2).X, maxPoint.Y, 0)
                         End If
+                        If poly.GetPoint3dAt(0).Y > maxPoint.Y Then
+                            maxPoint = New Point3d(maxPoint.X, poly.GetPoint3dAt(0).Y, 0)
+                        End If
                         poly.Closed = True
                         poly.Layer = RO.Sheet_Metal.layerName1
                         If RO.Sheet_Metal.Bylayer1 = False Then
@@ -990,6 +999,9 @@ Public Class CircleRouteBuilder
                             trans.AddNewlyCreatedDBObject(Mtext, True)
                         Else
                             ssagcutList.Add(Mtext)
+                        End If
+                        If Mtext.Location.X < minPoint.X Then
+                            minPoint = New Point3d(Mtext.Location.X, minPoint.Y, 0)
                         End If
                         '标数  同图文一样文字
                         Dim Mtext1 As New MText()
