@@ -159,6 +159,7 @@ Partial Public Class route_open
                             acBlkTblRec.AppendEntity(Starc1)
                             trans.AddNewlyCreatedDBObject(Starc1, True)
                         End If
+                        If STradiu <> 0 Then ln.Dispose()
                     Else  '最后两个端点 连续杆件打折的配置
                         ' With INHDB = 1 no start closure is drawn per piece. Instead, the start
                         ' points of the first and last piece become the ends of one bend profile
@@ -225,6 +226,7 @@ Partial Public Class route_open
                             acBlkTblRec.AppendEntity(Enarc1)
                             trans.AddNewlyCreatedDBObject(Enarc1, True)
                         End If '收尾端起始画圆弧
+                        If ENradiu <> 0 Then lnEn.Dispose()
                     Else  '最后两个端点 连续杆件打折的配置
                         ' The same as for INHDB = 2, using the end points of the outlines.
                         If lefp = 0 Then
