@@ -129,14 +129,14 @@ LineList As List(Of Line), CMline As List(Of Line))
         Dim hen_L2 As Double
         Dim daen_L2 As Double
 
-        If no = 1 Or no = 4 Then
+        If no = 2 Or no = 3 Then
             daen_L1 = L5 * Math.Sin(roCO * Math.PI / 180)
             hen_L1 = L5 * Math.Cos(roCO * Math.PI / 180)
             daen_L2 = L6 * Math.Sin(roCO * Math.PI / 180)
             hen_L2 = L6 * Math.Cos(roCO * Math.PI / 180)
         End If
 
-        If no = 2 Or no = 3 Then
+        If no = 1 Or no = 4 Then
             hen_L1 = L5 * Math.Sin(roCO * Math.PI / 180)
             daen_L1 = L5 * Math.Cos(roCO * Math.PI / 180)
             hen_L2 = L6 * Math.Sin(roCO * Math.PI / 180)
