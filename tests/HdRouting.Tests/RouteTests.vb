@@ -9,25 +9,38 @@ Public Class RouteTests
     Private Shared ReadOnly Page18 As XElement =
         <Page18 Along="1" Alcor="1" Tal="2" EX="0" EXvalue="50" NUM="1" Prefix="A" Texthight="5" Smtt="20" Cnt="5" Hbex="0" HbexValue="5" HbG="0" HbGValue="2" CNCN="0" ROJoin="0" ROJoinPC="0" CirSn="0" ROJoinCir="0" Link="1" CIRsegmentation="2" CIRbend="0" CIRbend_Section="30" Rendering="1" Start="1" LenAndSet="1" ArcLenght="50"/>
 
-    ''' <summary>An L section (red face, white partner 2 inside) and the path, selected, then the placement point.</summary>
+    ''' <summary>A section (red face, white partner 2 inside: each half of the numbers) and the path, selected, then the placement point.</summary>
     Private Shared Function Drawing(path As Entity, ParamArray section As Double()) As Database
+        Return Drawing({path}, section)
+    End Function
+
+    ''' <summary>As above, the path first among the entities selected with the section.</summary>
+    Private Shared Function Drawing(selected As Entity(), section As Double()) As Database
         Dim db = NewDrawing()
-        Dim red = Poly(False, section(0), section(1), section(2), section(3), section(4), section(5))
-        Dim white = Poly(False, section(6), section(7), section(8), section(9), section(10), section(11))
-        red.ColorIndex = 1 : white.ColorIndex = 7 : path.ColorIndex = 3
-        Host.Feed(Add(db, red, white, path), "0,-2000")
+        Dim red = Poly(False, section.Take(section.Length \ 2).ToArray())
+        Dim white = Poly(False, section.Skip(section.Length \ 2).ToArray())
+        red.ColorIndex = 1 : white.ColorIndex = 7 : selected(0).ColorIndex = 3
+        Host.Feed(Add(db, New Entity() {red, white}.Concat(selected).ToArray()), "0,-2000")
         Return db
     End Function
 
-    ''' <summary>A path along +X for 800, a quarter bend of radius 200, then up for 600; the section's corner on its start.</summary>
-    Private Shared Function BentRoute() As Database
+    ''' <summary>A path along +X for 800, a quarter bend of radius 200, then up for 600.</summary>
+    Private Shared Function BentPath() As Polyline
         Dim path = Poly(False, 0, 60, 800, 60, 1000, 260, 1000, 860)
         path.SetBulgeAt(1, Math.Tan(Math.PI / 8))
-        Return Drawing(path, 40, 60, 0, 60, 0, 0, 40, 58, 2, 58, 2, 0)
+        Return path
     End Function
 
-    Private Shared Sub Run(along As Integer)
-        WithSettings(Defaults(Page18), Sub() Call New route_open With {.along = along}.getpolyortext())
+    ''' <summary>The bent path with an L section's corner on its start.</summary>
+    Private Shared Function BentRoute() As Database
+        Return Drawing(BentPath(), 40, 60, 0, 60, 0, 0, 40, 58, 2, 58, 2, 0)
+    End Function
+
+    ''' <summary>jmk in the edge mode along; tal 1 joins the pieces inward, 2 (REHDSET's) outward.</summary>
+    Private Shared Sub Run(along As Integer, Optional tal As Integer = 2)
+        Dim page As New XElement(Page18)
+        page.@Tal = tal
+        WithSettings(Defaults(page), Sub() Call New route_open With {.along = along}.getpolyortext())
     End Sub
 
     Private Shared Function Measured(db As Database) As List(Of Double)
@@ -71,6 +84,25 @@ Public Class RouteTests
         Run(1)
         Assert.Contains("当前材料下料" & n & "份", All(Of MText)(db).Select(Function(t) t.Contents))
         Assert.Contains(Measured(db), Function(m) Math.Abs(m - 2 * Math.PI * 500 / n) < 0.01)
+    End Sub
+
+    <Fact>
+    Public Sub A_band_along_the_path_is_framed_around_its_strip()
+        ' A band standing on the path: its one segment develops to a strip, in a bend and in a ring.
+        Dim bent = Drawing(BentPath(), 40, 60, 0, 60, 40, 58, 0, 58)
+        Run(1)
+        AssertFramed(bent)
+        Dim ring = Drawing(New Circle(Point3d.Origin, Vector3d.ZAxis, 500), 500, 60, 500, 0, 498, 60, 498, 0)
+        Run(1)
+        AssertFramed(ring)
+    End Sub
+
+    ''' <summary>The sheet's frame, its last closed outline, lies 100 to a few hundred outside its strip, the first.</summary>
+    Private Shared Sub AssertFramed(db As Database)
+        Dim strip = All(Of Polyline)(db).First(Function(p) p.Closed).GeometricExtents
+        Dim frame = All(Of Polyline)(db).Last(Function(p) p.Closed).GeometricExtents
+        Assert.InRange(strip.MinPoint.X - frame.MinPoint.X, 100, 1000)
+        Assert.InRange(frame.MaxPoint.Y - strip.MaxPoint.Y, 100, 1000)
     End Sub
 
     <Fact>
