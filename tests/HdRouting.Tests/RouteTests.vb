@@ -106,6 +106,28 @@ Public Class RouteTests
     End Sub
 
     <Fact>
+    Public Sub Inward_slanted_corners_are_joined_across_the_sheet_and_jmk3_develops_them_as_jmk1()
+        ' A face turning left, left, right, right by 53 and 37 degrees, its partner 2 inside.
+        Dim section = {-40.0, 60, 0, 60, 30, 100, 30, 140, 60, 180, 100, 180,
+                       -40, 62, -1, 62, 28, 100.666667, 28, 140.666667, 59, 182, 100, 182}
+        Dim db1 = Drawing(BentPath(), section)
+        Run(1, tal:=1)
+        ' Each red joint line of the welding sketch runs from the face to its partner there.
+        Dim face = All(Of Polyline)(db1).Last(Function(p) p.ColorIndex = 1)
+        Dim partner = All(Of Polyline)(db1).Last(Function(p) p.ColorIndex = 7 AndAlso Not p.Closed)
+        Dim onFace = Function(pt As Point3d) face.GetClosestPointTo(pt, False).DistanceTo(pt) < 0.01
+        Dim onPartner = Function(pt As Point3d) partner.GetClosestPointTo(pt, False).DistanceTo(pt) < 0.01
+        Dim joints = All(Of Line)(db1).Where(Function(l) l.ColorIndex = 1).ToList()
+        Assert.NotEmpty(joints)
+        Assert.All(joints, Sub(l) Assert.True(onFace(l.StartPoint) AndAlso onPartner(l.EndPoint) OrElse onFace(l.EndPoint) AndAlso onPartner(l.StartPoint)))
+        ' No corner is square, so jmk3 (kept by an edge hint line) trims the pieces as jmk1 does.
+        Dim hint As New Line(New Point3d(-500, -500, 0), New Point3d(-400, -500, 0)) With {.ColorIndex = 1}
+        Dim db3 = Drawing({BentPath(), hint}, section)
+        Run(3, tal:=1)
+        Assert.Equal(Measured(db1), Measured(db3))
+    End Sub
+
+    <Fact>
     Public Sub A_selection_without_a_path_draws_nothing()
         ' A green line is no path (only a polyline or a circle is).
         Dim db = Drawing(New Line(New Point3d(0, 60, 0), New Point3d(1000, 60, 0)), 40, 60, 0, 60, 0, 0, 40, 58, 2, 58, 2, 0)
