@@ -355,10 +355,10 @@ Public Class Box_tsm
         Dim ANGLE1 As Double = poly.DTpt.Angle_min * (Math.PI / 180)
         Dim ANGLE2 As Double = poly.DTpt.Angle_max * (Math.PI / 180)
 
-        If poly.DTpt.Angle_min = 1 Then
+        If poly.DTpt.AngleDT_min = 1 Then
             Ylenght1 = (ST.Y - EN.Y) / Math.Tan(ANGLE1)
         End If
-        If poly.DTpt.Angle_max = 1 Then
+        If poly.DTpt.AngleDT_max = 1 Then
             Ylenght2 = (ST.Y - EN.Y) / Math.Tan(ANGLE2)
         End If
 
