@@ -1067,7 +1067,7 @@ Public Class Box_tsm
                 ' Poly11.
                 Dim epsilon As Double = 0.1
                 Dim angIsZero As Boolean = If(angeddirlenght < epsilon, True, False)
-                If poly1.GetBulgeAt(i) = 0 And angIsZero = False Then
+                If Poly11.GetBulgeAt(i) = 0 And angIsZero = False Then
 
                     correctoredir = False
                     Exit For
