@@ -43,7 +43,7 @@ Public Class OpLeft
         For B As Integer = TMop.ST To TMop.EN Step TMop.SP
             Dim startPoint As Point3d = newpoly.GetPoint3dAt(B)
             Dim endPoint As Point3d = newpoly.GetPoint3dAt(B + TMop.SP) '本段线端点
-            Dim bulge As Double = newpoly.GetBulgeAt(B)
+            Dim bulge As Double = newpoly.GetBulgeAt(Math.Min(B, B + TMop.SP))
             ' Only straight segments draw anything.
             If bulge = 0 Then
                 Dim line As New Line(startPoint, endPoint)
