@@ -372,7 +372,7 @@ Partial Public Class Newbox
                             If Rightopen.DT.Angle1 <> Math.PI / 2 And Rightopen.DT.DT1type = False Then
                                 CType(st1422up(order), Line).StartPoint = New Point3d(pt3.X, pt3.Y + d_offset, 0)
                                 CType(st1422up(order), Line).EndPoint = New Point3d(pt4.X, pt4.Y + d_offset, 0)
-                                If i > polyFIXstart Then
+                                If i > polyFIXstart And order > 0 Then
                                     Dim collection As List(Of Line) = leftst_CPT_UP(st1422up(order), st1422up(order - 1), If(order > 0, CType(st11up(order - 1), Line), New Line), d_offset)
                                     For Each acLine As Line In collection
                                         acLine.Layer = SM.layerName1
@@ -394,7 +394,7 @@ Partial Public Class Newbox
                             If Rightopen.DT.Angle2 <> Math.PI / 2 And Rightopen.DT.DT2type = False Then
                                 CType(st1422down(order), Line).StartPoint = New Point3d(pt5.X, pt5.Y - d_offset, 0)
                                 CType(st1422down(order), Line).EndPoint = New Point3d(pt6.X, pt6.Y - d_offset, 0)
-                                If i > polyFIXstart Then
+                                If i > polyFIXstart And order > 0 Then
                                     Dim collection As List(Of Line) = leftst_CPT_UP(st1422down(order), st1422down(order - 1), If(order > 0, CType(st11down(order - 1), Line), New Line), d_offset)
                                     For Each acLine As Line In collection
                                         acLine.Layer = SM.layerName1
