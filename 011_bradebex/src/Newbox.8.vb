@@ -451,7 +451,7 @@ Partial Public Class Newbox
                                     CType(StList_R_B1.Item(RBox), Line).EndPoint = New Point3d(List_R_B1_ed.X, List_R_B1_ed.Y + Thi1, 0)
                                 End If
 
-                                If i > Poly_R_Sp Then
+                                If i > Poly_R_Sp And RBox > 0 Then
 
                                     Dim leftoen_DT_list As List(Of Line) = leftst_CPT_UP(CType(StList_R_B1.Item(RBox), Line), CType(StList_R_B1.Item(RBox - 1), Line), If(RBox > 0, CType(StList_R_T1.Item(RBox - 1), Line), New Line), Thi1)
 
@@ -482,7 +482,7 @@ Partial Public Class Newbox
                                 CType(StList_R_B2.Item(RBox), Line).StartPoint = New Point3d(List_R_B2_st.X, List_R_B2_st.Y - Thi1, 0)
                                 CType(StList_R_B2.Item(RBox), Line).EndPoint = New Point3d(List_R_B2_ed.X, List_R_B2_ed.Y - Thi1, 0)
 
-                                If i > Poly_R_Sp Then
+                                If i > Poly_R_Sp And RBox > 0 Then
                                     Dim leftoen_DT_list As List(Of Line) = leftst_CPT_UP(CType(StList_R_B2.Item(RBox), Line), CType(StList_R_B2.Item(RBox - 1), Line), If(RBox > 0, CType(STList_R_T2.Item(RBox - 1), Line), New Line), Thi1)
                                     For Each l As Line In leftoen_DT_list
                                         l.Layer = SM.layerName1
