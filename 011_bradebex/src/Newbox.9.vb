@@ -405,7 +405,7 @@ Partial Public Class Newbox
                             If Rightopen.DT.Angle1 <> Math.PI / 2 And Rightopen.DT.DT1type = False Then
                                 CType(tt3(kk), Line).StartPoint = New Point3d(lst1.X + ll, lst1.Y, 0)
                                 CType(tt3(kk), Line).EndPoint = New Point3d(led1.X + ll, led1.Y, 0)
-                                If i > startpoint Then
+                                If i > startpoint And kk > 0 Then
                                     Dim ress As List(Of Line) = upst_CPT_right(CType(tt3(kk), Line), CType(tt3(kk - 1), Line), If(kk > 0, CType(tt1(kk - 1), Line), New Line), ll)
                                     For Each res As Line In ress
                                         res.Layer = SM.layerName1
@@ -428,7 +428,7 @@ Partial Public Class Newbox
                             If Rightopen.DT.Angle2 <> Math.PI / 2 And Rightopen.DT.DT2type = False Then
                                 CType(tt4(kk), Line).StartPoint = New Point3d(lst2.X - ll, lst2.Y, 0)
                                 CType(tt4(kk), Line).EndPoint = New Point3d(led2.X - ll, led2.Y, 0)
-                                If i > startpoint Then
+                                If i > startpoint And kk > 0 Then
                                     Dim ress As List(Of Line) = upst_CPT_right(CType(tt4(kk), Line), CType(tt4(kk - 1), Line), If(kk > 0, CType(tt2(kk - 1), Line), New Line), ll)
                                     For Each res As Line In ress
                                         res.Layer = SM.layerName1
