@@ -355,7 +355,7 @@ Partial Public Class Newbox
                                     CType(ct_left(i), Line).EndPoint = New Point3d(xe2.X + THICKNESS1, xe2.Y, 0)
                                 End If
 
-                                If pointcount > lowerstart Then
+                                If pointcount > lowerstart And i > 0 Then
                                     Dim bent_list_left As List(Of Line) = upst_CT_left(CType(ct_left(i), Line), CType(ct_left(i - 1), Line), If(i > 0, CType(ct_left_ref(i - 1), Line), New Line), THICKNESS1)
                                     If Rightopen.DT.DT2type = False And Rightopen.DT.Angle2 <> Math.PI / 2 Then
                                         For Each acline As Line In bent_list_left
@@ -389,7 +389,7 @@ Partial Public Class Newbox
                                 CType(ct_right(i), Line).StartPoint = New Point3d(xs1.X + THICKNESS1, xs1.Y, 0)
                                 CType(ct_right(i), Line).EndPoint = New Point3d(xe1.X + THICKNESS1, xe1.Y, 0)
 
-                                If pointcount > lowerstart Then
+                                If pointcount > lowerstart And i > 0 Then
                                     Dim bent_list_right As List(Of Line) = upst_CPT_right(CType(ct_right(i), Line), CType(ct_right(i - 1), Line), If(i > 0, CType(ct_right_ref(i - 1), Line), New Line), THICKNESS1)
                                     For Each acline As Line In bent_list_right
                                         acline.Layer = SM.layerName1
@@ -415,7 +415,7 @@ Partial Public Class Newbox
                                 CType(ct_left(i), Line).StartPoint = New Point3d(xs2.X - THICKNESS1, xs2.Y, 0)
                                 CType(ct_left(i), Line).EndPoint = New Point3d(xe2.X - THICKNESS1, xe2.Y, 0)
 
-                                If pointcount > lowerstart Then
+                                If pointcount > lowerstart And i > 0 Then
                                     Dim bent_list_left As List(Of Line) = upst_CPT_right(CType(ct_left(i), Line), CType(ct_left(i - 1), Line), If(i > 0, CType(ct_left_ref(i - 1), Line), New Line), THICKNESS1)
                                     For Each acline As Line In bent_list_left
                                         acline.Layer = SM.layerName1
