@@ -260,8 +260,8 @@ Partial Public Class Newbox
                 Dim order As Integer = 0
                 For i = polyFIXstart To polyFIX.NumberOfVertices - 2
                     ' The offset starts at Thickness on every segment. It is not reset between the
-                    ' upper and lower passes, so on a non-aligned segment the lower pass reuses
-                    ' whatever the upper pass left (Thickness or 0).
+                    ' upper and lower passes; under PCLP each pass sets 0 on a non-aligned segment
+                    ' while Aid_H is cleared.
                     Dim d_offset = Thickness
                     Dim ptt As Point3d = polyFIX.GetPoint3dAt(i)
                     Dim ptt1 As Point3d = polyFIX.GetPoint3dAt(i + 1)
@@ -335,6 +335,10 @@ Partial Public Class Newbox
                                     If PCLP = True Then
                                         If (Abs(ptt.X - x) < 0.01 And Abs(ptt1.X - x) < 0.01) Then
                                             d_offset = -AllStpt.lower.CC
+                                        Else
+                                            If Aid_H = False Then
+                                                d_offset = 0
+                                            End If
                                         End If
                                     End If
                                     If Rightopen.DT.Angle2 <> Math.PI / 2 Then
