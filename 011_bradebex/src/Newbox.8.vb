@@ -393,14 +393,18 @@ Partial Public Class Newbox
 
                             ' Thi1 is not reset after the upper block. If that block ran, the
                             ' lower block starts from its value, which is 0 or -up.CC, instead of
-                            ' Thickness. The PCLP check below replaces it only for a vertical
-                            ' segment.
+                            ' Thickness. The PCLP check below replaces it for a vertical segment,
+                            ' and with 0 elsewhere while Aid_H is cleared.
                             If (Rightopen.DT.Angle2 <> PI / 2 Or Rightopen.DT.DT2type = True Or cat = 2 Or cat = 3) And cat <> 1 And cat <> 0 Then
                                 'Adjust Line
 
                                 If PCLP = True Then
                                     If Abs(R_T.X - X1) < 0.01 And Abs(R_T_Last.X - X1) < 0.01 Then
                                         Thi1 = -AllStpt.lower.CC
+                                    Else
+                                        If Aid_H = False Then
+                                            Thi1 = 0
+                                        End If
                                     End If
                                 End If
 
