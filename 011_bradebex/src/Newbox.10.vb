@@ -344,10 +344,12 @@ Partial Public Class Newbox
                             ' do. Any other cat value depends on Angle2 and DT2type.
                             If (Rightopen.DT.Angle2 <> Math.PI / 2 Or Rightopen.DT.DT2type = True Or cat = 2 Or cat = 3) And cat <> 1 And cat <> 0 Then
                                 If PCLP = True Then
-                                    ' Unlike the right side, a segment off the start level keeps
-                                    ' the current THICKNESS1 here.
+                                    ' As on the right side, a segment off the start level gets
+                                    ' zero offset unless Aid_V is also set.
                                     If Math.Abs(start1.Y - ybh) < 0.01 And Math.Abs(end1.Y - ybh) < 0.01 Then
                                         THICKNESS1 = -AllStpt.left.CC
+                                    ElseIf Aid_V = False Then
+                                        THICKNESS1 = 0
                                     End If
                                 End If
                                 If Rightopen.DT.Angle2 <> Math.PI / 2 Then
