@@ -49,4 +49,34 @@ Public Class NewboxTests
         Assert.Equal(nb.SM.layerName1, lines.Single(Function(l) l.StartPoint.Y = -79 AndAlso l.EndPoint.Y = -79).Layer)
         Assert.Equal(8, All(Of RotatedDimension)(db).Count)
     End Sub
+
+    ''' <summary>The tray of Sections with its four base corners rounded (outer radius 10, back radius 9), so each side begins with an arc.</summary>
+    Private Shared Function RoundedSections(db As Database) As String
+        Dim b = Math.Tan(Math.PI / 8)
+        Dim outer1 = Poly(False, 10, 30, 0, 30, 0, 10, 10, 0, 190, 0, 200, 10, 200, 30, 190, 30)
+        Dim back1 = Poly(False, 10, 29, 1, 29, 1, 10, 10, 1, 190, 1, 199, 10, 199, 29, 190, 29)
+        Dim outer2 = Poly(False, 130, -50, 110, -50, 100, -40, 100, 40, 110, 50, 130, 50)
+        Dim back2 = Poly(False, 130, -49, 110, -49, 101, -40, 101, 40, 110, 49, 130, 49)
+        For Each p In {outer1, back1}
+            p.SetBulgeAt(2, b)
+            p.SetBulgeAt(4, b)
+        Next
+        For Each p In {outer2, back2}
+            p.SetBulgeAt(1, -b)
+            p.SetBulgeAt(3, -b)
+        Next
+        outer1.ColorIndex = 1
+        outer2.ColorIndex = 1
+        Return Add(db, outer1, back1, outer2, back2)
+    End Function
+
+    <Fact>
+    Public Sub Rounded_corners_with_PCLP_draw_the_pattern_without_stray_lines()
+        Dim db = NewDrawing()
+        Autodesk.AutoCAD.StandIn.Host.Feed(RoundedSections(db), "500,0")
+        WithSettings(Defaults(<Page26 Slot="0" Slotvalue="0" JTSlot="0" Aid_H="0" Aid_V="0" ErrMG="0" PCLP="1"/>), AddressOf New Newbox().BoxstartRun)
+        Dim lines = All(Of Line)(db)
+        Assert.NotEmpty(lines)
+        Assert.All(lines, Sub(l) Assert.True(l.StartPoint.X > 300 AndAlso l.EndPoint.X > 300))
+    End Sub
 End Class
