@@ -79,4 +79,43 @@ Public Class NewboxTests
         Assert.NotEmpty(lines)
         Assert.All(lines, Sub(l) Assert.True(l.StartPoint.X > 300 AndAlso l.EndPoint.X > 300))
     End Sub
+
+    ''' <summary>An L section across (base 0 to 200, a stepped wall at its right end) and a section along with stepped walls,
+    ''' mirrored about x = 100 when m is -1, x and y swapped when swap is set.</summary>
+    Private Shared Function SteppedSections(db As Database, m As Integer, swap As Boolean) As String
+        Dim p = Function(xy As Double()) As Polyline
+                    For k = 0 To xy.Length - 1 Step 2
+                        xy(k) = 100 + m * (xy(k) - 100)
+                        If swap Then Dim t = xy(k) : xy(k) = xy(k + 1) : xy(k + 1) = t
+                    Next
+                    Return Poly(False, xy)
+                End Function
+        Dim outer1 = p({0, 0, 200, 0, 200, 15, 210, 15, 210, 30})
+        Dim outer2 = p({130, -60, 115, -60, 115, -50, 100, -50, 100, 50, 115, 50, 115, 60, 130, 60})
+        outer1.ColorIndex = 1
+        outer2.ColorIndex = 1
+        Return Add(db, outer1, p({0, 1, 199, 1, 199, 16, 209, 16, 209, 30}), outer2,
+                   p({130, -59, 116, -59, 116, -49, 101, -49, 101, 49, 116, 49, 116, 59, 130, 59}))
+    End Function
+
+    ''' <summary>JMN's lines under PCLP (layer and ends), mirrored back when the sections were.</summary>
+    Private Shared Function SteppedPattern(m As Integer, swap As Boolean) As List(Of String)
+        Dim db = NewDrawing()
+        Autodesk.AutoCAD.StandIn.Host.Feed(SteppedSections(db, m, swap), "500,0")
+        WithSettings(Defaults(<Page26 Slot="0" Slotvalue="0" JTSlot="0" Aid_H="0" Aid_V="0" ErrMG="0" PCLP="1"/>), AddressOf New Newbox().BoxstartRun)
+        Dim pt = Function(q As Point3d) If(m = 1, q, If(swap, New Point3d(q.X, -q.Y, 0), New Point3d(1000 - q.X, q.Y, 0)))
+        Dim res As New List(Of String)
+        For Each l In All(Of Line)(db)
+            Dim ends = {pt(l.StartPoint), pt(l.EndPoint)}.Select(Function(q) $"{Math.Round(q.X, 3)},{Math.Round(q.Y, 3)}").OrderBy(Function(e) e, StringComparer.Ordinal)
+            res.Add(l.Layer & " " & String.Join(" ", ends))
+        Next
+        res.Sort(StringComparer.Ordinal)
+        Return res
+    End Function
+
+    <Fact>
+    Public Sub Mirrored_sections_give_mirrored_patterns_under_PCLP()
+        Assert.Equal(SteppedPattern(1, False), SteppedPattern(-1, False))
+        Assert.Equal(SteppedPattern(1, True), SteppedPattern(-1, True))
+    End Sub
 End Class
