@@ -90,4 +90,29 @@ Public Class FormTests
         Dim pieces = All(Of Polyline)(db).Select(Function(p) String.Join(" ", Enumerable.Range(0, p.NumberOfVertices).Select(Function(i) p.GetPoint2dAt(i).X & "," & p.GetPoint2dAt(i).Y)) & If(p.Closed, " closed", "")).ToArray()
         Assert.Equal({"52,0 100,0 100,23", "100,27 100,50 52,50", "48,50 0,50 0,27", "0,23 0,0 48,0"}, pieces)
     End Sub
+
+    <Fact>
+    Public Sub Form14_deleting_a_set_leaves_a_set_whose_name_begins_with_its_name_and_a_dot()
+        Dim sides = {"upper", "lower", "left", "right"}
+        Dim files = sides.SelectMany(Function(s) {IO.Path.Combine(Dir, s, "t.HDs"), IO.Path.Combine(Dir, s, "t.x.HDs")}).ToArray()
+        Try
+            For Each file In files
+                IO.File.WriteAllText(file, "")
+            Next
+            NewDrawing("")          ' Enter answers the question with 是
+            Host.WatchMessageBoxes()
+            Dim f As New Form14
+            f.Show()
+            Try
+                f.Controls.OfType(Of Panel)().Single().Controls.OfType(Of Button)().Single(Function(b) CStr(b.Tag) = "t").PerformClick()
+            Finally
+                f.Close()
+            End Try
+            Assert.Equal(sides.Select(Function(s) IO.Path.Combine(Dir, s, "t.x.HDs")), files.Where(AddressOf IO.File.Exists))
+        Finally
+            For Each file In files
+                IO.File.Delete(file)
+            Next
+        End Try
+    End Sub
 End Class
