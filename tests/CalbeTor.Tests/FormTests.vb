@@ -28,6 +28,23 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub Form6_with_both_end_boxes_cleared_saves_no_end_extension_for_JM()
+        WithSettingFile(Sub()
+                            Call New Setting().save("/Setting/Page6/EXlength/@STEN", "1")
+                            Dim f As New Form6
+                            f.Show()
+                            Ctl(Of CheckBox)(f, "CheckBox11").Checked = False
+                            Ctl(Of Button)(f, "HdButton13").PerformClick()
+                            Application.OpenForms("Form1")?.Close()
+                            NewDrawing()
+                            Dim sm As New valrirel.Sheet_Metal
+                            sm.parameter()
+                            Assert.False(sm.EXone)
+                            Assert.False(sm.EXtwo)
+                        End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Form18_saves_the_route_mode_that_jmk_reads()
         WithSettingFile(Sub()
                             Call New Setting().save("/Setting/Page18/@Tal", "2")
