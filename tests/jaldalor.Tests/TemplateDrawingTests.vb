@@ -154,6 +154,14 @@ Public Class TemplateDrawingTests
     End Sub
 
     <Fact>
+    Public Sub A_stretch_region_cancelled_at_its_start_point_is_not_added_to_the_template()
+        MakeTemplate({"W"}, 0, 0, Nothing, "W")
+        Host.Feed("90,-10", "110,10")          ' the region, then no start point: cancelled
+        Call New GETent().lineEA()
+        Assert.Equal({"文字标签=  W"}, New Setting().getStty(Path.GetFileNameWithoutExtension(TemplateFile)))
+    End Sub
+
+    <Fact>
     Public Sub HDdrawex_stops_at_the_first_row_with_an_empty_cell()
         MakeTemplate({"L", "W"}, 10, 0, "L-100", "W", "长度", "宽度")
         WriteXlsx({"长度", "宽度"}, {"300", "7"}, {"500", Nothing}, {"600", "9"})
