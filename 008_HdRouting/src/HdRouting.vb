@@ -313,7 +313,7 @@ Public Class GETvalue
         End If
 
         ' A missing or unparseable value yields 0.
-        If Double.TryParse(ta, va) Then
+        If Double.TryParse(ta, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, va) Then
             Return va
         Else
             Return 0
