@@ -93,7 +93,7 @@ Public Class GETvalue
 
         End If
         Dim numValue As Double
-        If Double.TryParse(mystring, numValue) Then
+        If Double.TryParse(mystring, Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture, numValue) Then
             Return numValue
         Else
             Return 0
