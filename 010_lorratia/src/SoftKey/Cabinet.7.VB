@@ -73,9 +73,9 @@ Partial Public Class Cabinet
                 Else
                     Dim parts As String() = line.Split(","c)
                     If parts.Length = 3 Then
-                        Dim x As Double = Double.Parse(parts(0))
-                        Dim y As Double = Double.Parse(parts(1))
-                        Dim value As Double = Double.Parse(parts(2))
+                        Dim x As Double = Double.Parse(parts(0), System.Globalization.CultureInfo.InvariantCulture)
+                        Dim y As Double = Double.Parse(parts(1), System.Globalization.CultureInfo.InvariantCulture)
+                        Dim value As Double = Double.Parse(parts(2), System.Globalization.CultureInfo.InvariantCulture)
                         currentPolylineData.Add(New Tuple(Of Point2d, Double)(New Point2d(x, y), value))
                     End If
                 End If
