@@ -97,9 +97,9 @@ Partial Public Class Cabinet
             If match1.Success Then
                 ' The class [\d\.-]+ also accepts text such as "1.2.3" or "5-", which then makes
                 ' Double.Parse throw a FormatException.
-                Dim x As Double = Double.Parse(match1.Groups(1).Value)
-                Dim y As Double = Double.Parse(match1.Groups(2).Value)
-                Dim z As Double = Double.Parse(match1.Groups(3).Value)
+                Dim x As Double = Double.Parse(match1.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(match1.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(match1.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim pt As New Point3d(x, y, z)
                 ' Points are kept in file order. Every segment check further down pairs point i-1
                 ' with point i, so that order defines the profile's edges.
@@ -107,18 +107,18 @@ Partial Public Class Cabinet
             End If
 
             If match2.Success Then
-                Dim pos As Double = Double.Parse(match2.Groups(1).Value)
-                Dim val As Double = Double.Parse(match2.Groups(2).Value)
+                Dim pos As Double = Double.Parse(match2.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(match2.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 T_DEEP.Add(New DEEP(pos, val))
             End If
             ' Only the transverse and vertical files are scanned for wire holes. Hole lines in the
             ' other four files are ignored.
             If match3.Success Then
-                Dim shape1 As Double = Double.Parse(match3.Groups(1).Value)
-                Dim x1 As Double = Double.Parse(match3.Groups(2).Value)
-                Dim y1 As Double = Double.Parse(match3.Groups(3).Value)
-                Dim w1 As Double = Double.Parse(match3.Groups(4).Value)
-                Dim h1 As Double = Double.Parse(match3.Groups(5).Value)
+                Dim shape1 As Double = Double.Parse(match3.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim x1 As Double = Double.Parse(match3.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y1 As Double = Double.Parse(match3.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim w1 As Double = Double.Parse(match3.Groups(4).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim h1 As Double = Double.Parse(match3.Groups(5).Value, System.Globalization.CultureInfo.InvariantCulture)
                 WireHole_Temp1.Add(New WireHole(shape1, x1, y1, w1, h1))
             End If
         Next
@@ -180,9 +180,9 @@ Partial Public Class Cabinet
 
 
             If match1_1.Success Then
-                Dim x As Double = Double.Parse(match1_1.Groups(1).Value)
-                Dim y As Double = Double.Parse(match1_1.Groups(2).Value)
-                Dim z As Double = Double.Parse(match1_1.Groups(3).Value)
+                Dim x As Double = Double.Parse(match1_1.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(match1_1.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(match1_1.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
 
                 Dim pt As New Point3d(x, y, z)
                 V_points.Add(pt)
@@ -190,18 +190,18 @@ Partial Public Class Cabinet
 
 
             If match2_2.Success Then
-                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value)
-                Dim val As Double = Double.Parse(match2_2.Groups(2).Value)
+                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(match2_2.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
 
                 V_DEEP.Add(New DEEP(pos, val))
             End If
 
             If match3_3.Success Then
-                Dim shape1 As Double = Double.Parse(match3_3.Groups(1).Value)
-                Dim x1 As Double = Double.Parse(match3_3.Groups(2).Value)
-                Dim y1 As Double = Double.Parse(match3_3.Groups(3).Value)
-                Dim w1 As Double = Double.Parse(match3_3.Groups(4).Value)
-                Dim h1 As Double = Double.Parse(match3_3.Groups(5).Value)
+                Dim shape1 As Double = Double.Parse(match3_3.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim x1 As Double = Double.Parse(match3_3.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y1 As Double = Double.Parse(match3_3.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim w1 As Double = Double.Parse(match3_3.Groups(4).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim h1 As Double = Double.Parse(match3_3.Groups(5).Value, System.Globalization.CultureInfo.InvariantCulture)
 
                 WireHole_Temp2.Add(New WireHole(shape1, x1, y1, w1, h1))
             End If
@@ -257,17 +257,17 @@ Partial Public Class Cabinet
             Dim match2_2 As Match = Regex.Match(line, pattern2_2)
 
             If match1_1.Success Then
-                Dim x As Double = Double.Parse(match1_1.Groups(1).Value)
-                Dim y As Double = Double.Parse(match1_1.Groups(2).Value)
-                Dim z As Double = Double.Parse(match1_1.Groups(3).Value)
+                Dim x As Double = Double.Parse(match1_1.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(match1_1.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(match1_1.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim pt As New Point3d(x, y, z)
                 left_points.Add(pt)
 
             End If
 
             If match2_2.Success Then
-                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value)
-                Dim val As Double = Double.Parse(match2_2.Groups(2).Value)
+                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(match2_2.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 left_DEEP.Add(New DEEP(pos, val))
             End If
         Next
@@ -321,16 +321,16 @@ Partial Public Class Cabinet
             Dim match2_2 As Match = Regex.Match(line, pattern2_2)
 
             If match1_1.Success Then
-                Dim x As Double = Double.Parse(match1_1.Groups(1).Value)
-                Dim y As Double = Double.Parse(match1_1.Groups(2).Value)
-                Dim z As Double = Double.Parse(match1_1.Groups(3).Value)
+                Dim x As Double = Double.Parse(match1_1.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(match1_1.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(match1_1.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim pt As New Point3d(x, y, z)
                 right_points.Add(pt)
             End If
 
             If match2_2.Success Then
-                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value)
-                Dim val As Double = Double.Parse(match2_2.Groups(2).Value)
+                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(match2_2.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 right_DEEP.Add(New DEEP(pos, val))
             End If
 
@@ -384,16 +384,16 @@ Partial Public Class Cabinet
             Dim match2_2 As Match = Regex.Match(line, pattern2_2)
 
             If match1_1.Success Then
-                Dim x As Double = Double.Parse(match1_1.Groups(1).Value)
-                Dim y As Double = Double.Parse(match1_1.Groups(2).Value)
-                Dim z As Double = Double.Parse(match1_1.Groups(3).Value)
+                Dim x As Double = Double.Parse(match1_1.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(match1_1.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(match1_1.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim pt As New Point3d(x, y, z)
                 up_points.Add(pt)
 
             End If
             If match2_2.Success Then
-                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value)
-                Dim val As Double = Double.Parse(match2_2.Groups(2).Value)
+                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(match2_2.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 up_DEEP.Add(New DEEP(pos, val))
             End If
         Next
@@ -439,16 +439,16 @@ Partial Public Class Cabinet
             Dim match2_2 As Match = Regex.Match(line, pattern2_2)
 
             If match1_1.Success Then
-                Dim x As Double = Double.Parse(match1_1.Groups(1).Value)
-                Dim y As Double = Double.Parse(match1_1.Groups(2).Value)
-                Dim z As Double = Double.Parse(match1_1.Groups(3).Value)
+                Dim x As Double = Double.Parse(match1_1.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(match1_1.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(match1_1.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim pt As New Point3d(x, y, z)
                 lower_points.Add(pt)
 
             End If
             If match2_2.Success Then
-                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value)
-                Dim val As Double = Double.Parse(match2_2.Groups(2).Value)
+                Dim pos As Double = Double.Parse(match2_2.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(match2_2.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 lower_DEEP.Add(New DEEP(pos, val))
             End If
         Next
@@ -1121,7 +1121,7 @@ Partial Public Class Cabinet
                         V_S_minY_1_down = V_minY.Y + TBuckle2ONList_V(V_S_number_index) - Buckle2_kle_reserve
                         left_V_S_mean_right = V_minY.Y + TBuckle2ONList_V(V_S_number_index) + Buckle2WH + Buckle2_kle_reserve - (Buckle2_Width - Buckle2_Width_reserve)
 
-                        If left_V_S_minY_1_up > V_points(V_S).Y And V_S_minY_1_down < V_points(V_S - 1).Y Then
+                        If left_V_S_minY_1_up < V_points(V_S - 1).Y And V_S_minY_1_down > V_points(V_S).Y Then
                             If left_V_S_mean_right > V_points(V_S).Y And left_V_S_mean_right < V_points(V_S - 1).Y Then
 
                                 T_and2_VT.Add(V_S_number_index)
@@ -1368,7 +1368,7 @@ Partial Public Class Cabinet
                         lower_cut_mean_right = lower_minX.X + LoBuckle2ONList(up_I_TBuckle2_number_index) - Buckle2_kle_reserve - Buckle2WH + (Buckle2_Width - Buckle2_Width_reserve)
 
                         If up_I_TBuckle2_number_bottom_L < lower_points(up_I_TBuckle2_number).X And lower_cut_down > lower_points(up_I_TBuckle2_number - 1).X Then
-                            If lower_cut_mean_right < lower_points(up_I_TBuckle2_number).X Then
+                            If lower_cut_mean_right < lower_points(up_I_TBuckle2_number).X And lower_cut_mean_right > lower_points(up_I_TBuckle2_number - 1).X Then
                                 up_right.Add(up_I_TBuckle2_number_index)
                             End If
                         End If
@@ -1389,13 +1389,13 @@ Partial Public Class Cabinet
             End If
         Next
 
-        ' V_and2_UP and V_and2_LOWER need an index on both side edges of the vertical profile.
-        ' V_and2_T needs only the left edge plus both directions of the back profile.
+        ' V_and2_UP, V_and2_LOWER and V_and2_T need an index on both side edges of the vertical
+        ' profile, V_and2_T also on both directions of the back profile.
         Dim V_T_cut As List(Of Double) = V_T_left.Intersect(V_T_right).ToList()
         Dim V_side_cut As List(Of Double) = V_left.Intersect(V_right).ToList()
         V_and2_UP = V_side_cut.Intersect(UP_left).ToList()
         V_and2_LOWER = V_side_cut.Intersect(up_right).ToList()
-        V_and2_T = V_left.Intersect(V_T_cut).ToList()
+        V_and2_T = V_side_cut.Intersect(V_T_cut).ToList()
         Dim UP_in_cut As New List(Of Double) '创建位置点集列表
         Dim lower_in_cut As New List(Of Double) '创建位置点集列表
 
