@@ -69,14 +69,14 @@ Partial Public Class route_open
                     If TypeOf (ent) Is Polyline Or TypeOf (ent) Is Circle Then
                         If ent.ColorIndex = 3 Then
                             If TypeOf (ent) Is Polyline Then
-                                path = DirectCast(ent, Polyline)
+                                path = DirectCast(ent.Clone(), Polyline)
                             End If
                             '找到路径后，用最长的圆识别作为圆弧起点,但不影响过程
                             If TypeOf (ent) Is Circle Then
-                                cirs.Add(DirectCast(ent, Circle))
+                                cirs.Add(DirectCast(ent.Clone(), Circle))
                             End If
                         Else
-                            If TypeOf (ent) Is Polyline Then polys.Add(DirectCast(ent, Polyline))
+                            If TypeOf (ent) Is Polyline Then polys.Add(DirectCast(ent.Clone(), Polyline))
                         End If
                     End If
                     '线作为过渡方向示意线
@@ -84,9 +84,9 @@ Partial Public Class route_open
                         ' Lines in the CTcolor setting's colour go to linesCT; all other lines go
                         ' to linesOR.
                         If ent.ColorIndex = CTcolor Then
-                            linesCT.Add(DirectCast(ent, Line))
+                            linesCT.Add(DirectCast(ent.Clone(), Line))
                         Else
-                            linesOR.Add(DirectCast(ent, Line))
+                            linesOR.Add(DirectCast(ent.Clone(), Line))
                         End If
                     End If
                 Next
