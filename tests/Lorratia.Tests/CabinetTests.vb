@@ -119,15 +119,21 @@ Public Class CabinetTests
     ''' V's left face at y 600 to 618, and board V1 hanging under T1 from x 120 to 138, with the values bk
     ''' computes for them. Each board section has a round wire hole 6 across; V's section is 280 deep, so it
     ''' sits 10 in from the walls' (Page3 T centred). A board's first section segment is its top (T) or
-    ''' right (V) skin; the other skin unfolds back along the depth. V's right skin starts flange deep.
+    ''' right (V) skin; the other skin unfolds back along the depth. V's right skin starts flange deep. With
+    ''' buckle2, buckle 2 (the same buckle, KaWei2 5) joins them too.
     ''' </summary>
-    Private Shared Function Cabinet(db As Database, Optional rm As Boolean = False, Optional flange As Double = 0) As Cabinet
+    Private Shared Function Cabinet(db As Database, Optional rm As Boolean = False, Optional flange As Double = 0, Optional buckle2 As Boolean = False) As Cabinet
         Dim c = Prepared(db)
         c.F5Checkbox3 = rm
         c.LOWER_Buckle1Data = c.Buckle1Data.Select(Function(l) l.Select(Function(v) Tuple.Create(New Point2d(v.Item1.X, -v.Item1.Y), v.Item2)).ToList()).ToList()
         Save("transverse/Public/transverse.HDs", String.Join(Environment.NewLine, "X: 0, Y: 18, Z: 0", "X: 300, Y: 18, Z: 0", "X: 300, Y: 0, Z: 0", "X: 0, Y: 0, Z: 0", "shape: 0, x: 150, y: 6, w: 6, h: 6"))
         Save("Vertical/Public/Vertical.HDs", String.Join(Environment.NewLine, $"X: 18, Y: {flange}, Z: 0", "X: 18, Y: 280, Z: 0", "X: 0, Y: 280, Z: 0", "X: 0, Y: 0, Z: 0", "shape: 0, x: 100, y: 6, w: 6, h: 6"))
         c.Share_Buckle1()
+        If buckle2 Then
+            c.Buckle2B = 30 : c.Buckle2J = 80 : c.Buckle2WH = 10 : c.Buckle2_Width = 12 : c.Buckle2_Width_reserve = 2
+            c.Buckle2_kle_reserve = 0.5 : c.Buckle2_kong = 2 : c.KaWei2 = 5
+            c.Share_Buckle2()
+        End If
         c.left_kakoukong_up.Insert(0, 598) : c.left_kakoukong_lower.Insert(0, 580)
         c.up_kakoukong_left.Add(270) : c.up_kakoukong_right.Add(288)
         If rm Then
@@ -270,6 +276,13 @@ Public Class CabinetTests
         Assert.Equal(top, Row(db, V, V + 580, -362 + 2))
         ' T1's cross slots for V's bottom end, 100 further along the depth than with a full skin.
         Assert.Equal(top.Select(Function(x) x + 110), Row(db, T1, T1 + 620, -288 + 2))
+        ' Buckle 2 likewise.
+        db = NewDrawing()
+        c = Cabinet(db, flange:=100, buckle2:=True)
+        V = Starts(c)(2)
+        top = Row(db, V, V + 580, -7)
+        Assert.NotEmpty(top)
+        Assert.Equal(top, Row(db, V, V + 580, -362 + 5))
     End Sub
 
     <Fact>
