@@ -45,6 +45,7 @@ Public Class Form1
         Dim g As Graphics = Me.CreateGraphics() ' 获取当前窗体的 Graphics 对象
         Dim scaleX As Single = g.DpiX / 96     ' 水平缩放比例
         Dim scaleY As Single = g.DpiY / 96     ' 垂直缩放比例
+        g.Dispose()
 
         ' 2. 遍历控件集合
         For Each ctrl As Control In parentControl.Controls
