@@ -22,6 +22,7 @@ Public Class Form21
         Dim g As Graphics = Me.CreateGraphics()
         Dim dpiX As Single = g.DpiX / 96.0F
         Dim dpiY As Single = g.DpiY / 96.0F
+        g.Dispose()
 
         For Each control As System.Windows.Forms.Control In parentControl.Controls
             AddHandler parentControl.MouseClick, AddressOf Control_MouseClick
