@@ -268,9 +268,9 @@ Public Class Form2
             Dim pattern As String = "X: ([\d\.-]+), Y: ([\d\.-]+), Z: ([\d\.-]+)"
             Dim found As Match = Regex.Match(line, pattern)
             If found.Success Then
-                Dim x As Double = Double.Parse(found.Groups(1).Value)
-                Dim y As Double = Double.Parse(found.Groups(2).Value)
-                Dim z As Double = Double.Parse(found.Groups(3).Value)
+                Dim x As Double = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(found.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim pt As New Point3d(x, y, z)
                 left_points.Add(pt)
             End If
@@ -312,9 +312,9 @@ Public Class Form2
             Dim pattern As String = "X: ([\d\.-]+), Y: ([\d\.-]+), Z: ([\d\.-]+)"
             Dim found As Match = Regex.Match(line, pattern)
             If found.Success Then
-                Dim x As Double = Double.Parse(found.Groups(1).Value)
-                Dim y As Double = Double.Parse(found.Groups(2).Value)
-                Dim z As Double = Double.Parse(found.Groups(3).Value)
+                Dim x As Double = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(found.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim pt As New Point3d(x, y, z)
                 right_points.Add(pt)
             End If
@@ -353,9 +353,9 @@ Public Class Form2
             Dim pattern As String = "X: ([\d\.-]+), Y: ([\d\.-]+), Z: ([\d\.-]+)"
             Dim found As Match = Regex.Match(line, pattern)
             If found.Success Then
-                Dim x As Double = Double.Parse(found.Groups(1).Value)
-                Dim y As Double = Double.Parse(found.Groups(2).Value)
-                Dim z As Double = Double.Parse(found.Groups(3).Value)
+                Dim x As Double = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(found.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim pt As New Point3d(x, y, z)
                 up_points.Add(pt)
             End If
@@ -395,9 +395,9 @@ Public Class Form2
             Dim pattern As String = "X: ([\d\.-]+), Y: ([\d\.-]+), Z: ([\d\.-]+)"
             Dim found As Match = Regex.Match(line, pattern)
             If found.Success Then
-                Dim x As Double = Double.Parse(found.Groups(1).Value)
-                Dim y As Double = Double.Parse(found.Groups(2).Value)
-                Dim z As Double = Double.Parse(found.Groups(3).Value)
+                Dim x As Double = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim y As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim z As Double = Double.Parse(found.Groups(3).Value, System.Globalization.CultureInfo.InvariantCulture)
                 Dim pt As New Point3d(x, y, z)
                 lower_points.Add(pt)
             End If
@@ -440,8 +440,8 @@ Public Class Form2
             Dim found As Match = Regex.Match(line, pattern)
 
             If found.Success Then
-                Dim pos As Double = Double.Parse(found.Groups(1).Value)
-                Dim val As Double = Double.Parse(found.Groups(2).Value)
+                Dim pos As Double = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 deepValues.Add(New DEEP(pos, val))
             End If
         Next
@@ -487,8 +487,8 @@ Public Class Form2
             Dim found As Match = Regex.Match(line, pattern)
 
             If found.Success Then
-                Dim pos As Double = Double.Parse(found.Groups(1).Value)
-                Dim val As Double = Double.Parse(found.Groups(2).Value)
+                Dim pos As Double = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 deepValues.Add(New DEEP(pos, val))
             End If
         Next
@@ -532,8 +532,8 @@ Public Class Form2
             Dim found As Match = Regex.Match(line, pattern)
 
             If found.Success Then
-                Dim pos As Double = Double.Parse(found.Groups(1).Value)
-                Dim val As Double = Double.Parse(found.Groups(2).Value)
+                Dim pos As Double = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 deepValues.Add(New DEEP(pos, val))
             End If
         Next
@@ -576,8 +576,8 @@ Public Class Form2
             Dim pattern As String = "position: ([\d\.-]+), value: ([\d\.-]+)"
             Dim found As Match = Regex.Match(line, pattern)
             If found.Success Then
-                Dim pos As Double = Double.Parse(found.Groups(1).Value)
-                Dim val As Double = Double.Parse(found.Groups(2).Value)
+                Dim pos As Double = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 deepValues.Add(New DEEP(pos, val))
             End If
         Next
@@ -1086,8 +1086,8 @@ Public Class Form2
             Dim found As Match = Regex.Match(line, pattern)
 
             If found.Success Then
-                Dim pos As String = Double.Parse(found.Groups(1).Value)
-                Dim val As Double = Double.Parse(found.Groups(2).Value)
+                Dim pos As String = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 deepValues.Add(New DEEP(pos, val))
             End If
         Next
@@ -1163,8 +1163,8 @@ Public Class Form2
             Dim found As Match = Regex.Match(line, pattern)
 
             If found.Success Then
-                Dim pos As String = Double.Parse(found.Groups(1).Value)
-                Dim val As Double = Double.Parse(found.Groups(2).Value)
+                Dim pos As String = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 deepValues.Add(New DEEP(pos, val))
             End If
         Next
@@ -1236,8 +1236,8 @@ Public Class Form2
             Dim found As Match = Regex.Match(line, pattern)
 
             If found.Success Then
-                Dim pos As String = Double.Parse(found.Groups(1).Value)
-                Dim val As Double = Double.Parse(found.Groups(2).Value)
+                Dim pos As String = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 deepValues.Add(New DEEP(pos, val))
             End If
         Next
@@ -1315,8 +1315,8 @@ Public Class Form2
             Dim found As Match = Regex.Match(line, pattern)
 
             If found.Success Then
-                Dim pos As String = Double.Parse(found.Groups(1).Value)
-                Dim val As Double = Double.Parse(found.Groups(2).Value)
+                Dim pos As String = Double.Parse(found.Groups(1).Value, System.Globalization.CultureInfo.InvariantCulture)
+                Dim val As Double = Double.Parse(found.Groups(2).Value, System.Globalization.CultureInfo.InvariantCulture)
                 deepValues.Add(New DEEP(pos, val))
             End If
         Next
