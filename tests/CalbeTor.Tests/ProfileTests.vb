@@ -70,4 +70,22 @@ Public Class ProfileTests
         Assert.ThrowsAny(Of Exception)(Sub() Call New Save().lowerGetPolylinePoints())
         Assert.Equal(shipped, IO.File.ReadAllBytes(file))
     End Sub
+
+    <Fact>
+    Public Sub Form2_reads_a_depth_with_fractions_where_the_decimal_separator_is_a_comma()
+        Dim file = Path.Combine(Dir, "left", "Public", "left.HDs")
+        Dim was = Threading.Thread.CurrentThread.CurrentCulture
+        KeepFile(file, Sub()
+                           Dim lines = "X: 0, Y: 0, Z: 0" & Environment.NewLine & "X: 10, Y: 12.5, Z: 0" & Environment.NewLine
+                           IO.File.WriteAllText(file, String.Concat(Text.Encoding.UTF8.GetBytes(HDkey.EncryptString(lines)).Select(Function(b) b.ToString("X2"))))
+                           Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                           Try
+                               Using f As New Form2
+                                   Assert.Equal(12.5, CDbl(f.G_left()))
+                               End Using
+                           Finally
+                               Threading.Thread.CurrentThread.CurrentCulture = was
+                           End Try
+                       End Sub)
+    End Sub
 End Class
