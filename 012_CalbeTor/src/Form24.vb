@@ -296,7 +296,7 @@ Public Class GETvalue
         Return string1
     End Function
     ''' <summary>
-    ''' Missing or unparsable values give 0.0. Parsing follows the current culture's decimal
+    ''' Missing or unparsable values give 0.0. Parsing uses the invariant culture's decimal
     ''' separator.
     ''' </summary>
     Public Function GETdouble(ByVal path1 As String, ByVal path2 As String, ByVal name As String) As Double
@@ -308,7 +308,7 @@ Public Class GETvalue
             string1 = GETSETstring("/Setting/" + path1 + "/@" + name)
         End If
         Dim d As Double
-        If Double.TryParse(string1, d) Then
+        If Double.TryParse(string1, System.Globalization.NumberStyles.Float Or System.Globalization.NumberStyles.AllowThousands, System.Globalization.CultureInfo.InvariantCulture, d) Then
             Return d
         Else
             Return 0.0 ' 或者其他适当的默认值
