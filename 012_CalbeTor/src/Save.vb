@@ -332,13 +332,13 @@ Public Class Save
                 ' decimal separator follows machine settings.
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
+                    M1.AppendLine(FormattableString.Invariant($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}"))
                 Next
                 For Each deep1 In deepList
-                    M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
+                    M1.AppendLine(FormattableString.Invariant($"position: {deep1.position}, value: {deep1.value}"))
                 Next
                 For Each hole In WireHoles
-                    M1.AppendLine($"shape: {hole.shape}, x: {hole.X}, y: {hole.Y}, w: {hole.W}, h: {hole.H}")
+                    M1.AppendLine(FormattableString.Invariant($"shape: {hole.shape}, x: {hole.X}, y: {hole.Y}, w: {hole.W}, h: {hole.H}"))
                 Next
 
                 ' The encrypted text is stored as uppercase hex of its UTF-8 bytes, two characters
@@ -587,13 +587,13 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
+                    M1.AppendLine(FormattableString.Invariant($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}"))
                 Next
                 For Each deep1 In deepList
-                    M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
+                    M1.AppendLine(FormattableString.Invariant($"position: {deep1.position}, value: {deep1.value}"))
                 Next
                 For Each hole In WireHoles
-                    M1.AppendLine($"shape: {hole.shape}, x: {hole.X}, y: {hole.Y}, w: {hole.W}, h: {hole.H}")
+                    M1.AppendLine(FormattableString.Invariant($"shape: {hole.shape}, x: {hole.X}, y: {hole.Y}, w: {hole.W}, h: {hole.H}"))
                 Next
 
                 Dim encryptedData As String = HDkey.EncryptString(M1.ToString()) '加密
@@ -790,10 +790,10 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
+                    M1.AppendLine(FormattableString.Invariant($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}"))
                 Next
                 For Each deep1 In deepList
-                    M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
+                    M1.AppendLine(FormattableString.Invariant($"position: {deep1.position}, value: {deep1.value}"))
                 Next
 
                 Dim encryptedData As String = HDkey.EncryptString(M1.ToString()) '加密
@@ -972,10 +972,10 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
+                    M1.AppendLine(FormattableString.Invariant($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}"))
                 Next
                 For Each deep1 In deepList
-                    M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
+                    M1.AppendLine(FormattableString.Invariant($"position: {deep1.position}, value: {deep1.value}"))
                 Next
 
                 Dim encryptedData As String = HDkey.EncryptString(M1.ToString()) '加密
@@ -1160,10 +1160,10 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsY_1
-                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
+                    M1.AppendLine(FormattableString.Invariant($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}"))
                 Next
                 For Each deep1 In deepList
-                    M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
+                    M1.AppendLine(FormattableString.Invariant($"position: {deep1.position}, value: {deep1.value}"))
                 Next
 
                 Dim encryptedData As String = HDkey.EncryptString(M1.ToString()) '加密
@@ -1342,10 +1342,10 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsY_1
-                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
+                    M1.AppendLine(FormattableString.Invariant($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}"))
                 Next
                 For Each deep1 In deepList
-                    M1.AppendLine($"position: {deep1.position}, value: {deep1.value}")
+                    M1.AppendLine(FormattableString.Invariant($"position: {deep1.position}, value: {deep1.value}"))
                 Next
 
                 Dim encryptedData As String = HDkey.EncryptString(M1.ToString()) '加密
@@ -1511,7 +1511,7 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
-                    M1.AppendLine($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}")
+                    M1.AppendLine(FormattableString.Invariant($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}"))
                 Next
 
                 Dim encryptedData As String = HDkey.EncryptString(M1.ToString()) '加密
