@@ -1095,10 +1095,10 @@ Public Class Form2
         For Each pt In pointsList1
             ' The read pattern accepts only digits, '.' and '-'. A value written with a comma
             ' decimal separator will not match on the next read, and that line is dropped.
-            sb.AppendLine($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}")
+            sb.AppendLine(FormattableString.Invariant($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}"))
         Next
         For Each depth In deepValues
-            sb.AppendLine($"position: {depth.position}, value: {depth.value}")
+            sb.AppendLine(FormattableString.Invariant($"position: {depth.position}, value: {depth.value}"))
         Next
         ' Stored format: the encrypted text's UTF-8 bytes as uppercase hex, two characters per
         ' byte, which is what the readers decode.
@@ -1170,10 +1170,10 @@ Public Class Form2
         Next
         Dim sb As New System.Text.StringBuilder()
         For Each pt In pointsList
-            sb.AppendLine($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}")
+            sb.AppendLine(FormattableString.Invariant($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}"))
         Next
         For Each depth In deepValues
-            sb.AppendLine($"position: {depth.position}, value: {depth.value}")
+            sb.AppendLine(FormattableString.Invariant($"position: {depth.position}, value: {depth.value}"))
         Next
         Dim encryptedData As String = HDkey.EncryptString(sb.ToString())
         Dim bytes As Byte() = Encoding.UTF8.GetBytes(encryptedData)
@@ -1243,10 +1243,10 @@ Public Class Form2
         Next
         Dim sb As New System.Text.StringBuilder()
         For Each pt In pointsList
-            sb.AppendLine($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}")
+            sb.AppendLine(FormattableString.Invariant($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}"))
         Next
         For Each depth In deepValues
-            sb.AppendLine($"position: {depth.position}, value: {depth.value}")
+            sb.AppendLine(FormattableString.Invariant($"position: {depth.position}, value: {depth.value}"))
         Next
         Dim encryptedData As String = HDkey.EncryptString(sb.ToString())
         Dim bytes As Byte() = Encoding.UTF8.GetBytes(encryptedData)
@@ -1322,10 +1322,10 @@ Public Class Form2
         Next
         Dim sb As New System.Text.StringBuilder()
         For Each pt In pointsList1
-            sb.AppendLine($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}")
+            sb.AppendLine(FormattableString.Invariant($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}"))
         Next
         For Each depth In deepValues
-            sb.AppendLine($"position: {depth.position}, value: {depth.value}")
+            sb.AppendLine(FormattableString.Invariant($"position: {depth.position}, value: {depth.value}"))
         Next
         Dim encryptedData As String = HDkey.EncryptString(sb.ToString())
         Dim bytes As Byte() = Encoding.UTF8.GetBytes(encryptedData)
