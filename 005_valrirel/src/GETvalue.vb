@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.IO.Path
 Imports System.Reflection
 Imports System.Xml
+Imports System.Globalization
 
 Public Class GETvalue
     Public Function GETBoolean(ByVal path1 As String, ByVal path2 As String, ByVal name As String) As Boolean
@@ -33,8 +34,8 @@ Public Class GETvalue
         If path2 <> "" Then value = GETSETstring("/Setting/" & path1 & "/" & path2 & "/@" & name)
         If path2 = "" Then value = GETSETstring("/Setting/" & path1 & "/@" & name)
         Dim dgrdhgh As Double
-        ' Parses with the current culture. Missing or unparseable values give 0.
-        If Double.TryParse(value, dgrdhgh) Then
+        ' Parses with the invariant culture. Missing or unparseable values give 0.
+        If Double.TryParse(value, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, dgrdhgh) Then
             Return dgrdhgh
         Else
             Return 0
