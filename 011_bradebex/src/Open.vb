@@ -226,7 +226,7 @@ Public Class Open
                                 bendLine.Layer = SM.layerName3
                             End If
                         Else
-                            ' For any ccType, an empty DPlayerName1 falls back to the turn layers.
+                            ' An empty DP layer name for the ccType falls back to the turn layers.
                             Select Case ccType
                                 Case 1
                                     If SM.DPlayerName1 = "" Then
@@ -241,7 +241,7 @@ Public Class Open
                                         bendLine.ColorIndex = SM.DPColor1
                                     End If
                                 Case 2
-                                    If SM.DPlayerName1 = "" Then
+                                    If SM.DPlayerName2 = "" Then
                                         If turn = "左折" Then
                                             bendLine.Layer = SM.layerName2
                                         End If
@@ -253,7 +253,7 @@ Public Class Open
                                         bendLine.ColorIndex = SM.DPColor2
                                     End If
                                 Case 3
-                                    If SM.DPlayerName1 = "" Then
+                                    If SM.DPlayerName3 = "" Then
                                         If turn = "左折" Then
                                             bendLine.Layer = SM.layerName2
                                         End If
