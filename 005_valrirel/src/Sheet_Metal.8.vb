@@ -731,7 +731,8 @@ Partial Public Class Sheet_Metal
                 bulge = original.GetBulgeAt(i - 1)
             End If
 
-            reversed.AddVertexAt(reversed.NumberOfVertices, point, -bulge, original.GetStartWidthAt(i), original.GetEndWidthAt(i))
+            Dim seg As Integer = If(i = 0, vertexCount - 1, i - 1)
+            reversed.AddVertexAt(reversed.NumberOfVertices, point, -bulge, original.GetEndWidthAt(seg), original.GetStartWidthAt(seg))
         Next
 
         ' 如果原始多段线是闭合的，设置新段线也是闭合的
