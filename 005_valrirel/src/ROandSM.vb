@@ -252,6 +252,9 @@ Public Class ROandSM
 
                         Dim startPoint As Point3d = NEWPOLY_PL.GetPoint3dAt(I + 1)
                         Dim endpoint3 As Point3d = NEWPOLY_PL.GetPoint3dAt(I + 2)
+                        For Each offObj As DBObject In NEWPOLY
+                            offObj.Dispose()
+                        Next
                         Dim startAngle As Double = Math.Atan2(startPoint.Y - ArcSegment.Center.Y, startPoint.X - ArcSegment.Center.X)
                         Dim endAngle As Double = Math.Atan2(endpoint3.Y - ArcSegment.Center.Y, endpoint3.X - ArcSegment.Center.X)
 
@@ -330,9 +333,8 @@ Public Class ROandSM
                                     lowpolyline2.Layer = SM.layerName3
                                 End If
                             Else
-                                ' The emptiness test always reads DPlayerName1, so an empty
-                                ' DPlayerName1 sends all three CTblue2 codes back to the
-                                ' left/right bend layers.
+                                ' An empty DP layer name for the CTblue2 code sends it back to
+                                ' the left/right bend layers.
                                 Select Case CTblue2
                                     Case 1
                                         If (SM.DPlayerName1 = "") Then
@@ -346,7 +348,7 @@ Public Class ROandSM
                                             lowpolyline2.Layer = SM.DPlayerName1
                                         End If
                                     Case 2
-                                        If (SM.DPlayerName1 = "") Then
+                                        If (SM.DPlayerName2 = "") Then
                                             If Lastcornercut3 = "左折" Then
                                                 lowpolyline2.Layer = SM.layerName2
                                             End If
@@ -357,7 +359,7 @@ Public Class ROandSM
                                             lowpolyline2.Layer = SM.DPlayerName2
                                         End If
                                     Case 3
-                                        If (SM.DPlayerName1 = "") Then
+                                        If (SM.DPlayerName3 = "") Then
                                             If Lastcornercut3 = "左折" Then
                                                 lowpolyline2.Layer = SM.layerName2
                                             End If
@@ -1621,13 +1623,14 @@ Public Class ROandSM
         Dim k As Double
 
         ' Horizontal and vertical lines would give a slope of 0 or infinity. For them the start
-        ' point is moved straight by yOffset.
+        ' point, or for a vertical line the chosen end, is moved straight by yOffset.
         If Math.Abs(endPoint.Y - startPoint.Y) < 0.000001 Then
             Return New Point3d(startPoint.X, startPoint.Y + yOffset, startPoint.Z)
         End If
 
         If Math.Abs(endPoint.X - startPoint.X) < 0.000001 Then
-            Return New Point3d(startPoint.X, startPoint.Y + yOffset, startPoint.Z)
+            Dim vBase As Point3d = If(STandEN = 2, endPoint, startPoint)
+            Return New Point3d(vBase.X, vBase.Y + yOffset, vBase.Z)
         End If
         ' k is the slope. The new X is found by walking dy / k along the line from the chosen end.
         k = (endPoint.Y - startPoint.Y) / (endPoint.X - startPoint.X)
