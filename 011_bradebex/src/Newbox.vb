@@ -104,14 +104,14 @@ Partial Public Class Newbox
                             ' are ignored. If several tables are selected, the last one read wins.
                             Dim Ent As Entity = TryCast(Trans.GetObject(objID, OpenMode.ForRead), Entity)
                             If (TypeOf (Ent) Is Polyline) Then
-                                Polyline2.Add(Ent)
+                                Polyline2.Add(Ent.Clone())
                             Else
                                 If (TypeOf (Ent) Is Line) Then
-                                    Deepen.Add(Ent)
+                                    Deepen.Add(Ent.Clone())
                                 End If
                             End If
                             If (TypeOf (Ent) Is Table) Then
-                                table1 = Ent
+                                table1 = Ent.Clone()
                             End If
                         Next
                         Trans.Commit()
