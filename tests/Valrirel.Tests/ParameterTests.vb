@@ -41,6 +41,21 @@ Public Class ParameterTests
     End Sub
 
     <Fact>
+    Public Sub parameter_reads_decimal_settings_the_same_under_a_comma_culture()
+        Dim was = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            NewDrawing()
+            Dim sm As New Sheet_Metal
+            WithSettings(Defaults(), Sub() sm.parameter())
+            ' setting.xml's 0.5, 0.33 and 0.85, not 5, 33 and 85.
+            Assert.Equal({0.5, 0.33, 0.85}, {sm.paoyu, sm.value_K, sm.NOpc_TH})
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = was
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GETvalue_takes_only_1_as_true_and_gives_0_for_a_number_it_cannot_read()
         Dim xml = <Setting><Page9 A="1" B="true" C="12.5" D="abc"/></Setting>
         Dim gt As New GETvalue
