@@ -6,7 +6,7 @@ Imports bradebex
 Public Class NewboxTests
     ''' <summary>Two cross-sections of a tray with lips, 1 thick: across (200 wide) and along (100 long), crossing at their bases.
     ''' Each is a red outer face and its back face; a groove line in the first groove colour (Page6/Deepen/@Deepen1, 1) marks the lip bend at 200,30.</summary>
-    Private Shared Function Sections(db As Database) As String
+    Private Shared Function Sections(db As Database, Optional grooveColor As Short = 1) As String
         Dim outer1 = Poly(False, 10, 30, 0, 30, 0, 0, 200, 0, 200, 30, 190, 30)
         Dim back1 = Poly(False, 10, 29, 1, 29, 1, 1, 199, 1, 199, 29, 190, 29)
         Dim outer2 = Poly(False, 130, -50, 100, -50, 100, 50, 130, 50)
@@ -14,7 +14,7 @@ Public Class NewboxTests
         outer1.ColorIndex = 1
         outer2.ColorIndex = 1
         Dim groove As New Line(New Point3d(200, 30, 0), New Point3d(199, 29, 0))
-        groove.ColorIndex = 1
+        groove.ColorIndex = grooveColor
         Return Add(db, outer1, back1, outer2, back2, groove)
     End Function
 
@@ -48,6 +48,16 @@ Public Class NewboxTests
         Assert.Equal(nb.SM.layerName1, lines.Single(Function(l) l.StartPoint.Y = 79 AndAlso l.EndPoint.Y = 79).Layer)
         Assert.Equal(nb.SM.layerName1, lines.Single(Function(l) l.StartPoint.Y = -79 AndAlso l.EndPoint.Y = -79).Layer)
         Assert.Equal(8, All(Of RotatedDimension)(db).Count)
+    End Sub
+
+    <Fact>
+    Public Sub JMN_draws_a_groove_of_the_second_kind_on_its_own_DP_layer()
+        Dim db = NewDrawing()
+        Autodesk.AutoCAD.StandIn.Host.Feed(Sections(db, 2), "500,0")
+        Dim xml = Defaults(<Page26 Slot="0" Slotvalue="0" JTSlot="0" Aid_H="0" Aid_V="0" ErrMG="0" PCLP="0"/>)
+        xml.<Page6>.<Deepen>.@Layer1 = ""
+        WithSettings(xml, AddressOf New Newbox().BoxstartRun)
+        Assert.Contains("加深刀2", All(Of Line)(db).Select(Function(l) l.Layer))
     End Sub
 
     ''' <summary>The tray of Sections with its four base corners rounded (outer radius 10, back radius 9), so each side begins with an arc.</summary>
