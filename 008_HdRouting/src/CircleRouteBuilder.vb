@@ -477,7 +477,7 @@ Public Class CircleRouteBuilder
     ''' scaled welding sketch and a frame, and returns the frame's right edge in MAx_X.
     ''' </summary>
     Private Sub open(polyPT As obmelia.PrileNor.PolyPT, ARCro As Arc, StartPoint As Point3d, RO As route_open, CMline As List(Of Line), includedAngle As Double, ByRef MAx_X As Double)
-        Dim VALRIREL As New dalbeno.LengthHelpers.ArcCenterHelper
+        Dim hdf As New dalbeno.LengthHelpers.ArcCenterHelper
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
@@ -547,7 +547,7 @@ Public Class CircleRouteBuilder
                     If bulg2 <> 0 Then
                         RT = endpt
                     End If
-                    Dim thickLine As Double = VALRIREL.lineL(New Line(LT, RT))
+                    Dim thickLine As Double = hdf.lineL(New Line(LT, RT))
                     ' Ends with equal radii, within 0.01, mean the segment runs parallel to the
                     ' axis, so it unrolls to a rectangle as long as the arc. Arcs of 5 or less
                     ' take the sector branch instead.
@@ -899,7 +899,7 @@ Public Class CircleRouteBuilder
     ''' full circumference, and a segment at 0° or 180° is drawn as two concentric circles.
     ''' </summary>
     Private Sub open_1(polyPT As obmelia.PrileNor.PolyPT, Cirro As Circle, StartPoint As Point3d, RO As route_open, CMline As List(Of Line), includedAngle As Double, ByRef MAx_X As Double)
-        Dim VALRIREL As New dalbeno.LengthHelpers.ArcCenterHelper
+        Dim hdf As New dalbeno.LengthHelpers.ArcCenterHelper
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
@@ -954,7 +954,7 @@ Public Class CircleRouteBuilder
                     If bulg2 <> 0 Then
                         RT = endpt
                     End If
-                    Dim thickLine As Double = VALRIREL.lineL(New Line(LT, RT))
+                    Dim thickLine As Double = hdf.lineL(New Line(LT, RT))
                     ' Equal end radii give a strip as long as the full circumference.
                     If Math.Abs(leftarc.Radius - rightarc.Radius) < 0.01 And leftarc.Circumference > 5 Then
                         If bulg2 <> 0 And RO.InHoleBend = True Then
