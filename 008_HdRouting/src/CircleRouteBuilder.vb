@@ -460,7 +460,7 @@ Public Class CircleRouteBuilder
         Dim totalParam As Double = arc.EndParam - startParam
         ' 从圆弧获取点并将其添加到多段线上
         For i As Integer = 0 To segmentCount
-            Dim fraction As Double = CDbl(i) / segmentCount ' 确保结果为Double
+            Dim fraction As Double = i / segmentCount
             Dim paramValue As Double = startParam + totalParam * fraction
             Dim pointOnArc As Point3d = arc.GetPointAtParameter(paramValue)
             Dim transformedPoint As Point3d = pointOnArc.TransformBy(matrix)
