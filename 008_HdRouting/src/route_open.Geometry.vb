@@ -346,9 +346,7 @@ Public Class route_open
     ''' 180.
     ''' </summary>
     Public Function GETAngle(ByVal pt1 As Point3d, ByVal pt2 As Point3d) As Double
-        Dim Sa As Double = pt2.X - pt1.X
-        Dim sb As Double = Math.Atan2(pt2.Y - pt1.Y, Sa) * 180.0 / Math.PI
-        Return sb
+        Return Math.Atan2(pt2.Y - pt1.Y, pt2.X - pt1.X) * 180.0 / Math.PI
     End Function
 
     ''' <summary>
