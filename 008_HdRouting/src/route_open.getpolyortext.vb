@@ -18,7 +18,7 @@ Partial Public Class route_open
         Sheet_Metal.parameter()
         Dim ROcase As String = ValueReader.GETstring("Page18", "", "Tal")
         ' "1" selects InRoute and "2" selects OutRo. Any other value leaves both False.
-        If ROcase = CStr(1) Then InRoute = True Else If ROcase = CStr(2) Then OutRo = True
+        If ROcase = "1" Then InRoute = True Else If ROcase = "2" Then OutRo = True
         CIRbend = ValueReader.GETBoolean("Page18", "", "CIRbend")
         CIRbend_Section = ValueReader.GETdouble("Page18", "", "CIRbend_Section")
 
