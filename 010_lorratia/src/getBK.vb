@@ -68,7 +68,7 @@ Public Class GetBK
 
 
     Function GETbox(poly As Polyline, ByRef Pmax As Point3d, ByRef Pmin As Point3d)
-        Dim lastXPoint As Point3d = poly.GetPoint3dAt(0)
+        Dim maxXPoint As Point3d = poly.GetPoint3dAt(0)
         Dim minXPoint As Point3d = poly.GetPoint3dAt(0)
         Dim maxYPoint As Point3d = poly.GetPoint3dAt(0)
         Dim minYPoint As Point3d = poly.GetPoint3dAt(0)
@@ -76,8 +76,8 @@ Public Class GetBK
         ' 遍历顶点以找到最大和最小的X和Y点
         For i As Integer = 0 To poly.NumberOfVertices - 1
             Dim point As Point3d = poly.GetPoint3dAt(i)
-            If point.X > lastXPoint.X Then
-                lastXPoint = point
+            If point.X > maxXPoint.X Then
+                maxXPoint = point
             End If
             If point.X < minXPoint.X Then
                 minXPoint = point
@@ -89,7 +89,7 @@ Public Class GetBK
                 minYPoint = point
             End If
         Next
-        Pmax = New Point3d(lastXPoint.X, maxYPoint.Y, 0)
+        Pmax = New Point3d(maxXPoint.X, maxYPoint.Y, 0)
         Pmin = New Point3d(minXPoint.X, minYPoint.Y, 0)
     End Function
 
