@@ -481,12 +481,12 @@ Partial Public Class Cabinet
                 Form.Cir1.Progress = 100 - polylines2.Count - (100 - polylines2.Count) / 6
                 System.Windows.Forms.Application.DoEvents()
 
-                ' Transverse panels go 1000 right of maxBOX1. Vertical panels are placed a further
-                ' 1000 plus maxheight above the transverse row.
-                Dim transversestart As Point3d = New Point3d(maxBOX1 + 1000, leftstartPoint.Y - height1 + maxwidth, 0)
+                ' Transverse panels go PanelGap right of maxBOX1. Vertical panels are placed a
+                ' further PanelGap plus maxheight above the transverse row.
+                Dim transversestart As Point3d = New Point3d(maxBOX1 + PanelGap, leftstartPoint.Y - height1 + maxwidth, 0)
                 transversestartPoint = transversestart
 
-                Dim Verticalstart As Point3d = New Point3d(maxBOX1 + 1000, leftstartPoint.Y - height1 + maxwidth + 1000 + maxheight, 0)
+                Dim Verticalstart As Point3d = New Point3d(maxBOX1 + PanelGap, leftstartPoint.Y - height1 + maxwidth + PanelGap + maxheight, 0)
                 VerticalstartPoint = Verticalstart
                 Form.Cir1.Progress = 100 - polylines2.Count - 1
                 System.Windows.Forms.Application.DoEvents()
