@@ -180,8 +180,7 @@ Partial Public Class Cabinet
                 If centerpoint.Status <> PromptStatus.OK Then Return
                 Dim centerpoint1 As Point3d = centerpoint.Value
                 ' The frame panels start half the outer height above the picked point.
-                Dim leftstart As Point3d = New Point3d(centerpoint1.X, centerpoint1.Y + height1 / 2, centerpoint1.Z)
-                leftstartPoint = leftstart
+                leftstartPoint = New Point3d(centerpoint1.X, centerpoint1.Y + height1 / 2, centerpoint1.Z)
                 Form = New ProForm1()
                 Form.Show()
                 ' The progress steps run as 100 - n - (100 - n) / 6 * k. Example: 10 boards give 0
@@ -483,11 +482,9 @@ Partial Public Class Cabinet
 
                 ' Transverse panels go PanelGap right of maxBOX1. Vertical panels are placed a
                 ' further PanelGap plus maxheight above the transverse row.
-                Dim transversestart As Point3d = New Point3d(maxBOX1 + PanelGap, leftstartPoint.Y - height1 + maxwidth, 0)
-                transversestartPoint = transversestart
+                transversestartPoint = New Point3d(maxBOX1 + PanelGap, leftstartPoint.Y - height1 + maxwidth, 0)
 
-                Dim Verticalstart As Point3d = New Point3d(maxBOX1 + PanelGap, leftstartPoint.Y - height1 + maxwidth + PanelGap + maxheight, 0)
-                VerticalstartPoint = Verticalstart
+                VerticalstartPoint = New Point3d(maxBOX1 + PanelGap, leftstartPoint.Y - height1 + maxwidth + PanelGap + maxheight, 0)
                 Form.Cir1.Progress = 100 - polylines2.Count - 1
                 System.Windows.Forms.Application.DoEvents()
                 For Each poly As Polyline In polylines2
