@@ -1159,9 +1159,8 @@ Partial Public Class Cabinet
             ' On the transverse outline, segments where X falls go into y1 and segments where X
             ' rises go into y2. The test uses the start positions (IN list) measured from
             ' T_startX, with no AA offset.
-            Dim AP4 As Double = T_points(i).X
             'up
-            If AP4 < T_points(i - 1).X Then
+            If T_points(i).X < T_points(i - 1).X Then
                 T30 = T_points(i - 1).X
                 For it1 As Integer = 0 To TBuckle1INList.Count - 1
                     '正向,原点在左面，所以把Y加上去
@@ -1219,9 +1218,8 @@ Partial Public Class Cabinet
             Dim V13 As Double
 
 
-            Dim AQ3 As Double = V_points(i).Y
             '1
-            If AQ3 < V_points(i - 1).Y Then
+            If V_points(i).Y < V_points(i - 1).Y Then
                 ' Transverse slots already projected into the vertical frame are tested against
                 ' the vertical outline, measured from V_minY.Y. Falling-Y segments go into x1 and
                 ' rising-Y segments into x2.
@@ -1324,9 +1322,8 @@ Partial Public Class Cabinet
             Dim T31 As Double
             Dim T33 As Double
 
-            Dim AP4 As Double = V_points(i).Y
             '正向
-            If AP4 < V_points(i - 1).Y Then
+            If V_points(i).Y < V_points(i - 1).Y Then
                 T31 = V_points(i - 1).Y
                 For it1 As Integer = 0 To VBuckle1INList.Count - 1
                     If Buckle1J_direction = False Then
@@ -1382,8 +1379,7 @@ Partial Public Class Cabinet
             Dim JABP3 = T_points(i - 1).Y
             Dim JABP4 = Math.Sqrt(JABP2 + Math.Pow(JABP3 - T_points(i).Y, 2))
 
-            Dim ALL As Double = T_points(i).X
-            If ALL < T_points(i - 1).X Then
+            If T_points(i).X < T_points(i - 1).X Then
                 For iV1 = 0 To VBuckle1ONList_T.Count - 1
                     '正向
 
@@ -1563,8 +1559,7 @@ Partial Public Class Cabinet
 
             ' Upper start positions are measured from up_startX and tested on falling-X segments
             ' only.
-            Dim ABA1 As Double = up_points(i).X
-            If ABA1 < up_points(i - 1).X Then
+            If up_points(i).X < up_points(i - 1).X Then
                 Up31 = up_points(i - 1).X
                 For iAP1 = 0 To UPBuckle1INList.Count - 1
                     '正向
