@@ -96,7 +96,7 @@ Partial Public Class Cabinet
     ''' </summary>
     Function ComputeLeftEdgeOffset() As Double
 
-        Dim rightDEED As Double = 0.0
+        Dim leftDEED As Double = 0.0
         Dim PCcha As Double
         Dim result As Double
         Dim Pcvalue As Double
@@ -196,15 +196,15 @@ Partial Public Class Cabinet
             ' The walk stops at the first segment lying on the minimum-X line, and the sum built
             ' so far is returned. If no segment lies on that line, the result stays 0.
             If left_points(i).X = left_minX.X And left_points(i - 1).X = left_minX.X Then
-                result = rightDEED
+                result = leftDEED
                 Exit For
             End If
             If (left_points(i - 1).X - left_points(i).X > 0) Then
-                rightDEED = rightDEED - (Pcvalue + PCcha)
+                leftDEED = leftDEED - (Pcvalue + PCcha)
             End If
 
             If (left_points(i - 1).X - left_points(i).X < 0) Then
-                rightDEED = rightDEED + (Pcvalue + PCcha)
+                leftDEED = leftDEED + (Pcvalue + PCcha)
             End If
 
             ' PCcha now takes this vertex's bend offset for use on the next segment. Each segment
@@ -240,7 +240,7 @@ Partial Public Class Cabinet
 
     '右边
     Function right() As Double
-        Dim leftDEED As Double = 0.0
+        Dim rightDEED As Double = 0.0
         Dim PCcha As Double
         Dim Pcvalue As Double
         Dim result As Double
@@ -308,14 +308,14 @@ Partial Public Class Cabinet
                 End If
             End If
             If right_points(i).X = right_maxX.X And right_points(i - 1).X = right_maxX.X Then
-                result = leftDEED
+                result = rightDEED
                 Exit For
             End If
             If (right_points(i - 1).X - right_points(i).X > 0) Then
-                leftDEED = leftDEED + (PCcha + Pcvalue)
+                rightDEED = rightDEED + (PCcha + Pcvalue)
             End If
             If (right_points(i - 1).X - right_points(i).X < 0) Then
-                leftDEED = leftDEED - (PCcha + Pcvalue)
+                rightDEED = rightDEED - (PCcha + Pcvalue)
             End If
 
             ' This mirrors the left side with the roles swapped. Here PCcha holds the bend at the
@@ -344,7 +344,7 @@ Partial Public Class Cabinet
     End Function
     '下边
     Function lower() As Double
-        Dim leftDEED As Double = 0.0
+        Dim lowerDEED As Double = 0.0
         Dim PCcha As Double
         Dim result As Double
         Dim Pcvalue As Double
@@ -415,18 +415,18 @@ Partial Public Class Cabinet
             End If
 
             If lower_points(i).Y = lower_minY.Y And lower_points(i - 1).Y = lower_minY.Y Then
-                result = leftDEED
+                result = lowerDEED
                 Exit For
             End If
 
             ' Only vertical moves larger than valueRCha change the sum. Rises add and drops
             ' subtract, and smaller Y changes add nothing.
             If (lower_points(i).Y - lower_points(i - 1).Y > valueRCha) Then
-                leftDEED = leftDEED + (Pcvalue + PCcha)
+                lowerDEED = lowerDEED + (Pcvalue + PCcha)
             End If
 
             If (lower_points(i - 1).Y - lower_points(i).Y > valueRCha) Then
-                leftDEED = leftDEED - (Pcvalue + PCcha)
+                lowerDEED = lowerDEED - (Pcvalue + PCcha)
             End If
 
             PCcha = 0
@@ -455,7 +455,7 @@ Partial Public Class Cabinet
     End Function
     '上边
     Function ComputeUpperEdgeOffset() As Double
-        Dim leftDEED As Double = 0.0
+        Dim upDEED As Double = 0.0
         Dim PCcha As Double
         Dim result As Double
         Dim Pcvalue As Double
@@ -524,18 +524,18 @@ Partial Public Class Cabinet
             End If
 
             If up_points(i).Y = up_maxY.Y And up_points(i - 1).Y = up_maxY.Y Then
-                result = leftDEED
+                result = upDEED
                 Exit For
             End If
 
             ' This uses the same valueRCha threshold as the lower side, and the walk stops at the
             ' first segment lying on the top Y line.
             If (up_points(i).Y - up_points(i - 1).Y > valueRCha) Then
-                leftDEED = leftDEED + (Pcvalue + PCcha)
+                upDEED = upDEED + (Pcvalue + PCcha)
             End If
 
             If (up_points(i - 1).Y - up_points(i).Y > valueRCha) Then
-                leftDEED = leftDEED - (Pcvalue + PCcha)
+                upDEED = upDEED - (Pcvalue + PCcha)
             End If
 
             PCcha = 0
