@@ -513,7 +513,7 @@ Partial Public Class Newbox
     ''' point on a shared vertex uses the lower-index segment. A segment that is neither horizontal
     ''' nor vertical within 0.01 sets nothing.
     ''' </summary>
-    Private Function fun1(ByVal outside1 As Polyline, ByVal outside2 As Polyline, ByRef poly1_direction As String, ByRef poly2_direction As String, ByRef outside_point As Point3d, ByRef poly1_length As Double, ByRef poly2_length As Double,
+    Private Function getdirection(ByVal outside1 As Polyline, ByVal outside2 As Polyline, ByRef poly1_direction As String, ByRef poly2_direction As String, ByRef outside_point As Point3d, ByRef poly1_length As Double, ByRef poly2_length As Double,
                     ByRef poly1_startpoint As Integer, ByRef poly2_startpoint As Integer, ByRef fan As Boolean)
         For i As Integer = 0 To outside1.NumberOfVertices - 2
             Dim vertex1 As Point3d = outside1.GetPoint3dAt(i)

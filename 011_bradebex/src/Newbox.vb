@@ -262,7 +262,7 @@ Partial Public Class Newbox
             Dim poly1_startpoint, poly2_qdpoint As Integer
             Dim updown As Boolean 'updown 开口实体在 0-1点（True）,1-2(False)
             updown = False
-            fun1(outsidepoly1, outsidepoly2, poly1_dirction, poly2_dirction, linksig1, poly1_length, poly2_length, poly1_startpoint, poly2_qdpoint, updown) 'poly1_length, poly2_length,   poly1_startpoint, poly2_qdpoint为下读入数据
+            getdirection(outsidepoly1, outsidepoly2, poly1_dirction, poly2_dirction, linksig1, poly1_length, poly2_length, poly1_startpoint, poly2_qdpoint, updown) 'poly1_length, poly2_length,   poly1_startpoint, poly2_qdpoint为下读入数据
             ' In VB, comparing a String to Nothing is also true for an empty string.
             If poly1_dirction = Nothing Or poly2_dirction = Nothing Then
                 ED.WriteMessage("图形不合理，请重新绘制")
