@@ -37,7 +37,7 @@ Partial Public Class Newbox
         Dim RP_bottom As Double
 
         ' Everything below that reads the p1_*, p2_* or RP_* values reads them after this call.
-        fun2(poly1_Startpt, poly2_Startpt, TWpoly1, TWpoly_RP1, poly1_Dir, poly2_Dir, p1_left, p1_right, p2_top, p2_bottom, RP_left, RP_right, RP_top, RP_bottom, Quadrant)
+        getzhedao(poly1_Startpt, poly2_Startpt, TWpoly1, TWpoly_RP1, poly1_Dir, poly2_Dir, p1_left, p1_right, p2_top, p2_bottom, RP_left, RP_right, RP_top, RP_bottom, Quadrant)
 
         ' Rounding keeps one more decimal than SM.Precision, e.g. Precision 2 turns 1.23456 into
         ' 1.235. It happens before AllStpt, the extents and every edge are built, so all of them

@@ -7,7 +7,7 @@ Imports Microsoft.Win32
 Imports Autodesk.AutoCAD.Geometry
 
 Partial Public Class Newbox
-    Private Function fun2(ByVal poly1_startpoint As Integer, ByVal poly2_startpoint As Integer, ByVal TWpoly As TWpoly, ByVal TWpoly_RP As TWpoly, ByVal poly1_direction As String, ByVal poly2_direction As String, ByRef left_zhedao As Integer, ByRef right_zhedao As Integer, ByRef up_zhedao As Integer, ByRef lower_zhedao As Integer, ByRef leftCC As Double, ByRef rightCC As Double, ByRef upCC As Double, ByRef lowerCC As Double, ByVal Quadrant As Integer)
+    Private Function getzhedao(ByVal poly1_startpoint As Integer, ByVal poly2_startpoint As Integer, ByVal TWpoly As TWpoly, ByVal TWpoly_RP As TWpoly, ByVal poly1_direction As String, ByVal poly2_direction As String, ByRef left_zhedao As Integer, ByRef right_zhedao As Integer, ByRef up_zhedao As Integer, ByRef lower_zhedao As Integer, ByRef leftCC As Double, ByRef rightCC As Double, ByRef upCC As Double, ByRef lowerCC As Double, ByVal Quadrant As Integer)
         Dim outside1 = TWpoly.outside1
         Dim outside2 = TWpoly.outside2
         Dim back1 = TWpoly.back1
