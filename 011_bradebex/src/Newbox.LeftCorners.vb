@@ -453,8 +453,6 @@ Partial Public Class Newbox
         ' is about (-0.707, 0.707).
         Dim perpendicularVector As Vector3d = New Vector3d(xOffset * Math.Cos(perpendicularAngle), xOffset * Math.Sin(perpendicularAngle), 0)
 
-        Dim newPoint As Point3d = New Point3d(basePoint.X + perpendicularVector.X, basePoint.Y + perpendicularVector.Y, basePoint.Z)
-
-        Return newPoint
+        Return New Point3d(basePoint.X + perpendicularVector.X, basePoint.Y + perpendicularVector.Y, basePoint.Z)
     End Function
 End Class
