@@ -49,8 +49,7 @@ Public Class Form14
         LoadFiles()
         Dim hdstart As New hdstart()
         hdstart.SetSmoothFontForControls(Me)
-        Dim formIcon As Icon = hdstart.GETicon()
-        Me.Icon = formIcon
+        Me.Icon = hdstart.GETicon()
     End Sub
 
     Private Sub LoadFiles()
