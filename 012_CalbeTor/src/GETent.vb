@@ -477,8 +477,7 @@ Public Class GETent
         ' ignored.
         Dim basper As Vector3d = ppr_size.Value - basePoint
         Dim vector As New Vector2d(basper.X, basper.Y)
-        Dim angle As Double = vector.Angle
-        Return angle
+        Return vector.Angle
 
     End Function
 
