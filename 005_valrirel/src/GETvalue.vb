@@ -6,7 +6,7 @@ Imports System.Globalization
 
 Public Class GETvalue
     Public Function GETBoolean(ByVal path1 As String, ByVal path2 As String, ByVal name As String) As Boolean
-        Dim sgsgsh As Boolean
+        Dim result As Boolean
         Dim value As String
         ' Example: ("Dim", "Color", "Bylayer") reads /Setting/Dim/Color/@Bylayer. An empty path2
         ' reads /Setting/Dim/@Bylayer.
@@ -14,11 +14,11 @@ Public Class GETvalue
         If path2 = "" Then value = GETSETstring("/Setting/" & path1 & "/@" & name)
         ' Only "1" gives True; "true", an empty value or a failed read give False.
         If value = "1" Then
-            sgsgsh = True
+            result = True
         Else
-            sgsgsh = False
+            result = False
         End If
-        Return sgsgsh
+        Return result
     End Function
     Public Function GETstring(ByVal path1 As String, ByVal path2 As String, ByVal name As String) As String
         Dim value As String
@@ -33,10 +33,10 @@ Public Class GETvalue
         Dim value As String
         If path2 <> "" Then value = GETSETstring("/Setting/" & path1 & "/" & path2 & "/@" & name)
         If path2 = "" Then value = GETSETstring("/Setting/" & path1 & "/@" & name)
-        Dim dgrdhgh As Double
+        Dim number As Double
         ' Parses with the invariant culture. Missing or unparseable values give 0.
-        If Double.TryParse(value, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, dgrdhgh) Then
-            Return dgrdhgh
+        If Double.TryParse(value, NumberStyles.Float Or NumberStyles.AllowThousands, CultureInfo.InvariantCulture, number) Then
+            Return number
         Else
             Return 0
         End If
