@@ -1375,22 +1375,22 @@ Public Class newSCBT
     ''' </summary>
     Private Function GETdim(ptStart As Point3d, ptEnd As Point3d, tyb As Integer) As RotatedDimension
 
-        Dim rfds As New RotatedDimension
+        Dim rotDim As New RotatedDimension
         If tyb = 1 Then
             Dim p As Point3d = New Point3d(ptStart.X + (ptEnd.X - ptStart.X) / 2, ptStart.Y + 60, 0) ' 标注文字的位置
 
-            rfds.XLine1Point = ptStart
-            rfds.TextPosition = p
-            rfds.XLine2Point = ptEnd
-            rfds.DimLinePoint = p
+            rotDim.XLine1Point = ptStart
+            rotDim.TextPosition = p
+            rotDim.XLine2Point = ptEnd
+            rotDim.DimLinePoint = p
 
             '标注参数
-            rfds.Dimtxt = 30  '标注文字高度
-            rfds.Dimclrd = Color.FromColorIndex(ColorMethod.ByAci, acColor_BZX)
-            rfds.Dimclrt = Color.FromColorIndex(ColorMethod.ByAci, acColor_BZWZ)
-            rfds.Dimclre = Color.FromColorIndex(ColorMethod.ByAci, acColor_CCJX)
-            rfds.Dimexe = 20  ' 延伸线超出尺寸线距离(20 为延伸线长度)
-            rfds.Dimexo = 50 ' 延伸线相对起始点偏移量
+            rotDim.Dimtxt = 30  '标注文字高度
+            rotDim.Dimclrd = Color.FromColorIndex(ColorMethod.ByAci, acColor_BZX)
+            rotDim.Dimclrt = Color.FromColorIndex(ColorMethod.ByAci, acColor_BZWZ)
+            rotDim.Dimclre = Color.FromColorIndex(ColorMethod.ByAci, acColor_CCJX)
+            rotDim.Dimexe = 20  ' 延伸线超出尺寸线距离(20 为延伸线长度)
+            rotDim.Dimexo = 50 ' 延伸线相对起始点偏移量
 
 
         End If
@@ -1400,22 +1400,22 @@ Public Class newSCBT
             Dim p2 As Point3d = New Point3d(ptStart.X - 90, ptStart.Y + (ptEnd.Y - ptStart.Y) / 2, 0)
 
 
-            rfds.XLine1Point = ptStart
-            rfds.TextPosition = p2
-            rfds.XLine2Point = ptEnd
-            rfds.DimLinePoint = p2
+            rotDim.XLine1Point = ptStart
+            rotDim.TextPosition = p2
+            rotDim.XLine2Point = ptEnd
+            rotDim.DimLinePoint = p2
 
 
-            rfds.Rotation = Math.PI / 2  ' 标注线旋转角度
+            rotDim.Rotation = Math.PI / 2  ' 标注线旋转角度
             '标注参数
-            rfds.Dimtxt = 30  '标注文字高度
-            rfds.Dimclrd = Color.FromColorIndex(ColorMethod.ByAci, acColor_BZX)
-            rfds.Dimclrt = Color.FromColorIndex(ColorMethod.ByAci, acColor_BZWZ)
-            rfds.Dimclre = Color.FromColorIndex(ColorMethod.ByAci, acColor_CCJX)
-            rfds.Dimexe = 20  ' 延伸线超出尺寸线距离(20 为延伸线长度)
-            rfds.Dimexo = 50 ' 延伸线相对起始点偏移量
+            rotDim.Dimtxt = 30  '标注文字高度
+            rotDim.Dimclrd = Color.FromColorIndex(ColorMethod.ByAci, acColor_BZX)
+            rotDim.Dimclrt = Color.FromColorIndex(ColorMethod.ByAci, acColor_BZWZ)
+            rotDim.Dimclre = Color.FromColorIndex(ColorMethod.ByAci, acColor_CCJX)
+            rotDim.Dimexe = 20  ' 延伸线超出尺寸线距离(20 为延伸线长度)
+            rotDim.Dimexo = 50 ' 延伸线相对起始点偏移量
         End If
-        Return rfds
+        Return rotDim
     End Function
 
 
