@@ -960,8 +960,7 @@ Partial Public Class Sheet_Metal
             Dim P1 As New Point3d
             Dim P2 As New Point3d
 
-            Dim hsthF1 As New dalbeno.DalbeNo.HDF
-            hsthF1.GETbox(poly1, P1, P2)
+            Call New dalbeno.DalbeNo.HDF().GETbox(poly1, P1, P2)
             Dim cen As New Point3d(PC_JZ3.X + (PC_JZ1.X - PC_JZ3.X) / 2, RotDim1.TextPosition.Y, 0)
             Dim Chiju3 As Double = PC_JZ1.X - PC_JZ3.X
             Dim TXobejctct As New List(Of Entity)
