@@ -126,15 +126,13 @@ namespace dalbeno.DalbeNo
             }
             double nX = arc.Center.X + arc.Radius * Math.Cos(MIDreadianR);
             double nY = arc.Center.Y + arc.Radius * Math.Sin(MIDreadianR);
-            Point3d mid = new Point3d(nX, nY, 0);
-            return mid;
+            return new Point3d(nX, nY, 0);
         }
 
         public double lineL(Line line)
         {
             Point3d stpoint = line.StartPoint; Point3d endpoint = line.EndPoint;
-            double L = Math.Sqrt(Math.Pow((endpoint.X - stpoint.X), 2) + Math.Pow((endpoint.Y - stpoint.Y), 2));
-            return L;
+            return Math.Sqrt(Math.Pow((endpoint.X - stpoint.X), 2) + Math.Pow((endpoint.Y - stpoint.Y), 2));
         }
     }
 }
