@@ -31,8 +31,7 @@ Public Class GETex
         End Using
 
         ' When no cell matches, row 0 and an empty column are returned.
-        Dim name3 As EXc = New EXc(0, "")
-        Return name3
+        Return New EXc(0, "")
     End Function
 
     Public Function GetColumnReference(cellRef As String) As String
