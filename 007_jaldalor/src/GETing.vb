@@ -410,11 +410,10 @@ Public Class GETing
                 ' With a count of 0 or less, number never equals it and every drawing stays on
                 ' the first row.
                 If number = count Then
-                    Dim pppr As Point3d = ppr.Value
                     ' Wrap back to the picked X and drop by the tallest drawing so far plus
                     ' Spacing, so Y 1000, Hightmax 400 and Spacing 50 give 550. Hightmax is
                     ' never reset, so one tall early drawing widens every later row gap.
-                    P1 = New Point3d(pppr.X, P1.Y - Hightmax - Spacing, 0)
+                    P1 = New Point3d(ppr.Value.X, P1.Y - Hightmax - Spacing, 0)
                     number = 0
                 Else
                     ' Step right by this drawing's width, so X 0, Length 300 and Spacing 50
