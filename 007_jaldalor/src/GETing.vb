@@ -50,8 +50,7 @@ Public Class GETing
         Dim doc As Document = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
-        Dim byx As New GETpat
-        Dim pat As List(Of String) = byx.GetFile
+        Dim pat As List(Of String) = New GETpat().GetFile
 
         Dim byx4 As New GETvalue
         ' The stored index comes back as a double and CInt rounds it. An index outside pat
@@ -213,8 +212,7 @@ Public Class GETing
         Dim db As Database = doc.Database
         Dim ed As Editor = doc.Editor
         '获得参数------------------------------------------------------------
-        Dim byx As New GETpat
-        Dim pat As List(Of String) = byx.GetFile
+        Dim pat As List(Of String) = New GETpat().GetFile
 
         Dim byx4 As New GETvalue
         Dim com As Integer = CInt(byx4.GETdouble("Home", "Module4", "ComboBox1")) '获得指导文件序号
