@@ -176,8 +176,8 @@ Public Class TTX
                 ' 遍历表格的行
                 For r As Integer = 0 To table.Rows.Count - 1
                     ' 获取W和H属性的值
-                    Dim W As String = CStr(table.Cells(r, 1).TextString)
-                    Dim H As String = CStr(table.Cells(r, 2).TextString)
+                    Dim W As String = table.Cells(r, 1).TextString
+                    Dim H As String = table.Cells(r, 2).TextString
 
                     ' 尝试将值转换为双精度浮点数
                     Dim wValue As Double, hValue As Double
