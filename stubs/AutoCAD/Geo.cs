@@ -23,7 +23,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         /// <summary>Where two consecutive offset pieces meet: the intersection nearest the first piece's end.</summary>
         public static Point3d Join(Piece a, Piece b)
         {
-            if (a.B.DistanceTo(b.A) < 1e-9) return a.B;
+            if (a.B.DistanceTo(b.A) < Eps) return a.B;
             var cands = Intersections(a, true, b, true).ToList();
             if (cands.Count == 0) return a.B;
             return cands.OrderBy(q => q.DistanceTo(a.B) + q.DistanceTo(b.A)).First();
@@ -83,7 +83,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
             double A = d.X * d.X + d.Y * d.Y, B = 2 * (f.X * d.X + f.Y * d.Y), C = f.X * f.X + f.Y * f.Y - c.R * c.R;
             if (A == 0) yield break;
             double disc = B * B - 4 * A * C;
-            if (disc < -1e-9 * Math.Max(1, B * B)) yield break;
+            if (disc < -Eps * Math.Max(1, B * B)) yield break;
             disc = Math.Max(0, disc);
             double s = Math.Sqrt(disc);
             double t1 = (-B - s) / (2 * A), t2 = (-B + s) / (2 * A);
@@ -94,7 +94,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
         private static IEnumerable<Point3d> CircleCircle(Piece a, Piece b)
         {
             double dx = b.C.X - a.C.X, dy = b.C.Y - a.C.Y, dist = Math.Sqrt(dx * dx + dy * dy);
-            if (dist < 1e-12 || dist > a.R + b.R + 1e-9 || dist < Math.Abs(a.R - b.R) - 1e-9) yield break;
+            if (dist < 1e-12 || dist > a.R + b.R + Eps || dist < Math.Abs(a.R - b.R) - Eps) yield break;
             double x = (dist * dist + a.R * a.R - b.R * b.R) / (2 * dist);
             double h = Math.Sqrt(Math.Max(0, a.R * a.R - x * x));
             double mx = a.C.X + x * dx / dist, my = a.C.Y + x * dy / dist;
