@@ -4,18 +4,11 @@ using System;
 
 namespace Autodesk.AutoCAD.Runtime
 {
-    [Flags]
-    public enum CommandFlags { Modal = 0, Transparent = 1, UsePickSet = 2, Redraw = 4, NoHistory = 8, Session = 0x200000 }
-
     [AttributeUsage(AttributeTargets.Method, AllowMultiple = true)]
     public sealed partial class CommandMethodAttribute : Attribute
     {
         public string GlobalName { get; }
-        public string GroupName { get; }
-        public CommandFlags Flags { get; }
         public CommandMethodAttribute(string globalName) { GlobalName = globalName; }
-        public CommandMethodAttribute(string globalName, CommandFlags flags) { GlobalName = globalName; Flags = flags; }
-        public CommandMethodAttribute(string groupName, string globalName, CommandFlags flags) { GroupName = groupName; GlobalName = globalName; Flags = flags; }
     }
 
     public enum ErrorStatus { OK = 0, InvalidInput = 5, NotApplicable = 3, InvalidExtents = 63, NotInDatabase = 30, WasErased = 34, KeyNotFound = 24, DuplicateKey = 64, FileNotFound = 87, InvalidIndex = 9, UserBreak = 2, NullObjectId = 36, NotOpenForWrite = 38 }
@@ -24,15 +17,13 @@ namespace Autodesk.AutoCAD.Runtime
     {
         public ErrorStatus ErrorStatus { get; }
         public Exception() : base("eInvalidInput") { ErrorStatus = ErrorStatus.InvalidInput; }
-        public Exception(ErrorStatus status) : base("e" + status) { ErrorStatus = status; }
         public Exception(ErrorStatus status, string message) : base(message) { ErrorStatus = status; }
         public Exception(string message) : base(message) { ErrorStatus = ErrorStatus.InvalidInput; }
     }
 
     public abstract partial class DisposableWrapper : IDisposable
     {
-        public bool IsDisposed { get; private set; }
-        public virtual void Dispose() { IsDisposed = true; }
+        public virtual void Dispose() { }
         public static bool operator ==(DisposableWrapper a, DisposableWrapper b) => ReferenceEquals(a, b);
         public static bool operator !=(DisposableWrapper a, DisposableWrapper b) => !ReferenceEquals(a, b);
         public override bool Equals(object o) => ReferenceEquals(this, o);
