@@ -10,7 +10,7 @@ namespace Autodesk.AutoCAD.Geometry
         public double EqualPoint { get; }
         public double EqualVector { get; }
         public Tolerance(double equalVector, double equalPoint) { EqualVector = equalVector; EqualPoint = equalPoint; }
-        public static Tolerance Global { get; set; } = new Tolerance(1e-12, 1e-10);
+        public static Tolerance Global { get; } = new Tolerance(1e-12, 1e-10);
     }
 
     public partial struct Point2d
@@ -21,12 +21,8 @@ namespace Autodesk.AutoCAD.Geometry
         public static Point2d Origin => new Point2d(0, 0);
         public double GetDistanceTo(Point2d p) => Math.Sqrt((p.X - X) * (p.X - X) + (p.Y - Y) * (p.Y - Y));
         public bool IsEqualTo(Point2d p) => GetDistanceTo(p) <= Tolerance.Global.EqualPoint;
-        public bool IsEqualTo(Point2d p, Tolerance t) => GetDistanceTo(p) <= t.EqualPoint;
         public static Vector2d operator -(Point2d a, Point2d b) => new Vector2d(a.X - b.X, a.Y - b.Y);
         public static Point2d operator +(Point2d a, Vector2d v) => new Point2d(a.X + v.X, a.Y + v.Y);
-        public static Point2d operator -(Point2d a, Vector2d v) => new Point2d(a.X - v.X, a.Y - v.Y);
-        public static bool operator ==(Point2d a, Point2d b) => a.IsEqualTo(b);
-        public static bool operator !=(Point2d a, Point2d b) => !a.IsEqualTo(b);
         public override bool Equals(object o) => o is Point2d p && p.X == X && p.Y == Y;
         public override int GetHashCode() => X.GetHashCode() ^ Y.GetHashCode();
         public double this[int i] => i == 0 ? X : Y;
@@ -45,11 +41,7 @@ namespace Autodesk.AutoCAD.Geometry
         public Vector2d GetNormal() { double l = Length; return l == 0 ? this : new Vector2d(X / l, Y / l); }
         public double DotProduct(Vector2d v) => X * v.X + Y * v.Y;
         public static Vector2d operator *(Vector2d v, double d) => new Vector2d(v.X * d, v.Y * d);
-        public static Vector2d operator *(double d, Vector2d v) => new Vector2d(v.X * d, v.Y * d);
-        public static Vector2d operator /(Vector2d v, double d) => new Vector2d(v.X / d, v.Y / d);
-        public static Vector2d operator +(Vector2d a, Vector2d b) => new Vector2d(a.X + b.X, a.Y + b.Y);
         public static Vector2d operator -(Vector2d a, Vector2d b) => new Vector2d(a.X - b.X, a.Y - b.Y);
-        public static Vector2d operator -(Vector2d a) => new Vector2d(-a.X, -a.Y);
         public static bool operator ==(Vector2d a, Vector2d b) => (a - b).Length <= Tolerance.Global.EqualVector;
         public static bool operator !=(Vector2d a, Vector2d b) => !(a == b);
         public override bool Equals(object o) => o is Vector2d v && v.X == X && v.Y == Y;
@@ -63,20 +55,14 @@ namespace Autodesk.AutoCAD.Geometry
         public double Y { get; }
         public double Z { get; }
         public Point3d(double x, double y, double z) { X = x; Y = y; Z = z; }
-        public Point3d(double[] xyz) { X = xyz[0]; Y = xyz[1]; Z = xyz.Length > 2 ? xyz[2] : 0; }
         public static Point3d Origin => new Point3d(0, 0, 0);
         public double this[int i] => i == 0 ? X : i == 1 ? Y : Z;
         public double DistanceTo(Point3d p) => (p - this).Length;
         public Point3d TransformBy(Matrix3d m) => m.Apply(this);
-        public Point3d Add(Vector3d v) => this + v;
-        public Point3d Subtract(Vector3d v) => this - v;
         public bool IsEqualTo(Point3d p) => DistanceTo(p) <= Tolerance.Global.EqualPoint;
-        public bool IsEqualTo(Point3d p, Tolerance t) => DistanceTo(p) <= t.EqualPoint;
-        public double[] ToArray() => new[] { X, Y, Z };
         public static Vector3d operator -(Point3d a, Point3d b) => new Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z);
         public static Point3d operator +(Point3d a, Vector3d v) => new Point3d(a.X + v.X, a.Y + v.Y, a.Z + v.Z);
         public static Point3d operator -(Point3d a, Vector3d v) => new Point3d(a.X - v.X, a.Y - v.Y, a.Z - v.Z);
-        public static Point3d operator *(Matrix3d m, Point3d p) => m.Apply(p);
         public static bool operator ==(Point3d a, Point3d b) => a.IsEqualTo(b);
         public static bool operator !=(Point3d a, Point3d b) => !a.IsEqualTo(b);
         public override bool Equals(object o) => o is Point3d p && p.X == X && p.Y == Y && p.Z == Z;
@@ -98,18 +84,13 @@ namespace Autodesk.AutoCAD.Geometry
         public double DotProduct(Vector3d v) => X * v.X + Y * v.Y + Z * v.Z;
         public Vector3d CrossProduct(Vector3d v) => new Vector3d(Y * v.Z - Z * v.Y, Z * v.X - X * v.Z, X * v.Y - Y * v.X);
         public Vector3d MultiplyBy(double d) => this * d;
-        public Vector3d Add(Vector3d v) => this + v;
-        public Vector3d Subtract(Vector3d v) => this - v;
         public Vector3d TransformBy(Matrix3d m) => m.ApplyVector(this);
         public bool IsEqualTo(Vector3d v) => (this - v).Length <= Tolerance.Global.EqualVector;
         public static Vector3d operator *(Vector3d v, double d) => new Vector3d(v.X * d, v.Y * d, v.Z * d);
-        public static Vector3d operator *(double d, Vector3d v) => new Vector3d(v.X * d, v.Y * d, v.Z * d);
         public static Vector3d operator /(Vector3d v, double d) => new Vector3d(v.X / d, v.Y / d, v.Z / d);
         public static Vector3d operator +(Vector3d a, Vector3d b) => new Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z);
         public static Vector3d operator -(Vector3d a, Vector3d b) => new Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z);
         public static Vector3d operator -(Vector3d a) => new Vector3d(-a.X, -a.Y, -a.Z);
-        public static bool operator ==(Vector3d a, Vector3d b) => a.IsEqualTo(b);
-        public static bool operator !=(Vector3d a, Vector3d b) => !a.IsEqualTo(b);
         public override bool Equals(object o) => o is Vector3d v && v.X == X && v.Y == Y && v.Z == Z;
         public override int GetHashCode() => X.GetHashCode() ^ (Y.GetHashCode() * 7) ^ (Z.GetHashCode() * 13);
         public override string ToString() => $"({Fmt.N(X)},{Fmt.N(Y)},{Fmt.N(Z)})";
@@ -160,7 +141,6 @@ namespace Autodesk.AutoCAD.Geometry
             var q = p.PointOnPlane;
             return Displacement(q - ref0.Apply(q)) * ref0;
         }
-        public static Matrix3d Mirroring(Point3d p) => Scaling(-1, p);
         /// <summary>Maps world coordinates into the plane's own system (origin on the plane, Z along its normal).</summary>
         public static Matrix3d WorldToPlane(Plane p) => PlaneToWorld(p).Inverse();
         public static Matrix3d WorldToPlane(Vector3d normal) => WorldToPlane(new Plane(Point3d.Origin, normal));
@@ -212,7 +192,6 @@ namespace Autodesk.AutoCAD.Geometry
         public Point3d EndPoint { get; }
         public LineSegment3d(Point3d a, Point3d b) { StartPoint = a; EndPoint = b; }
         public double Length => StartPoint.DistanceTo(EndPoint);
-        public Point3d MidPoint => StartPoint + (EndPoint - StartPoint) / 2;
         public bool IsOn(Point3d p, double tol) => DistanceTo(p) <= tol;
         public double DistanceTo(Point3d p) => p.DistanceTo(GetClosestPointTo(p));
         public Point3d GetClosestPointTo(Point3d p)
@@ -262,27 +241,15 @@ namespace Autodesk.AutoCAD.Geometry
             }
         }
         public double Length => Radius * SweepAngle;
-        public Point2d MidPoint
-        {
-            get
-            {
-                double a = StartAngle + (IsClockWise ? -1 : 1) * SweepAngle / 2;
-                return new Point2d(Center.X + Radius * Math.Cos(a), Center.Y + Radius * Math.Sin(a));
-            }
-        }
     }
 
     public partial class Point3dCollection : CollectionBase
     {
         public Point3dCollection() { }
-        public Point3dCollection(Point3d[] pts) { foreach (var p in pts) Add(p); }
         public int Add(Point3d p) => List.Add(p);
-        public Point3d this[int i] { get => (Point3d)List[i]; set => List[i] = value; }
+        public Point3d this[int i] => (Point3d)List[i];
         public bool Contains(Point3d p) { foreach (Point3d q in List) if (q.IsEqualTo(p)) return true; return false; }
         public int IndexOf(Point3d p) { for (int i = 0; i < List.Count; i++) if (((Point3d)List[i]).IsEqualTo(p)) return i; return -1; }
-        public void Remove(Point3d p) { int i = IndexOf(p); if (i >= 0) List.RemoveAt(i); }
-        public void Insert(int i, Point3d p) => List.Insert(i, p);
-        public void CopyTo(Point3d[] a, int i) => List.CopyTo(a, i);
     }
 
     internal static partial class Fmt
