@@ -24,7 +24,6 @@ namespace Autodesk.AutoCAD.Colors
             return new Color(method, index, rgb.R, rgb.G, rgb.B);
         }
         public static Color FromRgb(byte r, byte g, byte b) => new Color(ColorMethod.ByColor, Aci.Nearest(r, g, b), r, g, b);
-        public System.Drawing.Color ColorValue => System.Drawing.Color.FromArgb(Red, Green, Blue);
         public string ColorNameForDisplay => ToString();
         public override string ToString()
         {
