@@ -131,7 +131,6 @@ namespace Autodesk.AutoCAD.EditorInput
         public Document Document => doc;
 
         public void WriteMessage(string message) => Host.Out(message);
-        public void WriteMessage(string format, params object[] args) => Host.Out(args == null || args.Length == 0 ? format : string.Format(format, args));
         public ViewTableRecord GetCurrentView()
         {
             var v = new ViewTableRecord();
@@ -168,10 +167,8 @@ namespace Autodesk.AutoCAD.EditorInput
                 Host.Out("Invalid point.");
             }
         }
-        public PromptPointResult GetCorner(string message, Point3d basePoint) => GetPoint(new PromptCornerOptions(message, basePoint));
         public PromptPointResult GetCorner(PromptCornerOptions o) => GetPoint(o);
 
-        public PromptDoubleResult GetDouble(string message) => GetDouble(new PromptDoubleOptions(message));
         public PromptDoubleResult GetDouble(PromptDoubleOptions o)
         {
             while (true)
@@ -187,7 +184,6 @@ namespace Autodesk.AutoCAD.EditorInput
                 Host.Out("Requires numeric value.");
             }
         }
-        public PromptResult GetString(string message) => GetString(new PromptStringOptions(message));
         public PromptResult GetString(PromptStringOptions o)
         {
             var s = Host.Ask(o.Message);
@@ -195,7 +191,6 @@ namespace Autodesk.AutoCAD.EditorInput
             return new PromptResult(PromptStatus.OK) { StringResult = s ?? "" };
         }
 
-        public PromptEntityResult GetEntity(string message) => GetEntity(new PromptEntityOptions(message));
         public PromptEntityResult GetEntity(PromptEntityOptions o)
         {
             while (true)
@@ -210,7 +205,6 @@ namespace Autodesk.AutoCAD.EditorInput
             }
         }
 
-        public PromptSelectionResult GetSelection() => GetSelection(new PromptSelectionOptions(), null);
         public PromptSelectionResult GetSelection(SelectionFilter f) => GetSelection(new PromptSelectionOptions(), f);
         public PromptSelectionResult GetSelection(PromptSelectionOptions o) => GetSelection(o, null);
         public PromptSelectionResult GetSelection(PromptSelectionOptions o, SelectionFilter f)
