@@ -190,13 +190,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public partial class Cell
     {
         public string TextString { get; set; } = "";
-        public double TextHeight { get; set; } = 2.5;
         public CellAlignment Alignment { get; set; } = CellAlignment.TopLeft;
-        public object Value { get => TextString; set => TextString = value?.ToString() ?? ""; }
     }
 
     public partial class RowsCollection { internal readonly Table t; internal RowsCollection(Table t) { this.t = t; } public int Count => t.rows; }
-    public partial class ColumnsCollection { internal readonly Table t; internal ColumnsCollection(Table t) { this.t = t; } public int Count => t.cols; }
 
     public partial class CellRange
     {
@@ -215,11 +212,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Table() { }
         protected override void CopyData()
         {
-            cells = cells.Select(r => r.Select(c => new Cell { TextString = c.TextString, TextHeight = c.TextHeight, Alignment = c.Alignment }).ToList()).ToList();
+            cells = cells.Select(r => r.Select(c => new Cell { TextString = c.TextString, Alignment = c.Alignment }).ToList()).ToList();
             widths = new List<double>(widths); heights = new List<double>(heights);
         }
         public RowsCollection Rows => new RowsCollection(this);
-        public ColumnsCollection Columns => new ColumnsCollection(this);
         public CellRange Cells => new CellRange(this);
         public int NumRows => rows;
         public int NumColumns => cols;
@@ -236,12 +232,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (r < 0 || r >= rows || c < 0 || c >= cols) throw new Runtime.Exception(ErrorStatus.InvalidIndex, "eInvalidIndex");
             return cells[r][c];
         }
-        public void SetColumnWidth(double w) { for (int i = 0; i < cols; i++) widths[i] = w; }
         public void SetColumnWidth(int c, double w) => widths[c] = w;
-        public void SetRowHeight(double h) { for (int i = 0; i < rows; i++) heights[i] = h; }
         public void SetRowHeight(int r, double h) => heights[r] = h;
         public void SetTextString(int r, int c, string s) => CellAt(r, c).TextString = s;
-        public void SetAlignment(CellAlignment a) { foreach (var row in cells) foreach (var c in row) c.Alignment = a; }
         public void SetAlignment(int r, int c, CellAlignment a) => CellAt(r, c).Alignment = a;
         public double Width => widths.Take(cols).Sum();
         public double Height => heights.Take(rows).Sum();
