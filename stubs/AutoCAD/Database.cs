@@ -26,10 +26,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal ObjectId(DBObject o) { Obj = o; }
         public static ObjectId Null => default(ObjectId);
         public bool IsNull => Obj == null;
-        public bool IsErased => Obj != null && Obj.IsErased;
         public Handle Handle => Obj == null ? new Handle(0) : Obj.Handle;
         public Database Database => Obj?.Database;
-        public DBObject GetObject(OpenMode mode) => Obj.Database.TransactionManager.GetObject(this, mode);
         public static bool operator ==(ObjectId a, ObjectId b) => ReferenceEquals(a.Obj, b.Obj);
         public static bool operator !=(ObjectId a, ObjectId b) => !ReferenceEquals(a.Obj, b.Obj);
         public override bool Equals(object o) => o is ObjectId i && ReferenceEquals(i.Obj, Obj);
@@ -40,21 +38,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
     public partial class ObjectIdCollection : CollectionBase
     {
         public ObjectIdCollection() { }
-        public ObjectIdCollection(ObjectId[] ids) { foreach (var i in ids) Add(i); }
         public int Add(ObjectId id) => List.Add(id);
-        public ObjectId this[int i] { get => (ObjectId)List[i]; set => List[i] = value; }
-        public bool Contains(ObjectId id) => List.Contains(id);
-        public void Remove(ObjectId id) => List.Remove(id);
-        public int IndexOf(ObjectId id) => List.IndexOf(id);
+        public ObjectId this[int i] => (ObjectId)List[i];
     }
 
     public partial class DBObjectCollection : CollectionBase, IDisposable
     {
         public int Add(DBObject o) => List.Add(o);
-        public DBObject this[int i] { get => (DBObject)List[i]; set => List[i] = value; }
-        public bool Contains(DBObject o) => List.Contains(o);
-        public void Remove(DBObject o) => List.Remove(o);
-        public int IndexOf(DBObject o) => List.IndexOf(o);
+        public DBObject this[int i] => (DBObject)List[i];
         public void Dispose() { }
     }
 
@@ -71,7 +62,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public void Erase() => Erase(true);
         public void Erase(bool erasing) { Touch(); erased = erasing; }
         public void UpgradeOpen() => Touch();
-        public void Close() { }
         /// <summary>Records the object's state in the running transaction before it is changed.</summary>
         protected internal void Touch() => db?.TransactionManager.TopTransaction?.Snapshot(this);
         /// <summary>A copy of this object, not in any database.</summary>
@@ -109,7 +99,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal readonly List<SymbolTableRecord> records = new List<SymbolTableRecord>();
         private SymbolTableRecord Find(string name) => records.FirstOrDefault(r => !r.IsErased && string.Equals(r.Name, name, StringComparison.OrdinalIgnoreCase));
         public bool Has(string name) => Find(name) != null;
-        public bool Has(ObjectId id) => records.Any(r => r.ObjectId == id && !r.IsErased);
         public ObjectId this[string name]
         {
             get
@@ -173,8 +162,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public double Height { get; set; } = 600;
     }
 
-    public partial class RegAppTableRecord : SymbolTableRecord { }
-
     public partial class TransactionManager
     {
         private readonly Database db;
@@ -203,8 +190,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         internal Transaction(TransactionManager m, Database d) { mgr = m; db = d; }
         public TransactionManager TransactionManager => mgr;
         public DBObject GetObject(ObjectId id, OpenMode mode) => mgr.GetObject(id, mode, false);
-        public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased) => mgr.GetObject(id, mode, openErased);
-        public DBObject GetObject(ObjectId id, OpenMode mode, bool openErased, bool forceOpenOnLockedLayer) => mgr.GetObject(id, mode, openErased);
         public void AddNewlyCreatedDBObject(DBObject o, bool add)
         {
             if (!add && o.db != null) { o.erased = true; db.RemoveObject(o); }
@@ -246,16 +231,10 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public ObjectId LinetypeTableId { get; private set; }
         public ObjectId TextStyleTableId { get; private set; }
         public ObjectId DimStyleTableId { get; private set; }
-        public ObjectId RegAppTableId { get; private set; }
-        public ObjectId ViewTableId { get; private set; }
-        public ObjectId Clayer { get; set; }
         public ObjectId Textstyle { get; set; }
         public ObjectId Dimstyle { get; set; }
-        public ObjectId Celtype { get; set; }
         public ObjectId CurrentSpaceId { get; private set; }
-        public double Dimscale { get; set; } = 1;
         public Point3d Insbase { get; set; }
-        public string Filename { get; internal set; } = "";
         public DwgVersion LastSavedAsVersion { get; internal set; } = DwgVersion.Current;
 
         public Database() : this(true, true) { }
@@ -267,14 +246,14 @@ namespace Autodesk.AutoCAD.DatabaseServices
             LinetypeTableId = AddObject(new LinetypeTable(), ObjectId.Null);
             TextStyleTableId = AddObject(new TextStyleTable(), ObjectId.Null);
             DimStyleTableId = AddObject(new DimStyleTable(), ObjectId.Null);
-            RegAppTableId = AddObject(new RegAppTable(), ObjectId.Null);
-            ViewTableId = AddObject(new ViewTable(), ObjectId.Null);
+            AddObject(new RegAppTable(), ObjectId.Null);
+            AddObject(new ViewTable(), ObjectId.Null);
             var bt = (BlockTable)BlockTableId.Obj;
             CurrentSpaceId = bt.Add(new BlockTableRecord { Name = BlockTableRecord.ModelSpace });
             bt.Add(new BlockTableRecord { Name = BlockTableRecord.PaperSpace });
-            Clayer = ((LayerTable)LayerTableId.Obj).Add(new LayerTableRecord { Name = "0" });
+            ((LayerTable)LayerTableId.Obj).Add(new LayerTableRecord { Name = "0" });
             var lt = (LinetypeTable)LinetypeTableId.Obj;
-            Celtype = lt.Add(new LinetypeTableRecord { Name = "ByLayer" });
+            lt.Add(new LinetypeTableRecord { Name = "ByLayer" });
             lt.Add(new LinetypeTableRecord { Name = "ByBlock" });
             lt.Add(new LinetypeTableRecord { Name = "Continuous" });
             Textstyle = ((TextStyleTable)TextStyleTableId.Obj).Add(new TextStyleTableRecord { Name = "Standard" });

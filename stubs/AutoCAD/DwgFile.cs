@@ -20,14 +20,12 @@ namespace Autodesk.AutoCAD.DatabaseServices
 {
     public partial class Database
     {
-        public void SaveAs(string fileName, DwgVersion version) { File.WriteAllLines(fileName, DwgFile.Lines(this, true), new UTF8Encoding(false)); Filename = fileName; LastSavedAsVersion = version; }
-        public void SaveAs(string fileName, bool bBakAndRename, DwgVersion version, object security) => SaveAs(fileName, version);
+        public void SaveAs(string fileName, DwgVersion version) { File.WriteAllLines(fileName, DwgFile.Lines(this, true), new UTF8Encoding(false)); LastSavedAsVersion = version; }
         public void ReadDwgFile(string fileName, FileShare share, bool allowCPConversion, string password) => ReadDwgFile(fileName);
         private void ReadDwgFile(string fileName)
         {
             if (!File.Exists(fileName)) throw new Runtime.Exception(ErrorStatus.FileNotFound, "eFileNotFound");
             DwgFile.Read(this, File.ReadAllLines(fileName));
-            Filename = fileName;
         }
         /// <summary>Copies the source drawing's model space into a new block of this drawing.</summary>
         public ObjectId Insert(string blockName, Database source, bool preserveSourceDatabase)
