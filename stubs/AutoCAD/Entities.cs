@@ -101,10 +101,8 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public string Linetype { get => linetype; set { Touch(); linetype = value; } }
         public double LinetypeScale { get; set; } = 1;
         public LineWeight LineWeight { get; set; } = LineWeight.ByLayer;
-        public bool Visible { get; set; } = true;
 
         public void SetDatabaseDefaults() { }
-        public void SetDatabaseDefaults(Database d) { }
         public void SetPropertiesFrom(Entity e)
         {
             Touch();
@@ -144,8 +142,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
                     foreach (var p in Geo.Intersections(a, extThis, b, extOther))
                         if (!points.Contains(p)) points.Add(p);
         }
-        public void IntersectWith(Entity other, Intersect type, Plane plane, Point3dCollection points, IntPtr a, IntPtr b) => IntersectWith(other, type, points, a, b);
-        public void IntersectWith(Entity other, Intersect type, Point3dCollection points, long a, long b) => IntersectWith(other, type, points, IntPtr.Zero, IntPtr.Zero);
 
         internal static string DxfNameOf(Type t)
         {
@@ -163,9 +159,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
                     case "BlockReference": return "INSERT";
                     case "Table": return "ACAD_TABLE";
                     case "Leader": return "LEADER";
-                    case "Hatch": return "HATCH";
-                    case "Region": return "REGION";
-                    case "Solid3d": return "3DSOLID";
                     case "SweptSurface": return "SURFACE";
                 }
             return "ENTITY";
@@ -223,7 +216,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
             if (p.Count == 1) return p[0].Closest(pt, extend);
             return p.Select(q => q.Closest(pt, false)).OrderBy(q => q.DistanceTo(pt)).FirstOrDefault();
         }
-        public Point3d GetClosestPointTo(Point3d pt, Vector3d dir, bool extend) => GetClosestPointTo(pt, extend);
         public virtual double Area => Math.Abs(Geo.SignedArea(Path()));
         public virtual DBObjectCollection GetOffsetCurves(double offsetDist) => throw new Runtime.Exception(ErrorStatus.NotApplicable, "eNotApplicable");
         public virtual void ReverseCurve() { }
@@ -239,7 +231,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public override Point3d EndPoint { get => b; set { Touch(); b = value; } }
         public double Length => a.DistanceTo(b);
         public double Angle { get { double t = Math.Atan2(b.Y - a.Y, b.X - a.X); return t < 0 ? t + 2 * Math.PI : t; } }
-        public Vector3d Delta => b - a;
         public double Thickness { get; set; }
         public override double EndParam => Length;
         internal override (int, double) Locate(double param) => (0, Length == 0 ? 0 : param / Length);
@@ -263,7 +254,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
         public Circle(Point3d center, Vector3d normal, double radius) { c = center; r = radius; Normal = normal; }
         public Point3d Center { get => c; set { Touch(); c = value; } }
         public double Radius { get => r; set { Touch(); r = value; } }
-        public double Diameter { get => 2 * r; set => Radius = value / 2; }
         public double Circumference => 2 * Math.PI * r;
         public double Thickness { get; set; }
         public override bool Closed { get => true; set { } }
@@ -443,11 +433,9 @@ namespace Autodesk.AutoCAD.DatabaseServices
         private List<Point3d> fit = new List<Point3d>();
         public Spline() { }
         public Spline(Point3dCollection fitPoints, int order, double fitTolerance) { foreach (Point3d p in fitPoints) fit.Add(p); }
-        public Spline(Point3dCollection fitPoints, Vector3d startTangent, Vector3d endTangent, int order, double fitTolerance) : this(fitPoints, order, fitTolerance) { }
         protected override void CopyData() { fit = new List<Point3d>(fit); }
         public int NumFitPoints => fit.Count;
         public Point3d GetFitPointAt(int i) => fit[i];
-        public int Degree => 3;
         /// <summary>The curve through the fit points, as a Catmull-Rom chain sampled eight times a span.</summary>
         internal override List<Piece> Path()
         {
