@@ -35,7 +35,6 @@ namespace Autodesk.AutoCAD.DatabaseServices
     {
         private Entity profile, path;
         private Matrix3d moved = Matrix3d.Identity;
-        public SweepOptions Options { get; private set; }
         public SweptSurface() { }
 
         public void CreateSweptSurface(Entity sweepEntity, Entity pathEntity, SweepOptions options)
@@ -44,7 +43,7 @@ namespace Autodesk.AutoCAD.DatabaseServices
                 throw new Runtime.Exception(Runtime.ErrorStatus.InvalidInput, "eInvalidInput");
             Touch();
             profile = (Entity)sweepEntity.Clone(); path = (Entity)pathEntity.Clone();
-            Options = options; moved = Matrix3d.Identity;
+            moved = Matrix3d.Identity;
         }
 
         protected override void CopyData() { profile = (Entity)profile?.Clone(); path = (Entity)path?.Clone(); }
