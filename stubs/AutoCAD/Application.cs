@@ -14,7 +14,6 @@ namespace Autodesk.AutoCAD.ApplicationServices
     {
         public Database Database { get; private set; }
         public Editor Editor { get; }
-        public string Name { get; internal set; } = "Drawing1.dwg";
         public Windows.Window Window { get; } = new Windows.Window();
         internal Document(Database db) { Database = db; Editor = new Editor(this); }
         public DatabaseServices.TransactionManager TransactionManager => Database.TransactionManager;
