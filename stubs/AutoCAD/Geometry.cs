@@ -85,10 +85,8 @@ namespace Autodesk.AutoCAD.Geometry
         public Vector3d CrossProduct(Vector3d v) => new Vector3d(Y * v.Z - Z * v.Y, Z * v.X - X * v.Z, X * v.Y - Y * v.X);
         public Vector3d MultiplyBy(double d) => this * d;
         public Vector3d TransformBy(Matrix3d m) => m.ApplyVector(this);
-        public bool IsEqualTo(Vector3d v) => (this - v).Length <= Tolerance.Global.EqualVector;
         public static Vector3d operator *(Vector3d v, double d) => new Vector3d(v.X * d, v.Y * d, v.Z * d);
         public static Vector3d operator /(Vector3d v, double d) => new Vector3d(v.X / d, v.Y / d, v.Z / d);
-        public static Vector3d operator +(Vector3d a, Vector3d b) => new Vector3d(a.X + b.X, a.Y + b.Y, a.Z + b.Z);
         public static Vector3d operator -(Vector3d a, Vector3d b) => new Vector3d(a.X - b.X, a.Y - b.Y, a.Z - b.Z);
         public static Vector3d operator -(Vector3d a) => new Vector3d(-a.X, -a.Y, -a.Z);
         public override bool Equals(object o) => o is Vector3d v && v.X == X && v.Y == Y && v.Z == Z;
@@ -249,7 +247,6 @@ namespace Autodesk.AutoCAD.Geometry
         public int Add(Point3d p) => List.Add(p);
         public Point3d this[int i] => (Point3d)List[i];
         public bool Contains(Point3d p) { foreach (Point3d q in List) if (q.IsEqualTo(p)) return true; return false; }
-        public int IndexOf(Point3d p) { for (int i = 0; i < List.Count; i++) if (((Point3d)List[i]).IsEqualTo(p)) return i; return -1; }
     }
 
     internal static partial class Fmt
