@@ -8,8 +8,7 @@ Public Class HDFTests
         NewDrawing()
         Dim pmin, pmax As Point3d
         Dim ents As New List(Of Entity) From {Poly(True, 0, 0, 10, 0, 10, 5), New Line(New Point3d(-4, 2, 0), New Point3d(3, 20, 0))}
-        Dim r = New HDF().GETENTbox(ents, pmin, pmax)
-        Assert.Null(r)
+        Assert.Null(New HDF().GETENTbox(ents, pmin, pmax))
         Assert.Equal(New Point3d(-4, 0, 0), pmin)
         Assert.Equal(New Point3d(10, 20, 0), pmax)
     End Sub
@@ -18,8 +17,7 @@ Public Class HDFTests
     Public Sub GETENTbox_of_nothing_gives_an_empty_array_and_leaves_the_points()
         NewDrawing()
         Dim pmin = New Point3d(1, 1, 0), pmax = New Point3d(2, 2, 0)
-        Dim r = New HDF().GETENTbox(New List(Of Entity), pmin, pmax)
-        Assert.Empty(CType(r, Point3d()))
+        Assert.Empty(CType(New HDF().GETENTbox(New List(Of Entity), pmin, pmax), Point3d()))
         Assert.Equal(New Point3d(1, 1, 0), pmin)
     End Sub
 
@@ -27,8 +25,7 @@ Public Class HDFTests
     Public Sub getARCcenter_gives_the_middle_of_the_bulged_segment()
         Dim p = Poly(False, 0, 0, 10, 0)
         p.SetBulgeAt(0, 1)  ' a half circle below the chord (counter-clockwise from 0,0 to 10,0)
-        Dim arc = p.GetArcSegment2dAt(0)
-        Dim mid = New HDF().getARCcenter(arc, p.GetPoint3dAt(0), p.GetPoint3dAt(1))
+        Dim mid = New HDF().getARCcenter(p.GetArcSegment2dAt(0), p.GetPoint3dAt(0), p.GetPoint3dAt(1))
         Assert.Equal(5, mid.X, 6)
         Assert.Equal(-5, mid.Y, 6)
     End Sub
