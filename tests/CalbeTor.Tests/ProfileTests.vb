@@ -8,8 +8,7 @@ Imports CalbeTor
 Public Class ProfileTests
     ''' <summary>Two open outlines (A has the smaller X) and the entities given: depth lines joining vertex i to vertex i, a wire hole.</summary>
     Private Function DrawProfile(ParamArray more As Entity()) As String
-        Dim db = NewDrawing()
-        Return Add(db, New Entity() {Poly(False, 0, 0, 100, 0, 100, 50), Poly(False, 10, 10, 90, 10, 90, 50)}.Concat(more).ToArray())
+        Return Add(NewDrawing(), New Entity() {Poly(False, 0, 0, 100, 0, 100, 50), Poly(False, 10, 10, 90, 10, 90, 50)}.Concat(more).ToArray())
     End Function
 
     Private Function Colored(a As Point3d, b As Point3d, color As Integer) As Line
@@ -65,8 +64,7 @@ Public Class ProfileTests
     Public Sub SQS_with_one_outline_writes_nothing()
         Dim file = Path.Combine(Dir, "lower", "Public", "lower.HDs")
         Dim shipped = IO.File.ReadAllBytes(file)
-        Dim db = NewDrawing()
-        Host.Feed(Add(db, Poly(False, 0, 0, 100, 0, 100, 50)))
+        Host.Feed(Add(NewDrawing(), Poly(False, 0, 0, 100, 0, 100, 50)))
         Assert.ThrowsAny(Of Exception)(Sub() Call New Save().lowerGetPolylinePoints())
         Assert.Equal(shipped, IO.File.ReadAllBytes(file))
     End Sub
