@@ -338,8 +338,7 @@ Public Class CabinetTests
                 Kept($"Buckle/Buckle{n}/{String.Format(name, n)}.HDs")
             Next
         Next
-        Dim db = NewDrawing()
-        Dim picked = Add(db, Poly(False, 10, 5, 10, 0, 0, 0), New Line(New Point3d(0, 0, 0), New Point3d(5, 5, 0)))
+        Dim picked = Add(NewDrawing(), Poly(False, 10, 5, 10, 0, 0, 0), New Line(New Point3d(0, 0, 0), New Point3d(5, 5, 0)))
         Host.Feed(picked, "", picked, "")
         Host.WatchMessageBoxes()
         Dim b1 As New CalbeTor.Buckle1(), b2 As New CalbeTor.Buckle2()
