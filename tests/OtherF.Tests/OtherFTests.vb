@@ -31,8 +31,7 @@ Public Class OtherFTests
 
     <Fact>
     Public Sub HAD304_gives_green_the_allowance_HAD201_does_not_and_no_pair_inherits_one()
-        Dim db = NewDrawing()
-        Dim sel = Add(db, Ln(100, 0, 100, 9, 1), Ln(350, 0, 350, 9, 3), Ln(500, 0, 500, 9, 5), Ln(600, 0, 600, 9, 5))
+        Dim sel = Add(NewDrawing(), Ln(100, 0, 100, 9, 1), Ln(350, 0, 350, 9, 3), Ln(500, 0, 500, 9, 5), Ln(600, 0, 600, 9, 5))
         Host.Feed("3", sel, "0,0")
         Dim out201 = Run("HAD201")
         Host.Feed("3", sel, "0,0")
