@@ -29,8 +29,7 @@ Public Class TemplateDrawingTests
     ' region around (100,0) stretching towards (dx,dy), and hdlabelea with a box around (50,40); then
     ' the formulas and table names are set as the template manager sets them.
     Private Sub MakeTemplate(vars As String(), dx As Integer, dy As Integer, stretch As String, label As String, ParamArray table As String())
-        Dim db = NewDrawing()
-        Add(db, New Line(New Point3d(0, 0, 0), New Point3d(100, 0, 0)), New Line(New Point3d(0, 20, 0), New Point3d(100, 20, 0)))
+        Add(NewDrawing(), New Line(New Point3d(0, 0, 0), New Point3d(100, 0, 0)), New Line(New Point3d(0, 20, 0), New Point3d(100, 20, 0)))
         Directory.CreateDirectory(Path.GetDirectoryName(Bth))
         File.WriteAllText(Bth, "<Name " & String.Join(" ", vars.Select(Function(v, i) $"Name{i + 1}=""{v}""")) & " />")
         Call New Setting().save("/Setting/Page21/@Name", Path.GetFileNameWithoutExtension(TemplateFile))
