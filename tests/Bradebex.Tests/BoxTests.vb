@@ -61,8 +61,7 @@ Public Class BoxTests
     <Fact>
     Public Sub The_size_table_draws_a_tray_per_row_until_a_row_with_text()
         Dim db = NewDrawing("0,0")
-        Dim table = Path.Combine(Dir, "boxes.xlsx")
-        WithSettings(Defaults(<Page19 EX="1" Path=<%= table %>/>), AddressOf New Box().startRun)
+        WithSettings(Defaults(<Page19 EX="1" Path=<%= Path.Combine(Dir, "boxes.xlsx") %>/>), AddressOf New Box().startRun)
         Dim labels = All(Of MText)(db).OrderBy(Function(t) t.Location.X).ToList()
         Assert.Equal({"A1", "A2"}, labels.Select(Function(t) t.Contents))
         Assert.Equal(New Point3d(600, 0, 0), labels(1).Location)   ' the next tray two of the first one's lengths on
