@@ -1,5 +1,5 @@
 // Part of the AutoCAD stand-in: swept surfaces (Autodesk.AutoCAD.DatabaseServices), kept as the profile swept
-// along the path; what 008_HdRouting calls.
+// along the path; what HdRouting calls.
 using System;
 using System.Collections.Generic;
 using System.Linq;
