@@ -70,16 +70,16 @@ Public Class ProfileTests
     End Sub
 
     <Fact>
-    Public Sub Form2_reads_a_depth_with_fractions_where_the_decimal_separator_is_a_comma()
-        Dim file = Path.Combine(Dir, "left", "Public", "left.HDs")
+    Public Sub A_profile_SQS_writes_where_the_decimal_separator_is_a_comma_reads_back_with_its_fractions()
+        Dim file = Path.Combine(Dir, "lower", "Public", "lower.HDs")
         Dim was = Threading.Thread.CurrentThread.CurrentCulture
         KeepFile(file, Sub()
-                           Dim lines = "X: 0, Y: 0, Z: 0" & Environment.NewLine & "X: 10, Y: 12.5, Z: 0" & Environment.NewLine
-                           IO.File.WriteAllText(file, String.Concat(Text.Encoding.UTF8.GetBytes(HDkey.EncryptString(lines)).Select(Function(b) b.ToString("X2"))))
+                           Host.Feed(Add(NewDrawing(), Poly(False, 0, 0, 100.5, 0, 100.5, 50), Poly(False, 10, 10, 90, 10, 90, 50)))
                            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
                            Try
+                               Call New Save().lowerGetPolylinePoints()
                                Using f As New Form2
-                                   Assert.Equal(12.5, CDbl(f.G_left()))
+                                   Assert.Equal(100.5, CDbl(f.G_lower()))
                                End Using
                            Finally
                                Threading.Thread.CurrentThread.CurrentCulture = was
