@@ -3,6 +3,7 @@ Imports System.Reflection
 
 Public Class Form9
     Private radioButtonsAndFiles As New Dictionary(Of RadioButton, String)
+    Private listFont As Font
     Public dllDirectory As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
     Private Sub HdButton13_Click(sender As Object, e As EventArgs) Handles HdButton13.Click
         ' Only the first checked entry is copied. If none is checked, nothing is copied and the
@@ -47,6 +48,7 @@ Public Class Form9
                 ctrl.Dispose()
             End If
         Next
+        If listFont IsNot Nothing Then listFont.Dispose()
         ' 清空旧的单选按钮与文件的对应关系
         radioButtonsAndFiles.Clear()
 
@@ -70,6 +72,7 @@ Public Class Form9
         Me.Controls.Add(panel)
 
         Dim font As New Font("黑体", 15, FontStyle.Regular)
+        listFont = font
         ' 遍历文件列表，创建 RadioButton 和 HDControl 控件，并设置它们的位置和属性
         For i As Integer = 0 To files.Length - 1
             Dim Path = files(i).ToString
