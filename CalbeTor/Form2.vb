@@ -1093,8 +1093,8 @@ Public Class Form2
         Next
         Dim sb As New System.Text.StringBuilder()
         For Each pt In pointsList1
-            ' The read pattern accepts only digits, '.' and '-'. A value written with a comma
-            ' decimal separator will not match on the next read, and that line is dropped.
+            ' The read pattern accepts only digits, '.' and '-', so numbers are written with the
+            ' invariant culture.
             sb.AppendLine(FormattableString.Invariant($"X: {pt.X:0.############}, Y: {pt.Y:0.############}, Z: {pt.Z:0.############}"))
         Next
         For Each depth In deepValues

@@ -328,8 +328,8 @@ Public Class Save
                 Dim to_file As String = Path.Combine(filePath, filename)
                 ' Plain text before encryption: one X/Y/Z line per vertex of pointsYmin, then one
                 ' position/value line per depth, then one line per hole. Only pointsYmin's
-                ' vertices are written. Numbers are formatted with the current culture, so the
-                ' decimal separator follows machine settings.
+                ' vertices are written. Numbers are formatted with the invariant culture, so the
+                ' decimal separator is always '.', as the readers' patterns take it.
                 Dim M1 As New StringBuilder() 'M1需要加密
                 For Each point In pointsYmin
                     M1.AppendLine(FormattableString.Invariant($"X: {point.X:0.############}, Y: {point.Y:0.############}, Z: {point.Z:0.############}"))
