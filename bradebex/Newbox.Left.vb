@@ -301,7 +301,7 @@ Partial Public Class Newbox
                                     ' The first segment has no predecessor, so the leading corner
                                     ' is built only from the second segment on.
                                     If i > polyFIXstart And order > 0 Then
-                                        Dim collection As List(Of Line) = leftst_CT_UP(st1422up(order), st1422up(order - 1), If(order > 0, CType(st11up(order - 1), Line), New Line), d_offset)
+                                        Dim collection As List(Of Line) = leftst_CT_UP(st1422up(order), st1422up(order - 1), CType(st11up(order - 1), Line), d_offset)
                                         ' The corner lines are computed either way but drawn only
                                         ' for this end type and a non-right end angle.
                                         If Rightopen.DT.DT1type = False And Rightopen.DT.Angle1 <> Math.PI / 2 Then
@@ -346,7 +346,7 @@ Partial Public Class Newbox
                                         CType(st1422down(order), Line).EndPoint = New Point3d(pt6.X, pt6.Y + d_offset, 0)
                                     End If
                                     If i > polyFIXstart And order > 0 Then
-                                        Dim collection As List(Of Line) = leftst_CT_Lower(st1422down(order), st1422down(order - 1), If(order > 0, CType(st11down(order - 1), Line), New Line), d_offset)
+                                        Dim collection As List(Of Line) = leftst_CT_Lower(st1422down(order), st1422down(order - 1), CType(st11down(order - 1), Line), d_offset)
                                         If Rightopen.DT.DT2type = False And Rightopen.DT.Angle2 <> Math.PI / 2 Then
                                             For Each acLine As Line In collection
                                                 acLine.Layer = SM.layerName1
@@ -377,7 +377,7 @@ Partial Public Class Newbox
                                 CType(st1422up(order), Line).StartPoint = New Point3d(pt3.X, pt3.Y + d_offset, 0)
                                 CType(st1422up(order), Line).EndPoint = New Point3d(pt4.X, pt4.Y + d_offset, 0)
                                 If i > polyFIXstart And order > 0 Then
-                                    Dim collection As List(Of Line) = leftst_CPT_UP(st1422up(order), st1422up(order - 1), If(order > 0, CType(st11up(order - 1), Line), New Line), d_offset)
+                                    Dim collection As List(Of Line) = leftst_CPT_UP(st1422up(order), st1422up(order - 1), CType(st11up(order - 1), Line), d_offset)
                                     For Each acLine As Line In collection
                                         acLine.Layer = SM.layerName1
                                         acLine.ColorIndex = SM.acColor_JG
@@ -399,7 +399,7 @@ Partial Public Class Newbox
                                 CType(st1422down(order), Line).StartPoint = New Point3d(pt5.X, pt5.Y - d_offset, 0)
                                 CType(st1422down(order), Line).EndPoint = New Point3d(pt6.X, pt6.Y - d_offset, 0)
                                 If i > polyFIXstart And order > 0 Then
-                                    Dim collection As List(Of Line) = leftst_CPT_UP(st1422down(order), st1422down(order - 1), If(order > 0, CType(st11down(order - 1), Line), New Line), d_offset)
+                                    Dim collection As List(Of Line) = leftst_CPT_UP(st1422down(order), st1422down(order - 1), CType(st11down(order - 1), Line), d_offset)
                                     For Each acLine As Line In collection
                                         acLine.Layer = SM.layerName1
                                         acLine.ColorIndex = SM.acColor_JG

@@ -313,7 +313,7 @@ Partial Public Class Newbox
                                 ' one, so the first segment has none.
                                 If pointcount > lowerstart And i > 0 Then
 
-                                    Dim bent_list_right As List(Of Line) = upst_CT_right(CType(ct_right(i), Line), CType(ct_right(i - 1), Line), If(i > 0, CType(ct_right_ref(i - 1), Line), New Line), THICKNESS1)
+                                    Dim bent_list_right As List(Of Line) = upst_CT_right(CType(ct_right(i), Line), CType(ct_right(i - 1), Line), CType(ct_right_ref(i - 1), Line), THICKNESS1)
                                     ' The bend lines are always computed but drawn only when
                                     ' DT1type is off and Angle1 is not a right angle.
                                     If Rightopen.DT.DT1type = False And Rightopen.DT.Angle1 <> Math.PI / 2 Then
@@ -358,7 +358,7 @@ Partial Public Class Newbox
                                 End If
 
                                 If pointcount > lowerstart And i > 0 Then
-                                    Dim bent_list_left As List(Of Line) = upst_CT_left(CType(ct_left(i), Line), CType(ct_left(i - 1), Line), If(i > 0, CType(ct_left_ref(i - 1), Line), New Line), THICKNESS1)
+                                    Dim bent_list_left As List(Of Line) = upst_CT_left(CType(ct_left(i), Line), CType(ct_left(i - 1), Line), CType(ct_left_ref(i - 1), Line), THICKNESS1)
                                     If Rightopen.DT.DT2type = False And Rightopen.DT.Angle2 <> Math.PI / 2 Then
                                         For Each acline As Line In bent_list_left
                                             acline.Layer = SM.layerName1
@@ -392,7 +392,7 @@ Partial Public Class Newbox
                                 CType(ct_right(i), Line).EndPoint = New Point3d(xe1.X + THICKNESS1, xe1.Y, 0)
 
                                 If pointcount > lowerstart And i > 0 Then
-                                    Dim bent_list_right As List(Of Line) = upst_CPT_right(CType(ct_right(i), Line), CType(ct_right(i - 1), Line), If(i > 0, CType(ct_right_ref(i - 1), Line), New Line), THICKNESS1)
+                                    Dim bent_list_right As List(Of Line) = upst_CPT_right(CType(ct_right(i), Line), CType(ct_right(i - 1), Line), CType(ct_right_ref(i - 1), Line), THICKNESS1)
                                     For Each acline As Line In bent_list_right
                                         acline.Layer = SM.layerName1
                                         acline.ColorIndex = SM.acColor_JG
@@ -418,7 +418,7 @@ Partial Public Class Newbox
                                 CType(ct_left(i), Line).EndPoint = New Point3d(xe2.X - THICKNESS1, xe2.Y, 0)
 
                                 If pointcount > lowerstart And i > 0 Then
-                                    Dim bent_list_left As List(Of Line) = upst_CPT_right(CType(ct_left(i), Line), CType(ct_left(i - 1), Line), If(i > 0, CType(ct_left_ref(i - 1), Line), New Line), THICKNESS1)
+                                    Dim bent_list_left As List(Of Line) = upst_CPT_right(CType(ct_left(i), Line), CType(ct_left(i - 1), Line), CType(ct_left_ref(i - 1), Line), THICKNESS1)
                                     For Each acline As Line In bent_list_left
                                         acline.Layer = SM.layerName1
                                         acline.ColorIndex = SM.acColor_JG

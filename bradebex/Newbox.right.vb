@@ -362,9 +362,9 @@ Partial Public Class Newbox
 
                                 If i > Poly_R_Sp And RBox > 0 Then
                                     ' Corner lines toward the previous segment are made only after
-                                    ' the first segment. The previous top line is used only when
-                                    ' RBox > 0.
-                                    Dim leftoen_DT_list As List(Of Line) = leftst_CT_UP(CType(StList_R_B1.Item(RBox), Line), CType(StList_R_B1.Item(RBox - 1), Line), If(RBox > 0, CType(StList_R_T1.Item(RBox - 1), Line), New Line), Thi1)
+                                    ' the first segment, and only when a previous straight one
+                                    ' (RBox > 0) is there.
+                                    Dim leftoen_DT_list As List(Of Line) = leftst_CT_UP(CType(StList_R_B1.Item(RBox), Line), CType(StList_R_B1.Item(RBox - 1), Line), CType(StList_R_T1.Item(RBox - 1), Line), Thi1)
                                     ' Corner lines are added to the drawing only when DT1type is
                                     ' False and Angle1 is not a right angle. Otherwise they are
                                     ' dropped.
@@ -415,7 +415,7 @@ Partial Public Class Newbox
                                 End If
 
                                 If i > Poly_R_Sp And RBox > 0 Then
-                                    Dim leftoen_DT_list As List(Of Line) = leftst_CT_Lower(CType(StList_R_B2.Item(RBox), Line), CType(StList_R_B2.Item(RBox - 1), Line), If(RBox > 0, CType(STList_R_T2.Item(RBox - 1), Line), New Line), Thi1)
+                                    Dim leftoen_DT_list As List(Of Line) = leftst_CT_Lower(CType(StList_R_B2.Item(RBox), Line), CType(StList_R_B2.Item(RBox - 1), Line), CType(STList_R_T2.Item(RBox - 1), Line), Thi1)
                                     If Rightopen.DT.DT2type = False And Rightopen.DT.Angle2 <> PI / 2 Then
                                         For Each l As Line In leftoen_DT_list
                                             l.Layer = SM.layerName1
@@ -457,7 +457,7 @@ Partial Public Class Newbox
 
                                 If i > Poly_R_Sp And RBox > 0 Then
 
-                                    Dim leftoen_DT_list As List(Of Line) = leftst_CPT_UP(CType(StList_R_B1.Item(RBox), Line), CType(StList_R_B1.Item(RBox - 1), Line), If(RBox > 0, CType(StList_R_T1.Item(RBox - 1), Line), New Line), Thi1)
+                                    Dim leftoen_DT_list As List(Of Line) = leftst_CPT_UP(CType(StList_R_B1.Item(RBox), Line), CType(StList_R_B1.Item(RBox - 1), Line), CType(StList_R_T1.Item(RBox - 1), Line), Thi1)
 
                                     For Each l As Line In leftoen_DT_list
                                         l.Layer = SM.layerName1
@@ -487,7 +487,7 @@ Partial Public Class Newbox
                                 CType(StList_R_B2.Item(RBox), Line).EndPoint = New Point3d(List_R_B2_ed.X, List_R_B2_ed.Y - Thi1, 0)
 
                                 If i > Poly_R_Sp And RBox > 0 Then
-                                    Dim leftoen_DT_list As List(Of Line) = leftst_CPT_UP(CType(StList_R_B2.Item(RBox), Line), CType(StList_R_B2.Item(RBox - 1), Line), If(RBox > 0, CType(STList_R_T2.Item(RBox - 1), Line), New Line), Thi1)
+                                    Dim leftoen_DT_list As List(Of Line) = leftst_CPT_UP(CType(StList_R_B2.Item(RBox), Line), CType(StList_R_B2.Item(RBox - 1), Line), CType(STList_R_T2.Item(RBox - 1), Line), Thi1)
                                     For Each l As Line In leftoen_DT_list
                                         l.Layer = SM.layerName1
                                         l.ColorIndex = SM.acColor_JG

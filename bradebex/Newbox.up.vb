@@ -324,7 +324,7 @@ Partial Public Class Newbox
                                     ' Joins this segment to the previous straight one. The
                                     ' helper's lines are added only when DT1type is off and Angle1
                                     ' is not π/2.
-                                    Dim ress As List(Of Line) = upst_CT_right(CType(tt3(kk), Line), CType(tt3(kk - 1), Line), If(kk > 0, CType(tt1(kk - 1), Line), New Line), ll)
+                                    Dim ress As List(Of Line) = upst_CT_right(CType(tt3(kk), Line), CType(tt3(kk - 1), Line), CType(tt1(kk - 1), Line), ll)
 
                                     If Rightopen.DT.DT1type = False And Rightopen.DT.Angle1 <> Math.PI / 2 Then
                                         For Each res As Line In ress
@@ -371,7 +371,7 @@ Partial Public Class Newbox
                                     CType(tt4(kk), Line).EndPoint = New Point3d(led2.X + ll, led2.Y, 0)
                                 End If
                                 If i > startpoint And kk > 0 Then
-                                    Dim ress As List(Of Line) = upst_CT_left(CType(tt4(kk), Line), CType(tt4(kk - 1), Line), If(kk > 0, CType(tt2(kk - 1), Line), New Line), ll)
+                                    Dim ress As List(Of Line) = upst_CT_left(CType(tt4(kk), Line), CType(tt4(kk - 1), Line), CType(tt2(kk - 1), Line), ll)
                                     If Rightopen.DT.DT2type = False And Rightopen.DT.Angle2 <> Math.PI / 2 Then
                                         For Each res As Line In ress
                                             res.Layer = SM.layerName1
@@ -406,7 +406,7 @@ Partial Public Class Newbox
                                 CType(tt3(kk), Line).StartPoint = New Point3d(lst1.X + ll, lst1.Y, 0)
                                 CType(tt3(kk), Line).EndPoint = New Point3d(led1.X + ll, led1.Y, 0)
                                 If i > startpoint And kk > 0 Then
-                                    Dim ress As List(Of Line) = upst_CPT_right(CType(tt3(kk), Line), CType(tt3(kk - 1), Line), If(kk > 0, CType(tt1(kk - 1), Line), New Line), ll)
+                                    Dim ress As List(Of Line) = upst_CPT_right(CType(tt3(kk), Line), CType(tt3(kk - 1), Line), CType(tt1(kk - 1), Line), ll)
                                     For Each res As Line In ress
                                         res.Layer = SM.layerName1
                                         res.ColorIndex = SM.acColor_JG
@@ -429,7 +429,7 @@ Partial Public Class Newbox
                                 CType(tt4(kk), Line).StartPoint = New Point3d(lst2.X - ll, lst2.Y, 0)
                                 CType(tt4(kk), Line).EndPoint = New Point3d(led2.X - ll, led2.Y, 0)
                                 If i > startpoint And kk > 0 Then
-                                    Dim ress As List(Of Line) = upst_CPT_right(CType(tt4(kk), Line), CType(tt4(kk - 1), Line), If(kk > 0, CType(tt2(kk - 1), Line), New Line), ll)
+                                    Dim ress As List(Of Line) = upst_CPT_right(CType(tt4(kk), Line), CType(tt4(kk - 1), Line), CType(tt2(kk - 1), Line), ll)
                                     For Each res As Line In ress
                                         res.Layer = SM.layerName1
                                         res.ColorIndex = SM.acColor_JG
