@@ -58,27 +58,23 @@ Public Class BuckleTests
     ''' <summary>Where the decimal separator is a comma, both stores still read back their fractions.</summary>
     <Fact>
     Public Sub Buckles_with_fractions_are_drawn_back_where_the_decimal_separator_is_a_comma()
-        Dim was = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            KeepBuckles("Buckle1", {"Buckle1", "Buckle1_Mirrored"}, Sub() KeepBuckles("Buckle2", {"Buckle2", "Buckle2_Mirrored"},
-                Sub()
-                    Dim shape As New List(Of List(Of Tuple(Of Point2d, Double))) From {
-                        New List(Of Tuple(Of Point2d, Double)) From {Tuple.Create(New Point2d(0, 0), 0.25), Tuple.Create(New Point2d(10.5, 0), 0.0), Tuple.Create(New Point2d(10.5, 2.5), 0.0)}}
-                    Dim b1 As New Buckle1, b2 As New Buckle2
-                    For Each name In {"Buckle1", "Buckle1_Mirrored"}
-                        b1.WritePolylinesData(shape, Path.Combine(Dir, "Buckle", "Buckle1", name & ".HDs"))
-                        b2.WritePolylinesData(shape, Path.Combine(Dir, "Buckle", "Buckle2", name.Replace("1", "2") & ".HDs"))
-                    Next
-                    Dim db = NewDrawing("100,200", "100,200")
-                    b1.BucklepreviewDraw()
-                    b2.Bucklepreview()
-                    Dim drawn = All(Of Polyline)(db)
-                    Assert.Equal({0.25, 0.25, 0.25, 0.25}, drawn.Select(Function(p) p.GetBulgeAt(0)))
-                    Assert.All(drawn, Sub(p) Assert.Equal(New Vector2d(10.5, 2.5), p.GetPoint2dAt(2) - p.GetPoint2dAt(0)))
-                End Sub))
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = was
-        End Try
+        WithCommaDecimals(Sub()
+                              KeepBuckles("Buckle1", {"Buckle1", "Buckle1_Mirrored"}, Sub() KeepBuckles("Buckle2", {"Buckle2", "Buckle2_Mirrored"},
+                                  Sub()
+                                      Dim shape As New List(Of List(Of Tuple(Of Point2d, Double))) From {
+                                          New List(Of Tuple(Of Point2d, Double)) From {Tuple.Create(New Point2d(0, 0), 0.25), Tuple.Create(New Point2d(10.5, 0), 0.0), Tuple.Create(New Point2d(10.5, 2.5), 0.0)}}
+                                      Dim b1 As New Buckle1, b2 As New Buckle2
+                                      For Each name In {"Buckle1", "Buckle1_Mirrored"}
+                                          b1.WritePolylinesData(shape, Path.Combine(Dir, "Buckle", "Buckle1", name & ".HDs"))
+                                          b2.WritePolylinesData(shape, Path.Combine(Dir, "Buckle", "Buckle2", name.Replace("1", "2") & ".HDs"))
+                                      Next
+                                      Dim db = NewDrawing("100,200", "100,200")
+                                      b1.BucklepreviewDraw()
+                                      b2.Bucklepreview()
+                                      Dim drawn = All(Of Polyline)(db)
+                                      Assert.Equal({0.25, 0.25, 0.25, 0.25}, drawn.Select(Function(p) p.GetBulgeAt(0)))
+                                      Assert.All(drawn, Sub(p) Assert.Equal(New Vector2d(10.5, 2.5), p.GetPoint2dAt(2) - p.GetPoint2dAt(0)))
+                                  End Sub))
+                          End Sub)
     End Sub
 End Class

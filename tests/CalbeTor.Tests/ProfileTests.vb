@@ -72,18 +72,14 @@ Public Class ProfileTests
     <Fact>
     Public Sub A_profile_SQS_writes_where_the_decimal_separator_is_a_comma_reads_back_with_its_fractions()
         Dim file = Path.Combine(Dir, "lower", "Public", "lower.HDs")
-        Dim was = Threading.Thread.CurrentThread.CurrentCulture
         KeepFile(file, Sub()
                            Host.Feed(Add(NewDrawing(), Poly(False, 0, 0, 100.5, 0, 100.5, 50), Poly(False, 10, 10, 90, 10, 90, 50)))
-                           Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-                           Try
-                               Call New Save().lowerGetPolylinePoints()
-                               Using f As New Form2
-                                   Assert.Equal(100.5, CDbl(f.G_lower()))
-                               End Using
-                           Finally
-                               Threading.Thread.CurrentThread.CurrentCulture = was
-                           End Try
+                           WithCommaDecimals(Sub()
+                                                 Call New Save().lowerGetPolylinePoints()
+                                                 Using f As New Form2
+                                                     Assert.Equal(100.5, CDbl(f.G_lower()))
+                                                 End Using
+                                             End Sub)
                        End Sub)
     End Sub
 End Class

@@ -72,4 +72,15 @@ Public Module Drawing
             If keep Is Nothing Then IO.File.Delete(file) Else IO.File.WriteAllBytes(file, keep)
         End Try
     End Sub
+
+    ''' <summary>Runs body where the decimal separator is a comma (de-DE), then puts the culture back.</summary>
+    Public Sub WithCommaDecimals(body As Action)
+        Dim was = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            body()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = was
+        End Try
+    End Sub
 End Module

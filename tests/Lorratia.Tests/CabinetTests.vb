@@ -472,16 +472,12 @@ Public Class CabinetTests
     <Fact>
     Public Sub Bk_reads_decimal_settings_and_the_buckle_the_same_where_the_decimal_separator_is_a_comma()
         Save("Buckle/Buckle1/Buckle1.HDs", String.Join(Environment.NewLine, "Polyline Start", "0,0,0", "10.5,0,0.25", "10.5,3,0", "Polyline End"))
-        Dim was = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            Dim c As New Cabinet With {.FilePath = Path.Combine(Dir, "Buckle\Buckle1\Buckle1.HDs")}
-            c.callacColor()
-            Assert.Equal({1.0, 0.5}, {c.Thickness, c.BaseOffset})
-            Assert.Equal({0, 0, 0, 10.5, 0, 0.25, 10.5, 3, 0}, c.GETBuckle().Single().SelectMany(Function(v) {v.Item1.X, v.Item1.Y, v.Item2}))
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = was
-        End Try
+        WithCommaDecimals(Sub()
+                              Dim c As New Cabinet With {.FilePath = Path.Combine(Dir, "Buckle\Buckle1\Buckle1.HDs")}
+                              c.callacColor()
+                              Assert.Equal({1.0, 0.5}, {c.Thickness, c.BaseOffset})
+                              Assert.Equal({0, 0, 0, 10.5, 0, 0.25, 10.5, 3, 0}, c.GETBuckle().Single().SelectMany(Function(v) {v.Item1.X, v.Item1.Y, v.Item2}))
+                          End Sub)
     End Sub
 
     <Fact>

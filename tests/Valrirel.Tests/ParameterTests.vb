@@ -42,17 +42,13 @@ Public Class ParameterTests
 
     <Fact>
     Public Sub parameter_reads_decimal_settings_the_same_under_a_comma_culture()
-        Dim was = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            NewDrawing()
-            Dim sm As New Sheet_Metal
-            WithSettings(Defaults(), Sub() sm.parameter())
-            ' setting.xml's 0.5, 0.33 and 0.85, not 5, 33 and 85.
-            Assert.Equal({0.5, 0.33, 0.85}, {sm.paoyu, sm.value_K, sm.NOpc_TH})
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = was
-        End Try
+        WithCommaDecimals(Sub()
+                              NewDrawing()
+                              Dim sm As New Sheet_Metal
+                              WithSettings(Defaults(), Sub() sm.parameter())
+                              ' setting.xml's 0.5, 0.33 and 0.85, not 5, 33 and 85.
+                              Assert.Equal({0.5, 0.33, 0.85}, {sm.paoyu, sm.value_K, sm.NOpc_TH})
+                          End Sub)
     End Sub
 
     <Fact>

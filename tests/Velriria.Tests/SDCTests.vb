@@ -108,16 +108,12 @@ Public Class SDCTests
 
     <Fact>
     Public Sub Decimal_settings_read_the_same_under_a_comma_culture()
-        Dim was = Threading.Thread.CurrentThread.CurrentCulture
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
-        Try
-            Dim sdc As New newSCBT()
-            WithSettings(Settings, AddressOf sdc.public_value)
-            ' setting.xml's 0.1, not 1.
-            Assert.Equal({0.1, 0.1}, {sdc.HK, sdc.HK_HK})
-        Finally
-            Threading.Thread.CurrentThread.CurrentCulture = was
-        End Try
+        WithCommaDecimals(Sub()
+                              Dim sdc As New newSCBT()
+                              WithSettings(Settings, AddressOf sdc.public_value)
+                              ' setting.xml's 0.1, not 1.
+                              Assert.Equal({0.1, 0.1}, {sdc.HK, sdc.HK_HK})
+                          End Sub)
     End Sub
 
     <Fact>
