@@ -233,7 +233,7 @@ Partial Public Class Newbox
             offsetPolyline = TryCast(obj, Polyline)
         End If
         If offsetPolyline Is Nothing Then
-            DisposeCurves(collection)
+            SM.DisposeCurves(collection)
             Return 1
         End If
 
@@ -243,7 +243,7 @@ Partial Public Class Newbox
         ' count and order for these indices to land on the matching arc.
         Dim arcStartPoint = offsetPolyline.GetPoint3dAt(ARCsti)
         Dim arcEndPoint = offsetPolyline.GetPoint3dAt(ARCeni)
-        DisposeCurves(collection)
+        SM.DisposeCurves(collection)
         Dim startAngle As Double = Math.Atan2(arcStartPoint.Y - offsetArcSegment.Center.Y, arcStartPoint.X - offsetArcSegment.Center.X)
         Dim endAngle As Double = Math.Atan2(arcEndPoint.Y - offsetArcSegment.Center.Y, arcEndPoint.X - offsetArcSegment.Center.X)
         Dim lengths As Double
@@ -266,11 +266,6 @@ Partial Public Class Newbox
         ' Always returns 1, whatever the bend side.
         gettrun_ARC = 1
     End Function
-    Private Sub DisposeCurves(ByVal curves As DBObjectCollection)
-        For Each o As DBObject In curves
-            o.Dispose()
-        Next
-    End Sub
     Private Function gettrun_R(ByVal p0 As Point3d, ByVal p1 As Point3d, ByVal p2 As Point3d, ByVal Bp As Point3d, ByVal Quadrant As Double, ByRef endCC As Double) As Double
         Dim kx, K, ZG, ZG1 As Double
         Dim z As String

@@ -252,9 +252,7 @@ Public Class ROandSM
 
                         Dim startPoint As Point3d = NEWPOLY_PL.GetPoint3dAt(I + 1)
                         Dim endpoint3 As Point3d = NEWPOLY_PL.GetPoint3dAt(I + 2)
-                        For Each offObj As DBObject In NEWPOLY
-                            offObj.Dispose()
-                        Next
+                        Sheet_Metal.DisposeCurves(NEWPOLY)
                         Dim startAngle As Double = Math.Atan2(startPoint.Y - ArcSegment.Center.Y, startPoint.X - ArcSegment.Center.X)
                         Dim endAngle As Double = Math.Atan2(endpoint3.Y - ArcSegment.Center.Y, endpoint3.X - ArcSegment.Center.X)
 

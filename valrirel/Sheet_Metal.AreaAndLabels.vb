@@ -117,9 +117,7 @@ Partial Public Class Sheet_Metal
                     Dim ARCph_OFFSET As Autodesk.AutoCAD.Geometry.CircularArc2d = plOFFSET.GetArcSegment2dAt(i + 1)
                     Dim PtS_OFFSET As Point3d = plOFFSET.GetPoint3dAt(i + 1)
                     Dim PtEd_OFFSET As Point3d = plOFFSET.GetPoint3dAt(i + 2)
-                    For Each offsetObj As DBObject In offsetCurves
-                        offsetObj.Dispose()
-                    Next
+                    DisposeCurves(offsetCurves)
                     Dim startangle As Double = Math.Atan2(PtS_OFFSET.Y - ARCph_OFFSET.Center.Y, PtS_OFFSET.X - ARCph_OFFSET.Center.X)
                     Dim endangle As Double = Math.Atan2(PtEd_OFFSET.Y - ARCph_OFFSET.Center.Y, PtEd_OFFSET.X - ARCph_OFFSET.Center.X)
                     If i < poly.Poly_red.NumberOfVertices - 2 Then

@@ -554,9 +554,7 @@ Partial Public Class Sheet_Metal
         Dim arc2dwhite As CircularArc2d = poly_40.GetArcSegment2dAt(I)
         Dim Wst1 As Point3d = poly_40.GetPoint3dAt(I)
         Dim Wen1 As Point3d = poly_40.GetPoint3dAt(I + 1)
-        For Each offObj As DBObject In COR_40
-            offObj.Dispose()
-        Next
+        DisposeCurves(COR_40)
         Dim anglestred As Double = Math.Atan2(Wst1.Y - arc2dwhite.Center.Y, Wst1.X - arc2dwhite.Center.X)
         Dim anglestwhite As Double = Math.Atan2(Wen1.Y - arc2dwhite.Center.Y, Wen1.X - arc2dwhite.Center.X)
 

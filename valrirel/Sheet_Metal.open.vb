@@ -189,17 +189,13 @@ Partial Public Class Sheet_Metal
                         ' every entity already added for this part is discarded, not just the
                         ' rest.
                         If poly11 Is Nothing Then
-                            For Each offObj As DBObject In colcolt
-                                offObj.Dispose()
-                            Next
+                            DisposeCurves(colcolt)
                             ed.WriteMessage("带圆弧封闭图形需要留出0.01缝隙") : Exit Sub
                         End If
                         Dim arred4 As CircularArc2d = poly11.GetArcSegment2dAt(i + 1)
                         Dim arcpt1 As Point3d = poly11.GetPoint3dAt(i + 1)
                         Dim arcpt2 As Point3d = poly11.GetPoint3dAt(i + 2)
-                        For Each offObj As DBObject In colcolt
-                            offObj.Dispose()
-                        Next
+                        DisposeCurves(colcolt)
                         Dim ra1, ra2 As Double
                         ra1 = Math.Atan2(arcpt1.Y - arred4.Center.Y, arcpt1.X - arred4.Center.X)
                         ra2 = Math.Atan2(arcpt2.Y - arred4.Center.Y, arcpt2.X - arred4.Center.X)

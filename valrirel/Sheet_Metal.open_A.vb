@@ -212,9 +212,7 @@ Partial Public Class Sheet_Metal
                         Dim ARC3 As Point3d = Opcs.GetPoint3dAt(i + 2)
                         Dim st_Arc1 As Double = Atan2(ARC2.Y - ARC1.Center.Y, ARC2.X - ARC1.Center.X)
                         Dim end_Arc1 As Double = Atan2(ARC3.Y - ARC1.Center.Y, ARC3.X - ARC1.Center.X)
-                        For Each offObj As DBObject In OPCSLINE
-                            offObj.Dispose()
-                        Next
+                        DisposeCurves(OPCSLINE)
 
 
                         If i < poly.Poly_red.NumberOfVertices - 2 Then

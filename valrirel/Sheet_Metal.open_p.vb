@@ -246,9 +246,7 @@ Partial Public Class Sheet_Metal
                                 qzx = -Rarc_length
                             End If
                         End If
-                        For Each offObj As DBObject In line_clps
-                            offObj.Dispose()
-                        Next
+                        DisposeCurves(line_clps)
 
                     End If
                     '切割下限

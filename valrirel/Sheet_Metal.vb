@@ -303,4 +303,10 @@ Partial Public Class Sheet_Metal
         AAA.Calculate(KeyPath, mD8) '进行计算
     End Sub
 
+    ''' <summary>Disposes the curves an offset gave, once their points have been read.</summary>
+    Public Shared Sub DisposeCurves(ByVal curves As DBObjectCollection)
+        For Each curve As DBObject In curves
+            curve.Dispose()
+        Next
+    End Sub
 End Class
