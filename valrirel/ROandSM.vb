@@ -1620,10 +1620,11 @@ Public Class ROandSM
         Dim endPoint As Point3d = line.EndPoint
         Dim k As Double
 
-        ' Horizontal and vertical lines would give a slope of 0 or infinity. For them the start
-        ' point, or for a vertical line the chosen end, is moved straight by yOffset.
+        ' Horizontal and vertical lines would give a slope of 0 or infinity. For them the chosen
+        ' end is moved straight by yOffset.
         If Math.Abs(endPoint.Y - startPoint.Y) < 0.000001 Then
-            Return New Point3d(startPoint.X, startPoint.Y + yOffset, startPoint.Z)
+            Dim hBase As Point3d = If(STandEN = 2, endPoint, startPoint)
+            Return New Point3d(hBase.X, hBase.Y + yOffset, hBase.Z)
         End If
 
         If Math.Abs(endPoint.X - startPoint.X) < 0.000001 Then

@@ -102,6 +102,13 @@ Public Class JMTests
     End Sub
 
     <Fact>
+    Public Sub GetNewL_moves_the_chosen_end_of_a_level_edge()
+        Dim level As New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0))
+        Assert.Equal(New Point3d(10, -3, 0), New ROandSM().GetNewL(level, -3, 2))
+        Assert.Equal(New Point3d(0, -3, 0), New ROandSM().GetNewL(level, -3, 1))
+    End Sub
+
+    <Fact>
     Public Sub the_groove_allowance_follows_the_note_Half_and_the_K_factor()
         NewDrawing()
         Dim ed = Application.DocumentManager.MdiActiveDocument.Editor
