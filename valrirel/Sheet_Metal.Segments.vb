@@ -709,6 +709,7 @@ Partial Public Class Sheet_Metal
                 pl.Linetype = polyline.Linetype
                 pl.LinetypeScale = polyline.LinetypeScale
                 pl.LineWeight = polyline.LineWeight
+                pl.Closed = polyline.Closed
                 Return pl
             Catch ex As Exception
                 Return polyline

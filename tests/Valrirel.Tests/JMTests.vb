@@ -102,6 +102,17 @@ Public Class JMTests
     End Sub
 
     <Fact>
+    Public Sub GETopenPOLY_keeps_a_closed_section_closed_after_merging_a_doubled_vertex()
+        NewDrawing()
+        Dim ed = Application.DocumentManager.MdiActiveDocument.Editor
+        Dim red = Poly(True, 0, 0, 60, 0, 60, 0, 60, 100, 0, 100) : red.ColorIndex = 1
+        Dim white = Poly(True, 1, 1, 59, 1, 59, 99, 1, 99)
+        Dim parts = New Sheet_Metal With {.paoyu = 0.5}.GETopenPOLY(New List(Of MText), New List(Of twoPoly) From {New twoPoly(red, white, Nothing)}, ed, 2)
+        Assert.Equal(4, parts(0).Poly_red.NumberOfVertices)
+        Assert.True(parts(0).Poly_red.Closed)
+    End Sub
+
+    <Fact>
     Public Sub GetNewL_moves_the_chosen_end_of_a_level_edge()
         Dim level As New Line(New Point3d(0, 0, 0), New Point3d(10, 0, 0))
         Assert.Equal(New Point3d(10, -3, 0), New ROandSM().GetNewL(level, -3, 2))
