@@ -563,6 +563,7 @@ Partial Public Class route_open
 
             End If
         Catch ex As Exception
+            ed.WriteMessage(vbLf & "发生错误: " & ex.Message & vbCrLf)
         End Try
         '载入变量D8
         Dim LOADVAR = New valrirel.one

@@ -134,4 +134,13 @@ Public Class RouteTests
         Assert.Contains("未识别到路径", Said(Sub() Run(1)))
         Assert.Equal(3, All(Of Entity)(db).Count)
     End Sub
+
+    <Fact>
+    Public Sub A_failure_while_laying_out_is_reported()
+        ' A section on the path's opening bend: no straight there to offset the path from.
+        Dim path = Poly(False, 0, 60, 200, 260, 200, 860)
+        path.SetBulgeAt(0, Math.Tan(Math.PI / 8))
+        Drawing(path, 40, 60, 0, 60, 0, 0, 40, 58, 2, 58, 2, 0)
+        Assert.Contains("发生错误", Said(Sub() Run(1)))
+    End Sub
 End Class
