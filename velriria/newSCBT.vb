@@ -230,7 +230,7 @@ Public Class newSCBT
 
                 Dim ent As Entity = tr.GetObject(id, OpenMode.ForRead)
                 If TypeOf ent Is Polyline Then
-                    selectedPolylines.Add(TryCast(ent, Polyline))
+                    selectedPolylines.Add(TryCast(ent.Clone(), Polyline))
                 End If
             Next
         End Using
