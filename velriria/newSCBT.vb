@@ -1175,8 +1175,8 @@ Public Class newSCBT
                 ' The matching holes on the back panel use the same count and margin as this
                 ' piece's edge slots. They are shifted by the piece's offset from the inner
                 ' outline poly and by the gaps D and L.
-                Dim Wh As Double = BACKBOST.X + poly1.GeometricExtents.MinPoint.X - poly.GeometricExtents.MinPoint.X - J_J / 2 + D
-                Dim Hh As Double = BACKBOST.Y + HXspac + L - K_K / 2
+                Dim Wh As Double = BACKBOST.X + poly1.GeometricExtents.MinPoint.X - poly.GeometricExtents.MinPoint.X - J_J / 2 + L
+                Dim Hh As Double = BACKBOST.Y + HXspac + D - K_K / 2
                 Dim jhh As Double = poly1.GeometricExtents.MaxPoint.X - poly1.GeometricExtents.MinPoint.X
                 showStart = New Point3d(Wh, Hh + (poly1.GeometricExtents.MinPoint.Y - poly.GeometricExtents.MinPoint.Y), 0)
                 For Each pon As Polyline In hole(back_Spacing - K_K, jhh + J_J, Buk_w, TcountY, showStart, 4)

@@ -85,6 +85,19 @@ Public Class SDCTests
     End Sub
 
     <Fact>
+    Public Sub An_upright_s_back_panel_holes_sit_under_it_when_the_left_and_bottom_gaps_differ()
+        Dim db = NewDrawing()
+        Dim sdc As New newSCBT()
+        WithSettings(Settings, AddressOf sdc.public_value)
+        ' Gaps left 30 and bottom 20, as in openW's own example; the upright is 490 to 510 in the outline.
+        sdc.openW(Outer, Poly(True, 30, 20, 970, 20, 970, 580, 30, 580), New Point3d(2000, 0, 0), New List(Of Polyline), New List(Of Polyline) From {Upright})
+        Dim back = All(Of RotatedDimension)(db).First(Function(d) d.Measurement = 1000).XLine1Point
+        Dim holes = All(Of Polyline)(db).Where(Function(p) p.Closed AndAlso p.GeometricExtents.MinPoint.X > back.X AndAlso p.GeometricExtents.MaxPoint.X < back.X + 1000).ToList()
+        Assert.Equal(5, holes.Count)
+        Assert.All(holes, Sub(h) Assert.Equal(back.X + 500, (h.GeometricExtents.MinPoint.X + h.GeometricExtents.MaxPoint.X) / 2, 6))
+    End Sub
+
+    <Fact>
     Public Sub Solid_cabinet_lays_its_panels_out_from_the_picked_point_with_each_gap_on_its_own_side()
         Dim db = NewDrawing()
         Dim sc As New velriria.SoftKey.Solid_cabinet()
