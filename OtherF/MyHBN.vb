@@ -425,9 +425,9 @@ Public Class MyHBN
                             Dim ln As Line = DirectCast(ent, Line)
                             ' 检查线段是否为竖线段（X坐标相等）
                             If Math.Abs(ln.StartPoint.X - ln.EndPoint.X) < tolerance Then
-                                verticalSegments.Add(ln)
+                                verticalSegments.Add(New Line(ln.StartPoint, ln.EndPoint))
                             ElseIf Math.Abs(ln.StartPoint.Y - ln.EndPoint.Y) < tolerance Then
-                                horizontalSegments.Add(ln)
+                                horizontalSegments.Add(New Line(ln.StartPoint, ln.EndPoint))
                             End If
                         ElseIf TypeOf ent Is Polyline Then
                             ' 检查实体是否是多段线
