@@ -249,7 +249,8 @@ Partial Public Class Newbox
     ''' <returns></returns>
     Private Function upst_CPT_right(line As Line, Plien As Line, PCline As Line, YdQy As Double) As List(Of Line)
         ' Always returns the connector from line's start to Plien's end; neither line nor Plien is
-        ' moved. Only PCline's start can be pulled right to XdL.
+        ' moved. PCline's start is pulled right to XdL, or, when PCline lies wholly right of XdL
+        ' (the other side), its end with the smaller X is pulled left to XdL.
         upst_CPT_right = New List(Of Line)
         Dim XdL As Double
 
@@ -264,12 +265,18 @@ Partial Public Class Newbox
                 If PCline.StartPoint.X < XdL Then
                     PCline.StartPoint = New Point3d(XdL, PCline.StartPoint.Y, 0)
                 End If
+                If PCline.StartPoint.X > XdL And PCline.EndPoint.X > XdL Then
+                    If PCline.StartPoint.X < PCline.EndPoint.X Then PCline.StartPoint = New Point3d(XdL, PCline.StartPoint.Y, 0) Else PCline.EndPoint = New Point3d(XdL, PCline.EndPoint.Y, 0)
+                End If
             End If
         End If
         If line.StartPoint.Y < line.EndPoint.Y Then
             If PCline.StartPoint.Y >= line.StartPoint.Y And PCline.StartPoint.Y <= line.EndPoint.Y Then
                 If PCline.StartPoint.X < XdL Then
                     PCline.StartPoint = New Point3d(XdL, PCline.StartPoint.Y, 0)
+                End If
+                If PCline.StartPoint.X > XdL And PCline.EndPoint.X > XdL Then
+                    If PCline.StartPoint.X < PCline.EndPoint.X Then PCline.StartPoint = New Point3d(XdL, PCline.StartPoint.Y, 0) Else PCline.EndPoint = New Point3d(XdL, PCline.EndPoint.Y, 0)
                 End If
             End If
         End If

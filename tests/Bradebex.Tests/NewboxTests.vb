@@ -108,11 +108,29 @@ Public Class NewboxTests
                    p({130, -59, 116, -59, 116, -49, 101, -49, 101, 49, 116, 49, 116, 59, 130, 59}))
     End Function
 
-    ''' <summary>JMN's lines under PCLP (layer and ends), mirrored back when the sections were.</summary>
-    Private Shared Function SteppedPattern(m As Integer, swap As Boolean) As List(Of String)
+    ''' <summary>The tray with its four walls stepped out 10 at 15 high and turned back down to 5 high, as SteppedSections mirrors and swaps it.</summary>
+    Private Shared Function HemmedSections(db As Database, m As Integer, swap As Boolean) As String
+        Dim p = Function(xy As Double()) As Polyline
+                    For k = 0 To xy.Length - 1 Step 2
+                        xy(k) = 100 + m * (xy(k) - 100)
+                        If swap Then Dim t = xy(k) : xy(k) = xy(k + 1) : xy(k + 1) = t
+                    Next
+                    Return Poly(False, xy)
+                End Function
+        Dim outer1 = p({-10, 5, -10, 15, 0, 15, 0, 0, 200, 0, 200, 15, 210, 15, 210, 5})
+        Dim outer2 = p({105, -60, 115, -60, 115, -50, 100, -50, 100, 50, 115, 50, 115, 60, 105, 60})
+        outer1.ColorIndex = 1
+        outer2.ColorIndex = 1
+        Return Add(db, outer1, p({-11, 5, -11, 16, 1, 16, 1, 1, 199, 1, 199, 16, 211, 16, 211, 5}), outer2,
+                   p({105, -61, 116, -61, 116, -49, 101, -49, 101, 49, 116, 49, 116, 61, 105, 61}))
+    End Function
+
+    ''' <summary>JMN's lines under PCLP (layer and ends), mirrored back when the sections were; hemmed: HemmedSections with Aid_H and Aid_V instead.</summary>
+    Private Shared Function SteppedPattern(m As Integer, swap As Boolean, Optional hemmed As Boolean = False) As List(Of String)
         Dim db = NewDrawing()
-        Autodesk.AutoCAD.StandIn.Host.Feed(SteppedSections(db, m, swap), "500,0")
-        WithSettings(Defaults(<Page26 Slot="0" Slotvalue="0" JTSlot="0" Aid_H="0" Aid_V="0" ErrMG="0" PCLP="1"/>), AddressOf New Newbox().BoxstartRun)
+        Autodesk.AutoCAD.StandIn.Host.Feed(If(hemmed, HemmedSections(db, m, swap), SteppedSections(db, m, swap)), "500,0")
+        Dim aid = If(hemmed, "1", "0")
+        WithSettings(Defaults(<Page26 Slot="0" Slotvalue="0" JTSlot="0" Aid_H=<%= aid %> Aid_V=<%= aid %> ErrMG="0" PCLP=<%= If(hemmed, "0", "1") %>/>), AddressOf New Newbox().BoxstartRun)
         Dim pt = Function(q As Point3d) If(m = 1, q, If(swap, New Point3d(q.X, -q.Y, 0), New Point3d(1000 - q.X, q.Y, 0)))
         Dim res As New List(Of String)
         For Each l In All(Of Line)(db)
@@ -127,5 +145,11 @@ Public Class NewboxTests
     Public Sub Mirrored_sections_give_mirrored_patterns_under_PCLP()
         Assert.Equal(SteppedPattern(1, False), SteppedPattern(-1, False))
         Assert.Equal(SteppedPattern(1, True), SteppedPattern(-1, True))
+    End Sub
+
+    <Fact>
+    Public Sub Mirrored_hemmed_sections_give_mirrored_patterns_under_Aid_H_and_Aid_V()
+        ' the bend lines beside the turned-back hems of the up and lower flaps reach the outline at both ends
+        Assert.Equal(SteppedPattern(1, False, True), SteppedPattern(-1, False, True))
     End Sub
 End Class
