@@ -211,7 +211,8 @@ Partial Public Class Newbox
 
     ''' <summary>
     ''' Always returns a connector from line's start to Plien's end, and raises PCline's start up to
-    ''' the edge when it lies inside line's X span.
+    ''' the edge when it lies inside line's X span; when PCline lies wholly above the edge (the other
+    ''' side), its lower end is lowered to the edge instead.
     ''' </summary>
     Private Function leftst_CPT_UP(ByVal line As Line, ByVal Plien As Line,
                                    ByVal PCline As Line, ByVal YdQy As Double) As List(Of Line)
@@ -224,12 +225,18 @@ Partial Public Class Newbox
                 If PCline.StartPoint.Y < linPy Then
                     PCline.StartPoint = New Point3d(PCline.StartPoint.X, linPy, 0)
                 End If
+                If PCline.StartPoint.Y > linPy And PCline.EndPoint.Y > linPy Then
+                    If PCline.StartPoint.Y < PCline.EndPoint.Y Then PCline.StartPoint = New Point3d(PCline.StartPoint.X, linPy, 0) Else PCline.EndPoint = New Point3d(PCline.EndPoint.X, linPy, 0)
+                End If
             End If
         End If
         If line.StartPoint.X < line.EndPoint.X Then
             If PCline.StartPoint.X >= line.StartPoint.X And PCline.StartPoint.X <= line.EndPoint.X Then
                 If PCline.StartPoint.Y < linPy Then
                     PCline.StartPoint = New Point3d(PCline.StartPoint.X, linPy, 0)
+                End If
+                If PCline.StartPoint.Y > linPy And PCline.EndPoint.Y > linPy Then
+                    If PCline.StartPoint.Y < PCline.EndPoint.Y Then PCline.StartPoint = New Point3d(PCline.StartPoint.X, linPy, 0) Else PCline.EndPoint = New Point3d(PCline.EndPoint.X, linPy, 0)
                 End If
             End If
         End If

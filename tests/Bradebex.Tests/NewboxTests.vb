@@ -151,5 +151,7 @@ Public Class NewboxTests
     Public Sub Mirrored_hemmed_sections_give_mirrored_patterns_under_Aid_H_and_Aid_V()
         ' the bend lines beside the turned-back hems of the up and lower flaps reach the outline at both ends
         Assert.Equal(SteppedPattern(1, False, True), SteppedPattern(-1, False, True))
+        ' and of the left and right flaps
+        Assert.Equal(SteppedPattern(1, True, True), SteppedPattern(-1, True, True))
     End Sub
 End Class
