@@ -612,10 +612,13 @@ Public Class Form2
         GETvalue = set1.GETSETstring("/Setting/Page2/@" & key)
     End Function
     ''' <summary>
-    ''' Closing reopens the custom form through hdstart; only AutoCAD runtime exceptions from that
-    ''' call are ignored.
+    ''' Closing stops the four profile watchers, however the form was closed, then reopens the
+    ''' custom form through hdstart; only AutoCAD runtime exceptions from that call are ignored.
     ''' </summary>
     Private Sub Form2_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        For Each w In {watcher1, watcher2, watcher3, watcher4}
+            w?.Dispose()
+        Next
         Try
             Dim ccl As New hdstart
             ccl.ShowCustomForm1()

@@ -132,4 +132,14 @@ Public Class FormTests
             Next
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Form2_closed_with_Cancel_stops_watching_the_profile_files()
+        Dim f As New Form2
+        f.Show()
+        Ctl(Of Button)(f, "HdButton14").PerformClick()
+        Application.OpenForms("Form1")?.Close()
+        Dim w = CType(GetType(Form2).GetField("watcher1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), IO.FileSystemWatcher)
+        Assert.Throws(Of ObjectDisposedException)(Sub() w.EnableRaisingEvents = True)   ' disposed, so no later file change reaches the closed form
+    End Sub
 End Class
