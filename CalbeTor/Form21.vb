@@ -803,7 +803,7 @@ Public Class Form21
                                   MessageBoxButtons.OK, _
                                   MessageBoxIcon.Information)
 
-                Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                Catch ex As System.Exception
                     MessageBox.Show($"导出文件失败: {ex.Message}", _
                                   "错误", _
                                   MessageBoxButtons.OK, _
@@ -891,7 +891,7 @@ Public Class Form21
                                 File.Copy(sourceFilePath, destFilePath)
                                 successCount += 1
                             End If
-                        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+                        Catch ex As System.Exception
                             MessageBox.Show($"复制文件 {Path.GetFileName(sourceFilePath)} 失败: {ex.Message}",
                                     "错误",
                                     MessageBoxButtons.OK,

@@ -142,4 +142,31 @@ Public Class FormTests
         Dim w = CType(GetType(Form2).GetField("watcher1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), IO.FileSystemWatcher)
         Assert.Throws(Of ObjectDisposedException)(Sub() w.EnableRaisingEvents = True)   ' disposed, so no later file change reaches the closed form
     End Sub
+
+    <Fact>
+    Public Sub Form21_import_that_cannot_copy_a_template_says_so_instead_of_throwing()
+        Dim src = IO.Path.Combine(IO.Path.GetTempPath(), "t.hdp")
+        IO.File.WriteAllText(src, "")
+        NewDrawing("", "")                      ' Enter closes the failure box and the summary box
+        Host.WatchMessageBoxes()
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) o.GetType().Name = "DialogForm")
+                               If dlg Is Nothing Then Return
+                               t.Stop()
+                               dlg.Controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() = GetType(ComboBox) AndAlso c.Text = "").Text = src
+                               dlg.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Open").PerformClick()
+                               IO.File.Delete(src)    ' picked, then gone (a drive taken out), so the copy fails
+                           End Sub
+        t.Start()
+        Dim f As New Form21
+        Try
+            f.Show()
+            Ctl(Of Button)(f, "HdButton10").PerformClick()
+        Finally
+            t.Stop()
+            f.Close()
+            Application.OpenForms("Form1")?.Close()
+        End Try
+    End Sub
 End Class
