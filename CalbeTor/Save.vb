@@ -116,7 +116,7 @@ Public Class Save
                 ed.WriteMessage(vbLf & "操作已取消." & vbLf)
             End If
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ' Only AutoCAD runtime exceptions are reported here. File-system and index exceptions
             ' leave the method.
             ed.WriteMessage(vbLf & "写入文件时出错: " & ex.Message)
@@ -272,7 +272,8 @@ Public Class Save
                     pointsYmax = polylinePoints1
                 End If
                 ' pointsYmin needs at least two vertices and pointsYmax at least one. When only
-                ' one open polyline is selected, pointsYmax is empty and this line throws.
+                ' one open polyline is selected, pointsYmax is empty: this line throws and the
+                ' Catch below reports it.
                 Dim origin As Point3d = pointsYmin(0)
                 Dim point1 As Point3d = pointsYmin(1)
                 Dim point0 As Point3d = pointsYmax(0)
@@ -358,7 +359,7 @@ Public Class Save
             End If
 
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "Error: " & ex.Message)
         End Try
     End Sub
@@ -410,7 +411,7 @@ Public Class Save
                 ed.WriteMessage(vbLf & "操作已取消." & vbLf)
             End If
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "写入文件时出错: " & ex.Message)
         End Try
     End Sub
@@ -610,7 +611,7 @@ Public Class Save
             End If
 
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "Error: " & ex.Message)
         End Try
     End Sub
@@ -657,7 +658,7 @@ Public Class Save
                 ed.WriteMessage(vbLf & "操作已取消." & vbLf)
             End If
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "写入文件时出错: " & ex.Message)
         End Try
     End Sub
@@ -810,7 +811,7 @@ Public Class Save
             End If
 
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "Error: " & ex.Message)
         End Try
     End Sub
@@ -854,7 +855,7 @@ Public Class Save
                 ed.WriteMessage(vbLf & "操作已取消." & vbLf)
             End If
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "写入文件时出错: " & ex.Message)
         End Try
     End Sub
@@ -992,7 +993,7 @@ Public Class Save
             End If
 
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "Error: " & ex.Message)
         End Try
     End Sub
@@ -1035,7 +1036,7 @@ Public Class Save
                 ed.WriteMessage(vbLf & "操作已取消." & vbLf)
             End If
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "写入文件时出错: " & ex.Message)
         End Try
     End Sub
@@ -1180,7 +1181,7 @@ Public Class Save
             End If
 
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "Error: " & ex.Message)
         End Try
     End Sub
@@ -1223,7 +1224,7 @@ Public Class Save
                 ed.WriteMessage(vbLf & "操作已取消." & vbLf)
             End If
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "写入文件时出错: " & ex.Message)
         End Try
     End Sub
@@ -1362,7 +1363,7 @@ Public Class Save
             End If
 
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "Error: " & ex.Message)
         End Try
     End Sub
@@ -1404,7 +1405,7 @@ Public Class Save
                 ed.WriteMessage(vbLf & "操作已取消." & vbLf)
             End If
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "写入文件时出错: " & ex.Message)
         End Try
     End Sub
@@ -1488,8 +1489,8 @@ Public Class Save
                 End If
                 Dim origin As Point3d = pointsYmin(0)
                 Dim point1 As Point3d = pointsYmin(1)
-                ' At least two polylines must be selected, or the second list is empty and this
-                ' line throws.
+                ' At least two polylines must be selected, or the second list is empty, this
+                ' line throws and the Catch below reports it.
                 Dim point0 As Point3d = pointsYmax(0)
                 Dim v1 As Vector3d = point1 - origin
                 Dim v2 As Vector3d = point0 - origin
@@ -1528,7 +1529,7 @@ Public Class Save
             End If
 
 
-        Catch ex As Autodesk.AutoCAD.Runtime.Exception
+        Catch ex As System.Exception
             ed.WriteMessage(vbLf & "Error: " & ex.Message)
         End Try
     End Sub

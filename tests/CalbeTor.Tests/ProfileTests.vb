@@ -61,11 +61,11 @@ Public Class ProfileTests
     End Sub
 
     <Fact>
-    Public Sub SQS_with_one_outline_writes_nothing()
+    Public Sub SQS_with_one_outline_says_so_and_writes_nothing()
         Dim file = Path.Combine(Dir, "lower", "Public", "lower.HDs")
         Dim shipped = IO.File.ReadAllBytes(file)
         Host.Feed(Add(NewDrawing(), Poly(False, 0, 0, 100, 0, 100, 50)))
-        Assert.ThrowsAny(Of Exception)(Sub() Call New Save().lowerGetPolylinePoints())
+        Assert.Contains("Error: ", Said(Sub() Call New Save().lowerGetPolylinePoints()))
         Assert.Equal(shipped, IO.File.ReadAllBytes(file))
     End Sub
 
