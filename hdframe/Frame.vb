@@ -17,7 +17,7 @@ Imports Autodesk.AutoCAD.Runtime.Exception
 Public Class Frame
     Public dllDirectory As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
 
-#If False Then ' HDframe is registered once, by CalbeTor (012 frame.vb)
+#If False Then ' HDframe is registered once, by CalbeTor (CalbeTor/frame.vb)
     <CommandMethod("HDframe")>
 #End If
     Public Sub fr(ByVal txt As String, ByVal Texthight As Double)
