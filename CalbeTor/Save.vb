@@ -117,8 +117,6 @@ Public Class Save
             End If
 
         Catch ex As System.Exception
-            ' Only AutoCAD runtime exceptions are reported here. File-system and index exceptions
-            ' leave the method.
             ed.WriteMessage(vbLf & "写入文件时出错: " & ex.Message)
         End Try
 
