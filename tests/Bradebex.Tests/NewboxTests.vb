@@ -91,8 +91,9 @@ Public Class NewboxTests
     End Sub
 
     ''' <summary>An L section across (base 0 to 200, a stepped wall at its right end) and a section along with stepped walls,
-    ''' mirrored about x = 100 when m is -1, x and y swapped when swap is set.</summary>
-    Private Shared Function SteppedSections(db As Database, m As Integer, swap As Boolean) As String
+    ''' mirrored about x = 100 when m is -1, x and y swapped when swap is set; hemmed: a tray instead, its four walls stepped
+    ''' out 10 at 15 high and turned back down to 5 high.</summary>
+    Private Shared Function SteppedSections(db As Database, m As Integer, swap As Boolean, Optional hemmed As Boolean = False) As String
         Dim p = Function(xy As Double()) As Polyline
                     For k = 0 To xy.Length - 1 Step 2
                         xy(k) = 100 + m * (xy(k) - 100)
@@ -100,35 +101,18 @@ Public Class NewboxTests
                     Next
                     Return Poly(False, xy)
                 End Function
-        Dim outer1 = p({0, 0, 200, 0, 200, 15, 210, 15, 210, 30})
-        Dim outer2 = p({130, -60, 115, -60, 115, -50, 100, -50, 100, 50, 115, 50, 115, 60, 130, 60})
+        Dim outer1 = p(If(hemmed, {-10.0, 5, -10, 15, 0, 15, 0, 0, 200, 0, 200, 15, 210, 15, 210, 5}, {0.0, 0, 200, 0, 200, 15, 210, 15, 210, 30}))
+        Dim outer2 = p(If(hemmed, {105.0, -60, 115, -60, 115, -50, 100, -50, 100, 50, 115, 50, 115, 60, 105, 60}, {130.0, -60, 115, -60, 115, -50, 100, -50, 100, 50, 115, 50, 115, 60, 130, 60}))
         outer1.ColorIndex = 1
         outer2.ColorIndex = 1
-        Return Add(db, outer1, p({0, 1, 199, 1, 199, 16, 209, 16, 209, 30}), outer2,
-                   p({130, -59, 116, -59, 116, -49, 101, -49, 101, 49, 116, 49, 116, 59, 130, 59}))
+        Return Add(db, outer1, p(If(hemmed, {-11.0, 5, -11, 16, 1, 16, 1, 1, 199, 1, 199, 16, 211, 16, 211, 5}, {0.0, 1, 199, 1, 199, 16, 209, 16, 209, 30})), outer2,
+                   p(If(hemmed, {105.0, -61, 116, -61, 116, -49, 101, -49, 101, 49, 116, 49, 116, 61, 105, 61}, {130.0, -59, 116, -59, 116, -49, 101, -49, 101, 49, 116, 49, 116, 59, 130, 59})))
     End Function
 
-    ''' <summary>The tray with its four walls stepped out 10 at 15 high and turned back down to 5 high, as SteppedSections mirrors and swaps it.</summary>
-    Private Shared Function HemmedSections(db As Database, m As Integer, swap As Boolean) As String
-        Dim p = Function(xy As Double()) As Polyline
-                    For k = 0 To xy.Length - 1 Step 2
-                        xy(k) = 100 + m * (xy(k) - 100)
-                        If swap Then Dim t = xy(k) : xy(k) = xy(k + 1) : xy(k + 1) = t
-                    Next
-                    Return Poly(False, xy)
-                End Function
-        Dim outer1 = p({-10, 5, -10, 15, 0, 15, 0, 0, 200, 0, 200, 15, 210, 15, 210, 5})
-        Dim outer2 = p({105, -60, 115, -60, 115, -50, 100, -50, 100, 50, 115, 50, 115, 60, 105, 60})
-        outer1.ColorIndex = 1
-        outer2.ColorIndex = 1
-        Return Add(db, outer1, p({-11, 5, -11, 16, 1, 16, 1, 1, 199, 1, 199, 16, 211, 16, 211, 5}), outer2,
-                   p({105, -61, 116, -61, 116, -49, 101, -49, 101, 49, 116, 49, 116, 61, 105, 61}))
-    End Function
-
-    ''' <summary>JMN's lines under PCLP (layer and ends), mirrored back when the sections were; hemmed: HemmedSections with Aid_H and Aid_V instead.</summary>
+    ''' <summary>JMN's lines under PCLP (layer and ends), mirrored back when the sections were; hemmed: the tray, with Aid_H and Aid_V instead.</summary>
     Private Shared Function SteppedPattern(m As Integer, swap As Boolean, Optional hemmed As Boolean = False) As List(Of String)
         Dim db = NewDrawing()
-        Autodesk.AutoCAD.StandIn.Host.Feed(If(hemmed, HemmedSections(db, m, swap), SteppedSections(db, m, swap)), "500,0")
+        Autodesk.AutoCAD.StandIn.Host.Feed(SteppedSections(db, m, swap, hemmed), "500,0")
         Dim aid = If(hemmed, "1", "0")
         WithSettings(Defaults(<Page26 Slot="0" Slotvalue="0" JTSlot="0" Aid_H=<%= aid %> Aid_V=<%= aid %> ErrMG="0" PCLP=<%= If(hemmed, "0", "1") %>/>), AddressOf New Newbox().BoxstartRun)
         Dim pt = Function(q As Point3d) If(m = 1, q, If(swap, New Point3d(q.X, -q.Y, 0), New Point3d(1000 - q.X, q.Y, 0)))
