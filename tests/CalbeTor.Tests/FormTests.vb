@@ -149,13 +149,16 @@ Public Class FormTests
         IO.File.WriteAllText(src, "")
         NewDrawing("", "")                      ' Enter closes the failure box and the summary box
         Host.WatchMessageBoxes()
-        Dim t As New Timer With {.Interval = 100}
+        Dim t As New Timer With {.Interval = 100}, typed = 0
         AddHandler t.Tick, Sub()
                                Dim dlg = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(o) o.GetType().Name = "DialogForm")
                                If dlg Is Nothing Then Return
-                               t.Stop()
-                               dlg.Controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() = GetType(ComboBox) AndAlso c.Text = "").Text = src
+                               ' the folder first, then the file in it, as a user types them
+                               dlg.Controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() = GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = If(typed = 0, IO.Path.GetDirectoryName(src), "t.hdp")
                                dlg.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Open").PerformClick()
+                               typed += 1
+                               If typed < 2 Then Return
+                               t.Stop()
                                IO.File.Delete(src)    ' picked, then gone (a drive taken out), so the copy fails
                            End Sub
         t.Start()
