@@ -145,8 +145,9 @@ Public Class MyHBN
                     ' a2, a4, a5 and a6 record whether the previous segment went up, down, right
                     ' or left. a1 and a3 record whether the previous pair's right-hand line is red
                     ' or green. Red turns clockwise (right to down, down to left, left to up, up
-                    ' to right) and green turns counter-clockwise. Only one coordinate changes per
-                    ' segment, so every segment is horizontal or vertical.
+                    ' to right) and green turns counter-clockwise; any other colour goes straight
+                    ' on. Only one coordinate changes per segment, so every segment is horizontal or
+                    ' vertical.
                     If a2 = 1 And a1 = 1 Then
                         a = x + distancesAndColors(i).Item1.ToString
                     End If
@@ -170,6 +171,10 @@ Public Class MyHBN
                     End If
                     If a6 = 1 And a3 = 1 Then
                         b = y - distancesAndColors(i).Item1.ToString
+                    End If
+                    If i > 0 And a1 = 0 And a3 = 0 Then
+                        a = x + (a5 - a6) * distancesAndColors(i).Item1
+                        b = y + (a2 - a4) * distancesAndColors(i).Item1
                     End If
                     Dim a7 As Line = New Line(New Point3d(x, y, 0), New Point3d(a, b, 0))
 
@@ -351,6 +356,10 @@ Public Class MyHBN
                     If a6 = 1 And a3 = 1 Then
                             b = y - distancesAndColors(i).Item1.ToString
                         End If
+                    If i > 0 And a1 = 0 And a3 = 0 Then
+                        a = x + (a5 - a6) * distancesAndColors(i).Item1
+                        b = y + (a2 - a4) * distancesAndColors(i).Item1
+                    End If
                     Dim a7 As Line = New Line(New Point3d(x, y, 0), New Point3d(a, b, 0))
                     acBlkTblRec.AppendEntity(a7)
                     trans.AddNewlyCreatedDBObject(a7, True)

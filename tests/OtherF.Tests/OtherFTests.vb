@@ -44,6 +44,18 @@ Public Class OtherFTests
     End Sub
 
     <Fact>
+    Public Sub A_white_right_hand_line_goes_straight_on_in_HAD201_and_HAD304()
+        For Each name In {"HAD201", "HAD304"}
+            Dim db = NewDrawing()
+            Dim sel = Add(db, Ln(100, 0, 100, 9, 1), Ln(350, 0, 350, 9, 7), Ln(500, 0, 500, 9, 1))
+            Host.Feed("3", sel, "0,0")
+            Run(name)
+            Dim drawn = All(Of Line)(db).Skip(3).Select(Function(l) (l.StartPoint, l.EndPoint)).ToList()
+            Assert.Equal({(New Point3d(0, 0, 0), New Point3d(253, 0, 0)), (New Point3d(253, 0, 0), New Point3d(406, 0, 0))}, drawn)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub A_cancelled_prompt_changes_nothing()
         Dim db = NewDrawing()
         Dim sel = Add(db, Ln(100, 0, 100, 9, 1), Ln(350, 0, 350, 9, 1))
