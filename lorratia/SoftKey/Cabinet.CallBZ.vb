@@ -19,7 +19,7 @@ Namespace SoftKey
 Partial Public Class Cabinet
 
     ''' <summary>
-    ''' The caller owns the transaction. This method never commits it.
+    ''' The caller owns the transaction. This method never commits or aborts it.
     ''' </summary>
     Public Sub CallBZ(trans As Transaction)
         Dim doc = Autodesk.AutoCAD.ApplicationServices.Core.Application.DocumentManager.MdiActiveDocument
@@ -62,7 +62,6 @@ Partial Public Class Cabinet
             End If
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             doc.Editor.WriteMessage("Error: " & ex.Message & vbCrLf)
-            trans.Abort()
         End Try
         '添加图层
         Dim LayerarrName As String() = {layerName1, layerName2, layerName3, layerName4}
@@ -83,7 +82,6 @@ Partial Public Class Cabinet
             Next
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             doc.Editor.WriteMessage("ErrorBZ: " & ex.Message & vbCrLf)
-            trans.Abort()
         End Try
     End Sub
 

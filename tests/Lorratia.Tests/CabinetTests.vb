@@ -486,4 +486,21 @@ Public Class CabinetTests
         Dim c As New Cabinet With {.FilePath = Path.Combine(Dir, "Buckle\Buckle9\Buckle9.HDs")}
         Assert.Contains("没有储存的卡扣数据.", Said(Sub() Assert.Empty(c.GETBuckle())))
     End Sub
+
+    <Fact>
+    Public Sub A_layer_CallBZ_cannot_add_is_reported_and_bk_s_transaction_keeps_its_work()
+        Dim db = NewDrawing()
+        Dim c As New Cabinet With {.layerName1 = "图层1", .layerName2 = "", .layerName3 = "图层3", .layerName4 = "图层4"}
+        Dim printed = Said(Sub()
+                               Using tr = db.TransactionManager.StartTransaction()
+                                   c.CallBZ(tr)
+                                   tr.Commit()
+                               End Using
+                           End Sub)
+        Assert.Contains("ErrorBZ: ", printed)
+        Using tr = db.TransactionManager.StartTransaction()
+            Assert.True(CType(tr.GetObject(db.DimStyleTableId, OpenMode.ForRead), DimStyleTable).Has("CalbeTor"))
+            Assert.True(CType(tr.GetObject(db.LayerTableId, OpenMode.ForRead), LayerTable).Has("图层1"))
+        End Using
+    End Sub
 End Class
