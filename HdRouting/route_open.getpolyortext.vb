@@ -391,7 +391,7 @@ Partial Public Class route_open
 
                     '木桶
                     If RO0 = 0 Then
-                        For ii = 0 To listaaa.Count - 1
+                        For ii = i To listaaa.Count - 1
                             If ii < listaaa.Count - 1 Then
                                 If listaaa(ii + 1).SN = Chr(Asc(listaaa(ii).SN) + 1) Then
                                     If RO0 = 0 Then
@@ -404,6 +404,7 @@ Partial Public Class route_open
                                 End If
                             End If
                         Next
+                        If RO0 = 0 Then RO0 = 1 '单件
                     End If
 
                     If i < listaaa.Count - 1 Then
@@ -447,8 +448,9 @@ Partial Public Class route_open
                     End If
 
 
-                    ' Neither option gives OPEN1 per part. Join with a leading run gives OPEN3
-                    ' over the whole list. CornerNeighbor alone gives OPEN2.
+                    ' Neither option gives OPEN1 per part. Join gives OPEN3 over each run of
+                    ' consecutively lettered parts, a lone part being a run of one. CornerNeighbor
+                    ' alone gives OPEN2.
                     If listaaa(i).Poly_red IsNot Nothing Then
                         If Join = False And CornerNeighbor = False Then
                             OPEN1(listaaa(i), linesOR, Start)
@@ -464,7 +466,7 @@ Partial Public Class route_open
                         End If
 
                     End If
-                    ' With Join on and no consecutive run, Y returns to the picked point's Y.
+                    ' With Join on, Y returns to the picked point's Y when a run ends.
                     If Join = True And RO0 = 0 Then '木桶
                         Start = New Point3d(Start.X, pointf.Y, 0)
                     End If

@@ -78,6 +78,18 @@ Public Class RouteTests
     End Sub
 
     <Fact>
+    Public Sub With_Join_the_straights_on_either_side_of_a_bend_are_unfolded_too()
+        ' A and C are not lettered one after the other (B is the bend), so each is a run of its own.
+        Dim db = BentRoute()
+        Dim page As New XElement(Page18)
+        page.@ROJoin = 1
+        WithSettings(Defaults(page), Sub() Call New route_open With {.along = 1}.getpolyortext())
+        Dim lengths = All(Of Line)(db).Select(Function(l) Math.Round(l.Length, 2)).ToList()
+        Assert.Contains(800.0, lengths)
+        Assert.Contains(600.0, lengths)
+    End Sub
+
+    <Fact>
     Public Sub A_circle_path_is_cut_into_the_set_number_of_pieces()
         Dim n = CInt(Page18.@CIRsegmentation)
         Dim db = Drawing(New Circle(Point3d.Origin, Vector3d.ZAxis, 500), 460, 60, 500, 60, 500, 0, 460, 58, 498, 58, 498, 0)
