@@ -36,10 +36,11 @@ Public Class RouteTests
         Return Drawing(BentPath(), 40, 60, 0, 60, 0, 0, 40, 58, 2, 58, 2, 0)
     End Function
 
-    ''' <summary>jmk in the edge mode along; tal 1 joins the pieces inward, 2 (REHDSET's) outward.</summary>
-    Private Shared Sub Run(along As Integer, Optional tal As Integer = 2)
+    ''' <summary>jmk in the edge mode along; tal 1 joins the pieces inward, 2 (REHDSET's) outward; join 1 turns Join on.</summary>
+    Private Shared Sub Run(along As Integer, Optional tal As Integer = 2, Optional join As Integer = 0)
         Dim page As New XElement(Page18)
         page.@Tal = tal
+        page.@ROJoin = join
         WithSettings(Defaults(page), Sub() Call New route_open With {.along = along}.getpolyortext())
     End Sub
 
@@ -81,9 +82,7 @@ Public Class RouteTests
     Public Sub With_Join_the_straights_on_either_side_of_a_bend_are_unfolded_too()
         ' A and C are not lettered one after the other (B is the bend), so each is a run of its own.
         Dim db = BentRoute()
-        Dim page As New XElement(Page18)
-        page.@ROJoin = 1
-        WithSettings(Defaults(page), Sub() Call New route_open With {.along = 1}.getpolyortext())
+        Run(1, join:=1)
         Dim lengths = All(Of Line)(db).Select(Function(l) Math.Round(l.Length, 2)).ToList()
         Assert.Contains(800.0, lengths)
         Assert.Contains(600.0, lengths)
